@@ -1,0 +1,410 @@
+Option Strict Off
+Option Explicit On
+Imports System.Threading
+Imports Microsoft.VisualBasic.FileIO
+Imports SpreadsheetLight
+
+Partial Public Class clsCfgThread
+
+#Region "Variable declaration"
+
+#End Region
+
+    ''' <summary>
+    ''' Worker loop run by each delete-handset thread. Each pass takes one device IP from the
+    ''' shared pool, works it to a final result and logs it. The loop ends when the pool hands
+    ''' back an empty IP.
+    ''' </summary>
+    Private Sub DelHsThreadPro()
+        Dim oSipPhone As CynoRel.clsSipPhone
+        Dim oSipSocket As CynoRel.clsSIPSocket
+        Dim i As Integer
+        Dim Ret As ErrorCode
+        Dim LoginInfo As LoginInfo
+        Dim szIP As String
+        Dim cookieJar As System.Net.CookieContainer = Nothing
+
+        Do
+            ' A new socket object per device, so no telnet session carries over from the
+            ' previous device.
+            oSipSocket = New CynoRel.clsSIPSocket
+            szIP = ""
+            Dim szStation As String = ""
+            Dim szDeviceTime As String = ""
+            Dim szCurrentFirmware As String = ""
+            Dim szMac As String = ""
+            Dim szMyNumber1 As String = ""
+            Dim szMyNumber2 As String = ""
+            Dim szRegStatus1 As String = ""
+            Dim szRegStatus2 As String = ""
+            Dim szRegCode1 As String = ""
+            Dim szModelName As String = ""
+            Dim szHardwareID As String = ""
+            Dim szHardwareVersion As String = ""
+            Dim bIsReady As Boolean = False
+            Dim bIsRegistered As Boolean = False
+            Dim bIsLock As Boolean = False
+            Dim bIsSupportReset As Boolean = False
+            Dim bIsSupportWebfieldVerify As Boolean = False
+            Dim bIsHttps As Boolean = False
+            Dim bIsHttpsEnabled As Boolean = False
+            Dim bIsHttp As Boolean = False
+            Dim bIsSupportSSH As Boolean = False
+            Dim bIsSupportFunctionkey As Boolean = False
+            Dim szResult As String = ""
+            ' LoginInfo and the cookie container are cleared per device so a web session from
+            ' one device is never sent to the next.
+            LoginInfo = Nothing
+            cookieJar = Nothing
+
+            ' The counter increment and the pool fetch happen together under the shared lock,
+            ' so the index passed in always matches the device taken with it.
+            SyncLock g_oDelHsDeviceLock
+                m_iDelHsThreadIndex = m_iDelHsThreadIndex + 1
+                szIP = GetDelHsDeviceFromPool(m_iDelHsThreadIndex)
+            End SyncLock
+
+            ' An empty IP means the pool is exhausted; Exit Do here leaves the outer loop and
+            ' ends the thread.
+            If szIP = "" Then
+                Exit Do
+            End If
+
+            If g_dictSipPhone.ContainsKey(szIP) = False Then
+                oDataLog.OperationLog(szIP, "Error: no device ip record in g_dictSipPhone")
+                ' Continue Do skips the result reporting and the TcpClose at the bottom, then
+                ' re-tests the outer condition, which is true because szIP is not empty.
+                Continue Do
+            End If
+
+            oSipPhone = g_dictSipPhone(szIP)
+            If g_bIsWebLogin Then
+                oDataLog.OpenLog(szIP, oSipPhone.m_szMac, oSipPhone.m_szLine1Extension, oSipPhone.m_szLine2Extension, oSipPhone.m_szStatus, "Delete HS", True)
+            Else
+                oDataLog.OpenLog(szIP, oSipPhone.m_szMac, oSipPhone.m_szLine1Extension, oSipPhone.m_szLine2Extension, oSipPhone.m_szStatus, "Delete HS", False)
+            End If
+
+            ' Runs exactly once. Each Exit Do jumps to the result reporting below, and Ret
+            ' then holds the reason for stopping.
+            Do
+                If g_bStopRequest Then
+                    Ret = ErrorCode.StopRequest
+                    oDataLog.OperationLog(szIP, "Stop request...")
+                    Exit Do
+                End If
+
+                ' Later MAC checks compare against this stored value, so a device with no
+                ' recorded MAC cannot be verified and is rejected early.
+                If oSipPhone.m_szMac = "" Then
+                    Ret = ErrorCode.DeviceNotFound
+                    oDataLog.OperationLog(szIP, "Device MAC address is empty")
+                    Exit Do
+                End If
+
+                oSipPhone.m_szOperationHistory = "Login device..."
+                EditGridItemFunc(oSipPhone)
+
+                If g_bIsWebLogin Then
+                    oDataLog.OperationLog(szIP, "Delete all handset thru web portal.")
+                    ' Web login gets up to 4 attempts (i = 0 to 3). Login info is fetched
+                    ' again on each attempt.
+                    For i = 0 To 3
+                        LoginInfo = oSipSocket.GetPasswordFunc(oSipPhone.m_eModelSeries)
+                        If i > 0 Then oDataLog.OperationLog(szIP, "Web login need retry ... #" & i)
+                        If i > 0 Then oDataLog.HtmlLog(szIP, "Web login need retry ... #" & i)
+                        Ret = g_oFirmwareThread.LoginWebPortalHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, LoginInfo.eModelSeries, oSipPhone.m_bHttps, bIsSupportWebfieldVerify, cookieJar, szResult)
+                        If Ret = ErrorCode.Success Then
+                            oDataLog.OperationLog(szIP, "Web login success ....")
+                            Exit For
+                        End If
+                    Next
+                Else
+                    oDataLog.OperationLog(szIP, "Delete all handset thru telnet.")
+                    LoginInfo = oSipSocket.GetPasswordFunc(oSipPhone.m_eModelSeries)
+                    ' Telnet gets up to 6 attempts. Each failure closes the socket and waits
+                    ' 500 ms before reconnecting.
+                    For i = 0 To 5
+                        Ret = oSipSocket.TcpConnect(szIP, LoginInfo.szUsername, LoginInfo.szPwd)
+                        If Ret = ErrorCode.Success Then
+                            oDataLog.OperationLog(szIP, "Telnet success ....")
+                            Exit For
+                        Else
+                            oSipSocket.TcpClose()
+                            Thread.Sleep(500)
+                            Application.DoEvents()
+                        End If
+                    Next i
+                End If
+
+                ' szResult is only filled by the web calls, so a telnet failure logs just
+                ' "Login fail".
+                If Ret <> ErrorCode.Success Then
+                    oDataLog.OperationLog(szIP, "Login fail" & vbNewLine & szResult)
+                    Exit Do
+                End If
+
+                oDataLog.OperationLog(szIP, "Login success")
+
+                If Ret = ErrorCode.Success Then
+
+                    'get mac and firmware version
+                    If g_bIsWebLogin Then
+                        'get MAC address and firmware version
+                        'Read current firmware version
+                        If oSipPhone.m_eModelSeries = ModelSeriesList.US_Series Then
+                            ' US series devices and other series use different readers. Only
+                            ' the non-US reader takes the cookie container; the US reader
+                            ' takes bIsSupportWebfieldVerify instead.
+                            For i = 0 To g_iWebRequestReTry
+                                If i > 0 Then oDataLog.OperationLog(szIP, "Web get firmware version need retry ... #" & i)
+                                If i > 0 Then oDataLog.HtmlLog(szIP, "Web get firmware version need retry ... #" & i)
+                                Ret = g_oFirmwareThread.ReadFirmwareVersionHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, oSipPhone.m_bHttps, bIsSupportWebfieldVerify, szMac, szCurrentFirmware, szHardwareID, szModelName, szHardwareVersion, szDeviceTime, szResult)
+                                If Ret = ErrorCode.Success Then Exit For
+                            Next
+                        Else
+                            For i = 0 To g_iWebRequestReTry
+                                If i > 0 Then oDataLog.OperationLog(szIP, "Web get firmware version need retry ... #" & i)
+                                If i > 0 Then oDataLog.HtmlLog(szIP, "Web get firmware version need retry ... #" & i)
+                                Ret = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, oSipPhone.m_bHttps, cookieJar, szMac, szCurrentFirmware, szHardwareID, szModelName, szHardwareVersion, szRegCode1, szResult)
+                                ' The non-US reader returns no device time, so a placeholder
+                                ' is stored instead.
+                                szDeviceTime = "-"
+                                If Ret = ErrorCode.Success Then Exit For
+                            Next
+                        End If
+                    Else
+                        Ret = oSipSocket.GetDeviceInfoStatus(szIP, szStation, szMyNumber1, szMyNumber2, szMac, szCurrentFirmware, szHardwareID, szModelName, szHardwareVersion, szRegStatus1, szRegStatus2, bIsReady, bIsRegistered, bIsHttps, bIsLock, bIsSupportReset)
+                    End If
+                    If Ret <> ErrorCode.Success Then
+                        Exit Do
+                    End If
+
+                    ' Guards against the IP now pointing at a different device before its
+                    ' handsets are deleted. The read MAC has colons removed and both sides are
+                    ' lowered, e.g. "00:1A:2B:3C:4D:5E" becomes "001a2b3c4d5e".
+                    If oSipPhone.m_szMac.ToLower() <> szMac.Replace(":", "").ToLower() Then
+                        oDataLog.OperationLog(szIP, "Error: [Device IP changed]. The mapping of IP and mac address is changed improperly.")
+                        oDataLog.OperationLog(szIP, "Expect : " & szIP & " map to " & oSipPhone.m_szMac.ToLower())
+                        oDataLog.OperationLog(szIP, "Current: " & szIP & " map to " & szMac.Replace(":", "").ToLower())
+                        Ret = ErrorCode.DeviceNotFound
+                        Exit Do
+                    End If
+
+                End If
+
+                oSipPhone.m_szOperationHistory = "Prepare to Delete HS ..."
+                EditGridItemFunc(oSipPhone)
+                oDataLog.OperationLog(szIP, "Prepare to Delete HS ...")
+
+                If g_bIsWebLogin Then
+                    For i = 0 To g_iWebRequestReTry
+                        ' In a single-line If, every colon-separated statement after Then
+                        ' depends on i > 0, so the grid is only updated on retries.
+                        If i > 0 Then oSipPhone.m_szOperationHistory = "Delete HS retry..." : EditGridItemFunc(oSipPhone)
+                        If i > 0 Then oDataLog.OperationLog(szIP, "Delete HS  retry..." & i)
+                        If i > 0 Then oDataLog.HtmlLog(szIP, "Delete HS retry..." & i)
+
+                        Ret = g_oFirmwareThread.StartHttpDelHsDeviceFunc(szIP, oSipPhone.m_eModelSeries, LoginInfo.szUsername, LoginInfo.szPwd, oSipPhone.m_bHttps, cookieJar, szResult)
+                        If Ret = ErrorCode.Success Then Exit For
+                    Next
+                    If Ret <> ErrorCode.Success Then Exit Do
+                Else
+                    ' Up to 3 attempts. An attempt counts only if WatchDogReset succeeds and
+                    ' CheckWatchDogReset(szIP, 10) then also succeeds; 500 ms pass between
+                    ' attempts.
+                    For i = 0 To 2
+                        If i > 0 Then oSipPhone.m_szOperationHistory = "Delete HS retry..." : EditGridItemFunc(oSipPhone)
+                        If i > 0 Then oDataLog.OperationLog(szIP, "Delete HS retry..." & i)
+                        If i > 0 Then oDataLog.HtmlLog(szIP, "Delete HS retry..." & i)
+                        Ret = oSipSocket.WatchDogReset(szIP)
+                        If Ret = ErrorCode.Success Then
+                            Ret = oSipSocket.CheckWatchDogReset(szIP, 10)
+                            If Ret = ErrorCode.Success Then
+                                Exit For
+                            End If
+                        End If
+                        Thread.Sleep(500)
+                    Next i
+
+                    ' The telnet session is closed before the device goes away. A fresh
+                    ' connection is opened after the ping check below.
+                    oSipSocket.TcpClose()
+                    If Ret <> ErrorCode.Success Then
+                        Exit Do
+                    End If
+                End If
+
+                oSipPhone.m_szOperationHistory = "Deleting..."
+                EditGridItemFunc(oSipPhone)
+                ' Fixed wait before any ping, so the device is not probed while it is still
+                ' going down.
+                myForm.WaitTimeOutFunc(35)
+
+                oDataLog.OperationLog(szIP, "Ping start...")
+                ' Up to 16 rounds. The device counts as back only when two pings 1 s apart
+                ' both succeed. A failed round waits another 5 s; a round where the first ping
+                ' succeeds and the second fails waits 1 s + 5 s.
+                For i = 0 To 15
+                    Ret = oSipSocket.PingFunction(szIP, g_iPingMillisecondsTimeout)
+                    If Ret = ErrorCode.Success Then
+                        oDataLog.OperationLog(szIP, "Ping count = " & i)
+                        Thread.Sleep(1000)
+                        Ret = oSipSocket.PingFunction(szIP, g_iPingMillisecondsTimeout)
+                        If Ret = ErrorCode.Success Then
+                            oDataLog.OperationLog(szIP, "Ping2 count = " & i)
+                            oDataLog.OperationLog(szIP, "Device is found")
+                            Exit For
+                        End If
+                    End If
+                    Thread.Sleep(5000)
+                Next
+
+                ' If all 16 rounds fail, Ret is still a failure and the device is reported as
+                ' not found.
+                If Ret = ErrorCode.Success Then
+                    If g_bIsWebLogin Then
+                        For i = 0 To g_iWebRequestReTry
+                            If i > 0 Then oDataLog.OperationLog(szIP, "Web login need retry ... #" & i)
+                            If i > 0 Then oDataLog.HtmlLog(szIP, "Web login need retry ... #" & i)
+                            ' A fresh login is needed after the device returns. The cookie
+                            ' container is passed in again, and the retry count here comes
+                            ' from g_iWebRequestReTry, not the fixed 4 used for the first
+                            ' login.
+                            Ret = g_oFirmwareThread.LoginWebPortalHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, LoginInfo.eModelSeries, oSipPhone.m_bHttps, bIsSupportWebfieldVerify, cookieJar, szResult)
+                            If Ret = ErrorCode.Success Then Exit For
+                        Next
+                    Else
+                        ' Reuses the login info fetched before the delete, with the same
+                        ' 6-attempt, 500 ms pattern as the first telnet login.
+                        For i = 0 To 5
+                            Ret = oSipSocket.TcpConnect(szIP, LoginInfo.szUsername, LoginInfo.szPwd)
+                            If Ret = ErrorCode.Success Then
+                                oDataLog.OperationLog(szIP, "Telnet success ....")
+                                Exit For
+                            Else
+                                oSipSocket.TcpClose()
+                                Thread.Sleep(500)
+                                Application.DoEvents()
+                            End If
+                        Next i
+                    End If
+
+                Else
+                    Ret = ErrorCode.DeviceNotFound
+                    Exit Do
+                End If
+
+
+                If Ret = ErrorCode.Success Then
+
+                    'get mac and firmware version
+                    If g_bIsWebLogin Then
+                        For i = 0 To g_iWebRequestReTry
+                            If i > 0 Then oDataLog.OperationLog(szIP, "Web get firmware version need retry ... #" & i)
+                            If i > 0 Then oDataLog.HtmlLog(szIP, "Web get firmware version need retry ... #" & i)
+                            If oSipPhone.m_eModelSeries = ModelSeriesList.US_Series Then
+                                Ret = g_oFirmwareThread.ReadFirmwareVersionHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, oSipPhone.m_bHttps, bIsSupportWebfieldVerify, szMac, szCurrentFirmware, szHardwareID, szModelName, szHardwareVersion, szDeviceTime, szResult)
+                            Else
+                                Ret = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, oSipPhone.m_bHttps, cookieJar, szMac, szCurrentFirmware, szHardwareID, szModelName, szHardwareVersion, szRegCode1, szResult)
+                                szDeviceTime = "-"
+                            End If
+                            If Ret = ErrorCode.Success Then Exit For
+                        Next
+                        If Ret = ErrorCode.Success Then
+                            If oSipPhone.m_eModelSeries = ModelSeriesList.US_Series Then
+                                For i = 0 To g_iWebRequestReTry
+                                    If i > 0 Then oDataLog.OperationLog(szIP, "Get home menu info need retry ... #" & i)
+                                    If i > 0 Then oDataLog.HtmlLog(szIP, "Get home menu info need retry ... #" & i)
+                                    Ret = g_oFirmwareThread.ReadWebPortalHomeMenuHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, oSipPhone.m_bHttps, bIsSupportWebfieldVerify, bIsHttpsEnabled, bIsHttp, bIsSupportSSH, bIsSupportFunctionkey, szResult)
+                                    If Ret = ErrorCode.Success Then Exit For
+                                Next
+                                ' For US series, both the home menu read and the phone info
+                                ' read must succeed. The home menu read supplies the
+                                ' HTTPS/HTTP/function-key flags that the phone info read takes
+                                ' as input.
+                                If Ret <> ErrorCode.Success Then
+                                    oDataLog.OperationLog(szIP, "Get home menu info fail." & vbNewLine & szResult)
+                                    Exit Do
+                                End If
+
+                                For i = 0 To g_iWebRequestReTry
+                                    If i > 0 Then oDataLog.OperationLog(szIP, "Get phone information need retry ... #" & i)
+                                    If i > 0 Then oDataLog.HtmlLog(szIP, "Get phone information need retry ... #" & i)
+                                    Ret = g_oFirmwareThread.ReadPhoneInfoHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, oSipPhone.m_bHttps, bIsHttpsEnabled, bIsHttp, bIsSupportFunctionkey, szStation, szMyNumber1, szMyNumber2, bIsReady, bIsRegistered, bIsLock, bIsSupportReset, szResult)
+                                    If Ret = ErrorCode.Success Then Exit For
+                                Next
+                            Else
+                                For i = 0 To g_iWebRequestReTry
+                                    If i > 0 Then oDataLog.HtmlLog(szIP, "Get phone information need retry ... #" & i)
+                                    Ret = g_oFirmwareThread.ReadLsSeriesPhoneInfoHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, oSipPhone.m_bHttps, cookieJar, szStation, szMyNumber1, szMyNumber2, bIsRegistered, bIsSupportReset, szResult)
+                                    ' The non-US reader does not report these flags, so both
+                                    ' are forced to True. Status then depends only on
+                                    ' bIsRegistered.
+                                    bIsReady = True
+                                    bIsLock = True
+                                    If Ret = ErrorCode.Success Then Exit For
+                                Next
+                            End If
+                        End If
+                    Else
+                        Ret = oSipSocket.GetDeviceInfoStatus(szIP, szStation, szMyNumber1, szMyNumber2, szMac, szCurrentFirmware, szHardwareID, szModelName, szHardwareVersion, szRegStatus1, szRegStatus2, bIsReady, bIsRegistered, bIsHttps, bIsLock, bIsSupportReset)
+                    End If
+
+                    If Ret = ErrorCode.Success Then
+                        If bIsReady Then
+                            If bIsRegistered Then
+                                oSipPhone.m_szStatus = "Registered"
+                            Else
+                                oSipPhone.m_szStatus = "Unregistered"
+                            End If
+                        Else
+                            oSipPhone.m_szStatus = "Ready"
+                        End If
+
+                        ' Second MAC check on the returned device. The status set just above
+                        ' stays on the object, but the DeviceNotFound branch below overwrites
+                        ' it with "Unknown".
+                        If oSipPhone.m_szMac.ToLower <> szMac.Replace(":", "").ToLower Then
+                            oDataLog.OperationLog(szIP, "Error: [Device IP changed]. The mapping of IP and mac address is changed improperly.")
+                            oDataLog.OperationLog(szIP, "Expect : " & szIP & " map to " & oSipPhone.m_szMac.ToLower())
+                            oDataLog.OperationLog(szIP, "Current: " & szIP & " map to " & szMac.Replace(":", "").ToLower())
+                            Ret = ErrorCode.DeviceNotFound
+                        End If
+
+                    End If
+
+                End If
+            Loop While False
+
+            ' Runs after every exit from the single pass, whichever Exit Do was taken.
+            oSipSocket.TcpClose()
+            If Ret = ErrorCode.Success Then
+                oSipPhone.m_szOperationHistory = "Device reboot success"
+                EditGridItemFunc(oSipPhone)
+                oDataLog.OperationLog(szIP, "Device reboot success")
+            ElseIf Ret = ErrorCode.StopRequest Then
+                oSipPhone.m_szOperationHistory = "Stop request"
+                EditGridItemFunc(oSipPhone)
+                oDataLog.OperationLog(szIP, "Stop request")
+            Else
+                If Ret = ErrorCode.DeviceNotFound Then
+                    oSipPhone.m_szOperationHistory = "Warning: device not found"
+                    EditGridItemFunc(oSipPhone)
+                    oDataLog.OperationLog(szIP, "Device not found")
+                    oSipPhone.m_szStatus = "Unknown"
+                Else
+                    oSipPhone.m_szStatus = "Unknown"
+                End If
+                oDataLog.OperationLog(szIP, "Device reboot fail, Error: [" & Ret.ToString() & "]")
+            End If
+            oDataLog.LogLineFeed(szIP, vbNewLine & vbNewLine)
+            ' HTML logs are written only in web mode, matching the last argument given to
+            ' OpenLog.
+            If g_bIsWebLogin Then
+                oDataLog.HtmlLogLineFeed(szIP, vbNewLine & vbNewLine)
+            End If
+
+        Loop While (szIP <> "")
+
+    End Sub
+End Class

@@ -1,0 +1,792 @@
+Imports System.Threading
+Imports System.IO
+Imports SpreadsheetLight
+Imports System.Net.Sockets
+
+
+Partial Public Class clsFirmwareThread
+
+    ''' <summary>
+    ''' Returns the main form to its idle state once a background job on the phones has ended.
+    ''' Buttons, check boxes and menu items are enabled, input boxes lose ReadOnly, captions and the
+    ''' status text are reset, and the progress indicators are hidden. It may be called from a
+    ''' worker thread. Each block checks InvokeRequired on its control. If that is true, the block
+    ''' passes this whole method to the UI thread through Invoke, which blocks the caller until the
+    ''' UI thread has run it.
+    ''' </summary>
+    Private Sub DoEnableButtonGUI()
+
+        ' Every block below follows one rule: a control is changed only in its Else branch. That
+        ' way its properties are never set from a thread other than the one that created it.
+        If myForm.cmdAddSingleIp.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.cmdAddSingleIp.Enabled = True
+        End If
+
+        If myForm.cmdAddRangeIp.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.cmdAddRangeIp.Enabled = True
+        End If
+
+        If myForm.cmdClearIpRange.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.cmdClearIpRange.Enabled = True
+        End If
+
+        If myForm.cmdRefreshSipStatusGrid.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.cmdRefreshSipStatusGrid.Enabled = True
+        End If
+
+        If myForm.cmdLoadCfgFile.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.cmdLoadCfgFile.Enabled = True
+        End If
+
+        If myForm.cmdImportLsSeriesSingleCfgFile.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.cmdImportLsSeriesSingleCfgFile.Enabled = True
+        End If
+
+        If myForm.chkNeedPhoneCfgFile.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.chkNeedPhoneCfgFile.Enabled = True
+        End If
+
+        If myForm.chkEnableCtmClPushConfig.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.chkEnableCtmClPushConfig.Enabled = True
+        End If
+
+        If myForm.chkEnableLsPushConfig.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.chkEnableLsPushConfig.Enabled = True
+        End If
+
+        If myForm.chkPushCfgByMac.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.chkPushCfgByMac.Enabled = True
+        End If
+
+        If myForm.cmdWriteCfg.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.cmdWriteCfg.Enabled = True
+        End If
+
+        If myForm.cmdImportLsSeriesSingleCfg.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.cmdImportLsSeriesSingleCfg.Enabled = True
+        End If
+
+        If myForm.cmdEditCfgParam.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.cmdEditCfgParam.Enabled = True
+        End If
+
+        If myForm.chkEnableCtmClPwdChange.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.chkEnableCtmClPwdChange.Enabled = True
+        End If
+
+        If myForm.chkEnableLsSeriesPwdChange.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.chkEnableLsSeriesPwdChange.Enabled = True
+        End If
+
+        If myForm.chkEnableCtmClSeriesFirmwareUpdate.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.chkEnableCtmClSeriesFirmwareUpdate.Enabled = True
+        End If
+
+        If myForm.chkEnableLsSeriesFirmwareUpdate.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.chkEnableLsSeriesFirmwareUpdate.Enabled = True
+        End If
+
+        If myForm.chkEnableLsSeriesHsFirmwareUpdate.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.chkEnableLsSeriesHsFirmwareUpdate.Enabled = True
+        End If
+
+        If myForm.chkEnableLsSeriesDskFirmwareUpdate.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.chkEnableLsSeriesDskFirmwareUpdate.Enabled = True
+        End If
+
+        If myForm.chkEnableLsSeriesRemoteMOH.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.chkEnableLsSeriesRemoteMOH.Enabled = True
+        End If
+
+        If myForm.cmdLoadFirmware.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+
+            ' The caption goes back to "Update", whatever text the job gave it, before the button
+            ' is enabled.
+            myForm.cmdLoadFirmware.Text = "Update"
+            myForm.cmdLoadFirmware.Enabled = True
+
+        End If
+
+        If myForm.cmdDeviceReboot.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+
+            ' Device actions need a target row, so they are enabled only when the grid has at
+            ' least one selected row. With no selection they are disabled outright rather than
+            ' left in whatever state the job set.
+            If myForm.dgvSipPhone.SelectedRows.Count > 0 Then
+                myForm.cmdDeviceReboot.Enabled = True
+            Else
+                myForm.cmdDeviceReboot.Enabled = False
+
+            End If
+
+        End If
+        If myForm.cmdDeviceDeleteAllHs.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+
+            If myForm.dgvSipPhone.SelectedRows.Count > 0 Then
+                myForm.cmdDeviceDeleteAllHs.Enabled = True
+            Else
+                myForm.cmdDeviceDeleteAllHs.Enabled = False
+
+            End If
+
+        End If
+
+        If myForm.cmdHandsetStatus.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+
+            If myForm.dgvSipPhone.SelectedRows.Count > 0 Then
+                myForm.cmdHandsetStatus.Enabled = True
+            Else
+                myForm.cmdHandsetStatus.Enabled = False
+
+            End If
+
+        End If
+
+        If myForm.cmdStartChangeAllPwd_temp.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.cmdStartChangeAllPwd_temp.Text = "Apply"
+            myForm.cmdStartChangeAllPwd_temp.Enabled = True
+
+        End If
+
+        ' Only the caption is reset here. This method never changes the Enabled state of
+        ' cmdStartChangeAllPwd, unlike the temp button above, so that state stays as other code
+        ' left it.
+        If myForm.cmdStartChangeAllPwd.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.cmdStartChangeAllPwd.Text = "Apply"
+
+        End If
+
+        ' Menu items are ToolStripItem objects and have no InvokeRequired of their own, so the
+        ' owning MenuStripObj is asked instead.
+        If myForm.MenuStripObj.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.ExitToolStripMenuItem.Enabled = True
+        End If
+
+        If myForm.MenuStripObj.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.NewMasterFileToolStripMenuItem.Enabled = True
+        End If
+
+        If myForm.MenuStripObj.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.ConfigFileGeneratorOption66ToolStripMenuItem.Enabled = True
+        End If
+
+        If myForm.MenuStripObj.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.mnuSearch.Enabled = True
+        End If
+
+        If myForm.MenuStripObj.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.LoginAdminPasswordToolStripMenuItem.Enabled = True
+        End If
+
+        If myForm.MenuStripObj.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.SettingsToolStripMenuItem.Enabled = True
+        End If
+
+        If myForm.MenuStripObj.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.ConfigFileGeneratorToolStripMenuItem.Enabled = True
+        End If
+
+        If myForm.MenuStripObj.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.UserSettingsExcelGeneratorToolStripMenuItem.Enabled = True
+        End If
+
+        If myForm.MenuStripObj.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.HandsetConfigFileGeneratorToolStripMenuItem.Enabled = True
+        End If
+
+        If myForm.MenuStripObj.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+
+            ' The Syslog Server item depends on CynorelSyslogServer.exe being in the
+            ' application's startup folder. The file is checked on every call, so copying it there
+            ' or removing it takes effect at the end of the next job without a restart.
+            If System.IO.File.Exists(System.Windows.Forms.Application.StartupPath & "\CynorelSyslogServer.exe") = True Then
+                myForm.SyslogServerToolStripMenuItem.Enabled = True
+
+            Else
+                myForm.SyslogServerToolStripMenuItem.Enabled = False
+
+            End If
+
+        End If
+
+        ' objStripStatusLabel is a ToolStripItem, so the thread check goes through objStatusStrip,
+        ' the strip that holds it.
+        If myForm.objStatusStrip.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.objStripStatusLabel.Text = "Done"
+        End If
+
+        ' These text boxes are unlocked by clearing ReadOnly only; this method does not change
+        ' their Enabled property.
+        If myForm.txtAddSingleIp.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.txtAddSingleIp.ReadOnly = False
+        End If
+
+        If myForm.txtAddStartIp.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.txtAddStartIp.ReadOnly = False
+        End If
+
+        If myForm.txtAddEndIp.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.txtAddEndIp.ReadOnly = False
+        End If
+
+        If myForm.txtLoadCfgFilePath.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.txtLoadCfgFilePath.ReadOnly = False
+        End If
+
+        If myForm.txtUpdateCfgName.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.txtUpdateCfgName.ReadOnly = False
+        End If
+
+        If myForm.txtUpdateCfgField.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.txtUpdateCfgField.ReadOnly = False
+        End If
+
+        If myForm.txtUpdateCfgParam.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.txtUpdateCfgParam.ReadOnly = False
+        End If
+
+        If myForm.txtLoadCtmClSeriesFirmwareFilePath.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.txtLoadCtmClSeriesFirmwareFilePath.ReadOnly = False
+        End If
+
+        If myForm.txtFirstPwd.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.txtFirstPwd.ReadOnly = False
+
+        End If
+
+        If myForm.txtSecondPwd.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+
+            myForm.txtSecondPwd.ReadOnly = False
+
+        End If
+
+        If myForm.txtLsSeriesOldPwd.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+
+            myForm.txtLsSeriesOldPwd.ReadOnly = False
+
+        End If
+
+        If myForm.txtLsSeriesNewPwd.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+
+            myForm.txtLsSeriesNewPwd.ReadOnly = False
+
+        End If
+
+        If myForm.txtLsSeriesConfirmPwd.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+
+            myForm.txtLsSeriesConfirmPwd.ReadOnly = False
+
+        End If
+
+        If myForm.lblFirmwareStopRemind.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.lblFirmwareStopRemind.Visible = False
+        End If
+
+        If myForm.lblEditCfgStopRemind.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.lblEditCfgStopRemind.Visible = False
+        End If
+
+        ' The scan and schedule controls are enabled again only when no scheduled scan is active
+        ' and the tool is not in the FirmwareUpgrading state. In either of those cases every
+        ' control in this group is left exactly as it is.
+        If g_bScheduleScanMode = False And g_iToolRunTimeStatus <> eToolRunStatus.FirmwareUpgrading Then
+
+
+            If myForm.chkScanMasterConfigFileNeed.InvokeRequired Then
+                myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+            Else
+                myForm.chkScanMasterConfigFileNeed.Enabled = True
+            End If
+
+            If myForm.chkMonitorHsDetection.InvokeRequired Then
+                myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+            Else
+                myForm.chkMonitorHsDetection.Enabled = True
+            End If
+
+            If myForm.cmdManualScanNow.InvokeRequired Then
+                myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+            Else
+                myForm.cmdManualScanNow.Enabled = True
+            End If
+
+            If myForm.cmdScheduleSet.InvokeRequired Then
+                myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+            Else
+                myForm.cmdScheduleSet.Enabled = True
+            End If
+
+            If myForm.chkEnableEmailAlert.InvokeRequired Then
+                myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+            Else
+                myForm.chkEnableEmailAlert.Enabled = True
+            End If
+
+            If myForm.txtTimeSlot.InvokeRequired Then
+                myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+            Else
+                ' This box is both enabled and made writable. If only one of the two flags were
+                ' cleared, it would still refuse typing.
+                myForm.txtTimeSlot.Enabled = True
+                myForm.txtTimeSlot.ReadOnly = False
+            End If
+
+            If myForm.cboTimeRangeUnit.InvokeRequired Then
+                myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+            Else
+                myForm.cboTimeRangeUnit.Enabled = True
+            End If
+
+            If myForm.lblTimeSlotRange.InvokeRequired Then
+                myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+            Else
+                myForm.lblTimeSlotRange.Enabled = True
+            End If
+
+            If myForm.lblTimeSlot.InvokeRequired Then
+                myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+            Else
+                myForm.lblTimeSlot.Enabled = True
+            End If
+
+            If myForm.lblTextReportContentFormat.InvokeRequired Then
+                myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+            Else
+                myForm.lblTextReportContentFormat.Enabled = True
+            End If
+
+            If myForm.cboTextReportContentFormat.InvokeRequired Then
+                myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+            Else
+                myForm.cboTextReportContentFormat.Enabled = True
+            End If
+
+            If myForm.lblScheduleScanStartTime.InvokeRequired Then
+                myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+            Else
+                myForm.lblScheduleScanStartTime.Enabled = True
+            End If
+
+            If myForm.lblStartTimeSample.InvokeRequired Then
+                myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+            Else
+                myForm.lblStartTimeSample.Enabled = True
+            End If
+
+            If myForm.txtScheduleScanStartTime.InvokeRequired Then
+                myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+            Else
+                ' Same two flags as txtTimeSlot; both must be cleared for the start time to be
+                ' editable.
+                myForm.txtScheduleScanStartTime.Enabled = True
+                myForm.txtScheduleScanStartTime.ReadOnly = False
+            End If
+
+
+        End If
+
+        ' The email fields are unlocked in every mode, including during a scheduled scan. The
+        ' email alert check box above is enabled only outside scheduled scan mode and when no
+        ' firmware upgrade is running.
+        If myForm.txtEmailSmptServer.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.txtEmailSmptServer.ReadOnly = False
+        End If
+
+        If myForm.txtEmailSmtpPort.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.txtEmailSmtpPort.ReadOnly = False
+        End If
+
+        If myForm.txtEmailUserName.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.txtEmailUserName.ReadOnly = False
+        End If
+
+        If myForm.txtEmailUserMailAddress.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.txtEmailUserMailAddress.ReadOnly = False
+        End If
+
+        If myForm.txtEmailPwd.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.txtEmailPwd.ReadOnly = False
+        End If
+
+
+        If myForm.txtEmailRecipientMailAddress.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.txtEmailRecipientMailAddress.ReadOnly = False
+        End If
+
+        ' In scheduled scan mode the progress label stays visible after the job; in every other
+        ' mode it is hidden. The progress bar below is hidden in both cases.
+        If g_bScheduleScanMode = True Then
+
+            If myForm.lblProgressShow.InvokeRequired Then
+                myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+            Else
+                myForm.lblProgressShow.Visible = True
+            End If
+
+        Else
+
+            If myForm.lblProgressShow.InvokeRequired Then
+                myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+            Else
+                myForm.lblProgressShow.Visible = False
+            End If
+
+        End If
+        If myForm.oScanProgressBar.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+
+            myForm.oScanProgressBar.Visible = False
+
+        End If
+
+        ' The caption is reset to "View Report Folder", whatever text the job set.
+        If myForm.cmdOpenReportFolderAndStop.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.cmdOpenReportFolderAndStop.Text = "View Report Folder"
+            myForm.cmdOpenReportFolderAndStop.Enabled = True
+        End If
+
+        If myForm.cmdScheduleStop.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.cmdScheduleStop.Enabled = True
+        End If
+
+        If myForm.cmdPcapUpdate.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.cmdPcapUpdate.Enabled = True
+        End If
+
+        If myForm.chkPcapEnable.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.chkPcapEnable.Enabled = True
+        End If
+
+        If myForm.txtPcapTftpServerIP.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.txtPcapTftpServerIP.ReadOnly = False
+        End If
+
+        If myForm.chkPcapPacketsInclude.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.chkPcapPacketsInclude.Enabled = True
+        End If
+
+        If myForm.optPcapStart.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.optPcapStart.Enabled = True
+        End If
+
+        If myForm.optPcapStop.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.optPcapStop.Enabled = True
+        End If
+
+        If myForm.cmdPrintLogUpdate.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.cmdPrintLogUpdate.Enabled = True
+        End If
+
+        If myForm.chkPrintLogEnable.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.chkPrintLogEnable.Enabled = True
+        End If
+
+        If myForm.cboPrintLevel.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            ' The level list follows g_bPrintLogEnable rather than being enabled outright, so a
+            ' print level can be chosen only while print logging is on.
+            If g_bPrintLogEnable = True Then
+                myForm.cboPrintLevel.Enabled = True
+            Else
+                myForm.cboPrintLevel.Enabled = False
+            End If
+
+        End If
+
+        If myForm.txtPrintModulesMask.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.txtPrintModulesMask.ReadOnly = False
+        End If
+
+        If myForm.txtSyslogServerIP.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.txtSyslogServerIP.ReadOnly = False
+        End If
+
+        If myForm.cmdPrintLogDebugUpdate.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.cmdPrintLogDebugUpdate.Enabled = True
+        End If
+
+        If myForm.chkLsSeriesSyslogEnable.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.chkLsSeriesSyslogEnable.Enabled = True
+        End If
+
+        If myForm.txtLsSeriesSyslogServerIP.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.txtLsSeriesSyslogServerIP.ReadOnly = False
+
+
+        End If
+
+        If myForm.txtLsSeriesSyslogServerPort.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.txtLsSeriesSyslogServerPort.ReadOnly = False
+        End If
+
+        If myForm.cboLsSeriesLogLevel.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            ' Same rule for the LS series: the log level list is enabled only while
+            ' g_bLsSeriesPrintLogEnable is True.
+            If g_bLsSeriesPrintLogEnable = True Then
+                myForm.cboLsSeriesLogLevel.Enabled = True
+            Else
+                myForm.cboLsSeriesLogLevel.Enabled = False
+            End If
+
+        End If
+
+        If myForm.cmdChangeAdminPwd.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.cmdChangeAdminPwd.Enabled = True
+        End If
+
+        If myForm.cmdClearDeviceList.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.cmdClearDeviceList.Enabled = True
+        End If
+
+        If myForm.cmdDeviceReboot.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+
+            If myForm.dgvSipPhone.SelectedRows.Count > 0 Then
+                myForm.cmdDeviceReboot.Enabled = True
+            Else
+                myForm.cmdDeviceReboot.Enabled = False
+
+            End If
+
+        End If
+        If myForm.cmdDeviceDeleteAllHs.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+
+            If myForm.dgvSipPhone.SelectedRows.Count > 0 Then
+                myForm.cmdDeviceDeleteAllHs.Enabled = True
+            Else
+                myForm.cmdDeviceDeleteAllHs.Enabled = False
+
+            End If
+
+        End If
+
+        If myForm.cmdHandsetStatus.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+
+            If myForm.dgvSipPhone.SelectedRows.Count > 0 Then
+                myForm.cmdHandsetStatus.Enabled = True
+            Else
+                myForm.cmdHandsetStatus.Enabled = False
+
+            End If
+
+        End If
+
+        ' Refresh and remove act on the selected rows, so they follow the same selection rule as
+        ' reboot, handset deletion and handset status.
+        If myForm.cmdRefreshSelected.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+
+            If myForm.dgvSipPhone.SelectedRows.Count > 0 Then
+                myForm.cmdRefreshSelected.Enabled = True
+            Else
+                myForm.cmdRefreshSelected.Enabled = False
+
+            End If
+
+        End If
+
+        If myForm.cmdRemoveSelected.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            If myForm.dgvSipPhone.SelectedRows.Count > 0 Then
+                myForm.cmdRemoveSelected.Enabled = True
+            Else
+                myForm.cmdRemoveSelected.Enabled = False
+
+            End If
+
+        End If
+
+        If myForm.cmdSearch.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.cmdSearch.Enabled = True
+        End If
+
+        ' Unlike the blocks above, this check leaves right after Invoke, because the two lines
+        ' below sit outside any Else. Without Exit Sub they would also run on the calling thread.
+        If myForm.dgvSipPhone.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+            Exit Sub
+        End If
+        ' Automatic sorting is given back to the extension and status columns only; every other
+        ' column keeps its current sort mode. These names must match the grid's column names
+        ' exactly for the lookup to find the columns.
+        myForm.dgvSipPhone.Columns("colSipLine1Extension").SortMode = DataGridViewColumnSortMode.Automatic
+        myForm.dgvSipPhone.Columns("colSipStatus").SortMode = DataGridViewColumnSortMode.Automatic
+
+
+    End Sub
+
+    'debug Thread
+    Private Sub DebugLine(ByVal szIpAddress As String, ByVal szText As String)
+        Select Case szIpAddress
+
+            Case "192.168.1.112"
+
+        End Select
+    End Sub
+
+End Class
