@@ -376,7 +376,7 @@ Partial Public Class clsCfgThread
         ' An alert needs a run that was not stopped, MonitoringTest status and alert mode on. With
         ' "fail set alert only" checked, it goes out only for an abnormal run.
         If g_bStopRequest = False _
-            AndAlso g_iToolRunTimeStatus = EToolRunTimeStatus.MonitoringTest Then
+            AndAlso g_iToolRunTimeStatus = RunTimeMode.ScheduleScan Then
             If g_szEmailAlertMode = True Then
                 If myForm.chkFailSetAlertOnly.Checked = True Then
                     If bIsMonitorUnitAbNormal = True Then
@@ -680,7 +680,7 @@ Partial Public Class clsCfgThread
         End If
 
         If g_bStopRequest = False _
-            AndAlso g_iToolRunTimeStatus = EToolRunTimeStatus.MonitoringTest Then
+            AndAlso g_iToolRunTimeStatus = RunTimeMode.ScheduleScan Then
             If g_szEmailAlertMode = True Then
                 If myForm.chkFailSetAlertOnly.Checked = True Then
                     If bIsMonitorDeviceAbNormal = True Then

@@ -73,7 +73,7 @@ Partial Public Class clsCfgThread
 
             '0. Ping test
             iRet = oSocket.PingFunction(szScanIp, g_iPingMillisecondsTimeout)
-            If iRet <> ErrorCode.Success Then
+            If iRet <> ErrorCode.Ok Then
                 oDataLog.OperationLog(szScanIp, "Ping device fail")
                 GoTo UPDATE_PWD_FINISH
             End If
@@ -87,7 +87,7 @@ Partial Public Class clsCfgThread
                 ' On success this fills oLoginInfo, whose username, password and HTTPS flag drive
                 ' every later web call.
                 iRet = ProcessWebLogin(szScanIp, oSocket, oCookieContainer, oLoginInfo, szPageContent)
-                If (iRet <> ErrorCode.Success) Then
+                If (iRet <> ErrorCode.Ok) Then
                     GoTo UPDATE_PWD_FINISH
                 End If
 
@@ -102,12 +102,12 @@ Partial Public Class clsCfgThread
 
                     iRet = g_oFirmwareThread.ReadFirmwareVersionHttpFunc(szScanIp, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, bIsHttpsRedirect, szMAC, szModelNum, szFwVer, szSerialNumber, szFreqBand, szAppVer, szPageContent)
 
-                    If iRet = ErrorCode.Success Then
+                    If iRet = ErrorCode.Ok Then
                         Exit For
                     End If
                 Next
 
-                If iRet <> ErrorCode.Success Then
+                If iRet <> ErrorCode.Ok Then
                     GoTo UPDATE_PWD_FINISH
                 End If
 
@@ -122,12 +122,12 @@ Partial Public Class clsCfgThread
 
                     iRet = g_oFirmwareThread.ReadWebPortalHomeMenuHttpFunc(szScanIp, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, bIsHttpsRedirect, bWithHS, bWithNAT, bIsWiFi, bHasSyslogMenu, szPageContent)
 
-                    If iRet = ErrorCode.Success Then
+                    If iRet = ErrorCode.Ok Then
                         Exit For
                     End If
                 Next
 
-                If iRet <> ErrorCode.Success Then
+                If iRet <> ErrorCode.Ok Then
                     oDataLog.OperationLog(szScanIp, "Get home menu info fail." + vbCrLf + szPageContent)
                     GoTo UPDATE_PWD_FINISH
                 End If
@@ -142,12 +142,12 @@ Partial Public Class clsCfgThread
 
                     iRet = g_oFirmwareThread.ReadPhoneInfoHttpFunc(szScanIp, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, bWithHS, bWithNAT, bHasSyslogMenu, szRoomNumber, szLine1Extension, szLine2Extension, bIsRegistered, bIsOffhook, bIsSyslogSupport, bIsSyslogEnable, szPageContent)
 
-                    If iRet = ErrorCode.Success Then
+                    If iRet = ErrorCode.Ok Then
                         Exit For
                     End If
 
                 Next
-                If iRet <> ErrorCode.Success Then
+                If iRet <> ErrorCode.Ok Then
                     GoTo UPDATE_PWD_FINISH
                 End If
             Else
@@ -155,7 +155,7 @@ Partial Public Class clsCfgThread
                 'Get firmware version
                 'Step 1. TCP connect
                 iRet = oSocket.TcpConnect(szScanIp, oLoginInfo.szUsername, oLoginInfo.szPwd)
-                If iRet <> ErrorCode.Success Then
+                If iRet <> ErrorCode.Ok Then
                     oDataLog.OperationLog(szScanIp, "Device login fail")
                     GoTo UPDATE_PWD_FINISH
                 End If
@@ -165,7 +165,7 @@ Partial Public Class clsCfgThread
             End If
             ' This checks the telnet GetDeviceInfoStatus result. Each web step has already
             ' returned on failure.
-            If iRet <> ErrorCode.Success Then
+            If iRet <> ErrorCode.Ok Then
                 GoTo UPDATE_PWD_FINISH
             End If
 
@@ -213,13 +213,13 @@ Partial Public Class clsCfgThread
 
                     iRet = g_oFirmwareThread.StartChangePassword(szScanIp, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, g_szNewPassword, szPageContent)
 
-                    If iRet = ErrorCode.Success Then
+                    If iRet = ErrorCode.Ok Then
                         Exit For
                     End If
                 Next
 
                 '4. Login with new password
-                If iRet = ErrorCode.Success Then
+                If iRet = ErrorCode.Ok Then
                     For iActionRetryCount = 0 To g_iWebRequestReTry
                         If iActionRetryCount > 0 Then
                             oDataLog.OperationLog(szScanIp, "Web login need retry ... #" & iActionRetryCount)
@@ -231,12 +231,12 @@ Partial Public Class clsCfgThread
                         ' the first login used. It keeps the original HTTPS choice.
                         iRet = g_oFirmwareThread.LoginWebPortalHttpFunc(szScanIp, "root", g_szNewPassword, ModelSeries.CTM_CL_Series, oLoginInfo.bIsHttps, bIsHttpsRedirect, oCookieContainer, szPageContent)
 
-                        If iRet = ErrorCode.Success Then
+                        If iRet = ErrorCode.Ok Then
                             Exit For
                         End If
                     Next
 
-                    If iRet = ErrorCode.Success Then
+                    If iRet = ErrorCode.Ok Then
                         oDataLog.OperationLog(szScanIp, "Login with new password success")
                     Else
                         oDataLog.OperationLog(szScanIp, "Login with new password fail")
@@ -247,7 +247,7 @@ Partial Public Class clsCfgThread
 
                 'Step 3. Change password
                 iRet = oSocket.ChangeRootPwd(szScanIp)
-                If iRet <> ErrorCode.Success Then
+                If iRet <> ErrorCode.Ok Then
                     GoTo UPDATE_PWD_FINISH
                 End If
                 ' The old session is closed and the code waits 1000 ms before reconnecting with
@@ -257,7 +257,7 @@ Partial Public Class clsCfgThread
 
                 '4. Login with new password
                 iRet = oSocket.TcpConnect(szScanIp, "root", g_szNewPassword)
-                If iRet = ErrorCode.Success Then
+                If iRet = ErrorCode.Ok Then
                     oDataLog.OperationLog(szScanIp, "Login with new password success")
                 Else
                     oDataLog.OperationLog(szScanIp, "Login with new password fail")
@@ -286,7 +286,7 @@ UPDATE_PWD_FINISH:
         oSipPhone.m_szSyslogStatus = szSyslogStatus
         ' Only the final iRet counts here. If the password change succeeded but the verification
         ' login failed, the status is still "Unknown".
-        If iRet = ErrorCode.Success Then
+        If iRet = ErrorCode.Ok Then
             oSipPhone.m_szStatus = szDeviceState
         Else
             oSipPhone.m_szStatus = "Unknown"

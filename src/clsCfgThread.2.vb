@@ -146,7 +146,7 @@ Partial Public Class clsCfgThread
 					eErrorCode = g_oFirmwareThread.LoginWebPortalHttpFunc(szCurrentThreadPhoneKey,
 																		  oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.eModelSeries, oCurrentPhone.m_bHttps, bIsAdmin, cookieJar, szErrString)
 
-					If (eErrorCode = ErrorCode.Success) Then
+					If (eErrorCode = ErrorCode.Ok) Then
 						oDataLog.OperationLog(szCurrentThreadPhoneKey, "Web login success ....")
 						Exit For
 					End If
@@ -158,7 +158,7 @@ Partial Public Class clsCfgThread
 				' so the next attempt connects from scratch.
 				For iCounter = 0 To 5
 					eErrorCode = oSIPSocket.TcpConnect(szCurrentThreadPhoneKey, oLoginInfo.szUsername, oLoginInfo.szPwd)
-					If (eErrorCode = ErrorCode.Success) Then
+					If (eErrorCode = ErrorCode.Ok) Then
 						oDataLog.OperationLog(szCurrentThreadPhoneKey, "Telnet success ....")
 						Exit For
 					End If
@@ -169,7 +169,7 @@ Partial Public Class clsCfgThread
 			End If
 
 			' Only the last attempt's code counts here.
-			If (eErrorCode = ErrorCode.Success) Then
+			If (eErrorCode = ErrorCode.Ok) Then
 				oDataLog.OperationLog(szCurrentThreadPhoneKey, "Login success")
 			Else
 				oDataLog.OperationLog(szCurrentThreadPhoneKey, "Login fail" & vbNewLine & szErrString)
@@ -179,10 +179,10 @@ Partial Public Class clsCfgThread
 			'-----------------------------------------------------------------------
 			'STEP 2 : read the firmware version and check the CMAC address of device
 			'-----------------------------------------------------------------------
-			If (eErrorCode = ErrorCode.Success) Then
+			If (eErrorCode = ErrorCode.Ok) Then
 				' Web reads are tried g_iWebRequestReTry + 1 times; a value of 2 gives 3 attempts.
 				If (g_bIsWebLogin = True) Then
-					If (oCurrentPhone.m_eModelSeries = eModelSeries.FourteenSeries) Then
+					If (oCurrentPhone.m_eModelSeries = ModelSeries.CTM_CL_Series) Then
 						For iCounter = 0 To g_iWebRequestReTry
 							If (iCounter > 0) Then
 								oDataLog.OperationLog(szCurrentThreadPhoneKey, "Web get firmware version need retry ... #" & iCounter)
@@ -196,7 +196,7 @@ Partial Public Class clsCfgThread
 																		oLoginInfo.szUsername, oLoginInfo.szPwd, oCurrentPhone.m_bHttps,
 																		bIsAdmin, szMac, szProductModel, szFirmwareVersion, szSiliconVersion, szStatusInfo, szAudioInfo, szErrString)
 
-							If (eErrorCode = ErrorCode.Success) Then
+							If (eErrorCode = ErrorCode.Ok) Then
 								Exit For
 							End If
 						Next
@@ -213,7 +213,7 @@ Partial Public Class clsCfgThread
 							eErrorCode = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szCurrentThreadPhoneKey, oLoginInfo.szUsername, oLoginInfo.szPwd, oCurrentPhone.m_bHttps, cookieJar, szMac, szProductModel, szFirmwareVersion, szSiliconVersion, szStatusInfo, szLsDeviceName, szErrString)
 							' LS series returns no audio info, so "-" fills that column.
 							szAudioInfo = "-"
-							If (eErrorCode = ErrorCode.Success) Then
+							If (eErrorCode = ErrorCode.Ok) Then
 								Exit For
 							End If
 						Next
@@ -223,7 +223,7 @@ Partial Public Class clsCfgThread
 															 bIsRegistered, bIsLine1Reg, bIsLine2Reg, bIsAdminMode, bIsLineReady)
 				End If
 
-				If (eErrorCode = ErrorCode.Success) Then
+				If (eErrorCode = ErrorCode.Ok) Then
 					' The stored MAC is only lowercased, so it must already be colon-free; the
 					' read MAC loses its colons, so "00:1A:2B:3C:4D:5E" compares as
 					' "001a2b3c4d5e". A mismatch means this IP now answers as another station, and
@@ -254,12 +254,12 @@ Partial Public Class clsCfgThread
 
 					eErrorCode = g_oFirmwareThread.StartHttpSearchHsDeviceFunc(szCurrentThreadPhoneKey, oCurrentPhone.m_eModelSeries, oLoginInfo.szUsername, oLoginInfo.szPwd, oCurrentPhone.m_bHttps, cookieJar, szErrString)
 
-					If (eErrorCode = ErrorCode.Success) Then
+					If (eErrorCode = ErrorCode.Ok) Then
 						Exit For
 					End If
 				Next
 
-				If (eErrorCode = ErrorCode.Success) Then
+				If (eErrorCode = ErrorCode.Ok) Then
 					GoTo JUMP_SEARCH_DEVICE
 				Else
 					GoTo JUMP_PROCESS_END
@@ -277,9 +277,9 @@ Partial Public Class clsCfgThread
 
 					eErrorCode = oSIPSocket.WatchDogReset(szCurrentThreadPhoneKey)
 
-					If (eErrorCode = ErrorCode.Success) Then
+					If (eErrorCode = ErrorCode.Ok) Then
 						eErrorCode = oSIPSocket.CheckWatchDogReset(szCurrentThreadPhoneKey, 10)
-						If (eErrorCode = ErrorCode.Success) Then
+						If (eErrorCode = ErrorCode.Ok) Then
 							Exit For
 						End If
 					End If
@@ -291,7 +291,7 @@ Partial Public Class clsCfgThread
 				' ping check.
 				oSIPSocket.TcpClose()
 
-				If (eErrorCode <> ErrorCode.Success) Then
+				If (eErrorCode <> ErrorCode.Ok) Then
 					GoTo JUMP_PROCESS_END
 				End If
 			End If
@@ -313,11 +313,11 @@ JUMP_SEARCH_DEVICE:
 			' timeouts.
 			For iCounter = 0 To 15
 				eErrorCode = oSIPSocket.PingFunction(szCurrentThreadPhoneKey, g_iPingMillisecondsTimeout)
-				If (eErrorCode = ErrorCode.Success) Then
+				If (eErrorCode = ErrorCode.Ok) Then
 					oDataLog.OperationLog(szCurrentThreadPhoneKey, "Ping count = " & iCounter)
 					Threading.Thread.Sleep(1000)
 					eErrorCode = oSIPSocket.PingFunction(szCurrentThreadPhoneKey, g_iPingMillisecondsTimeout)
-					If (eErrorCode = ErrorCode.Success) Then
+					If (eErrorCode = ErrorCode.Ok) Then
 						oDataLog.OperationLog(szCurrentThreadPhoneKey, "Ping2 count = " & iCounter)
 						oDataLog.OperationLog(szCurrentThreadPhoneKey, "Device is found")
 						Exit For
@@ -328,7 +328,7 @@ JUMP_SEARCH_DEVICE:
 			Next
 
 			' Any ping failure is reported as DeviceNotFound.
-			If (eErrorCode <> ErrorCode.Success) Then
+			If (eErrorCode <> ErrorCode.Ok) Then
 				eErrorCode = ErrorCode.DeviceNotFound
 				GoTo JUMP_PROCESS_END
 			End If
@@ -347,14 +347,14 @@ JUMP_SEARCH_DEVICE:
 
 					eErrorCode = g_oFirmwareThread.LoginWebPortalHttpFunc(szCurrentThreadPhoneKey, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.eModelSeries, oCurrentPhone.m_bHttps, bIsAdmin, cookieJar, szErrString)
 
-					If (eErrorCode = ErrorCode.Success) Then
+					If (eErrorCode = ErrorCode.Ok) Then
 						Exit For
 					End If
 				Next
 			Else
 				For iCounter = 0 To 5
 					eErrorCode = oSIPSocket.TcpConnect(szCurrentThreadPhoneKey, oLoginInfo.szUsername, oLoginInfo.szPwd)
-					If (eErrorCode = ErrorCode.Success) Then
+					If (eErrorCode = ErrorCode.Ok) Then
 						oDataLog.OperationLog(szCurrentThreadPhoneKey, "Telnet success ....")
 						Exit For
 					End If
@@ -367,7 +367,7 @@ JUMP_SEARCH_DEVICE:
 			'-----------------------------------------------------------------------
 			'STEP 5 : Get the device firmware version and silicon revision
 			'-----------------------------------------------------------------------
-			If (eErrorCode = ErrorCode.Success) Then
+			If (eErrorCode = ErrorCode.Ok) Then
 				If (g_bIsWebLogin = True) Then
 					For iCounter = 0 To g_iWebRequestReTry
 						If (iCounter > 0) Then
@@ -378,22 +378,22 @@ JUMP_SEARCH_DEVICE:
 							oDataLog.HtmlLog(szCurrentThreadPhoneKey, "Web get firmware version need retry ... #" & iCounter)
 						End If
 
-						If (oCurrentPhone.m_eModelSeries = eModelSeries.FourteenSeries) Then
+						If (oCurrentPhone.m_eModelSeries = ModelSeries.CTM_CL_Series) Then
 							eErrorCode = g_oFirmwareThread.ReadFirmwareVersionHttpFunc(szCurrentThreadPhoneKey, oLoginInfo.szUsername, oLoginInfo.szPwd, oCurrentPhone.m_bHttps, bIsAdmin, szMac, szProductModel, szFirmwareVersion, szSiliconVersion, szStatusInfo, szAudioInfo, szErrString)
 						Else
 							eErrorCode = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szCurrentThreadPhoneKey, oLoginInfo.szUsername, oLoginInfo.szPwd, oCurrentPhone.m_bHttps, cookieJar, szMac, szProductModel, szFirmwareVersion, szSiliconVersion, szStatusInfo, szLsDeviceName, szErrString)
 							szAudioInfo = "-"
 						End If
 
-						If (eErrorCode = ErrorCode.Success) Then
+						If (eErrorCode = ErrorCode.Ok) Then
 							Exit For
 						End If
 					Next
 
-					If (eErrorCode = ErrorCode.Success) Then
+					If (eErrorCode = ErrorCode.Ok) Then
 						' The home menu flags are inputs to ReadPhoneInfoHttpFunc, so that read
 						' must come first. If it fails, the station's details are not read.
-						If (oCurrentPhone.m_eModelSeries = eModelSeries.FourteenSeries) Then
+						If (oCurrentPhone.m_eModelSeries = ModelSeries.CTM_CL_Series) Then
 							For iCounter = 0 To g_iWebRequestReTry
 								If (iCounter > 0) Then
 									oDataLog.OperationLog(szCurrentThreadPhoneKey, "Get home menu info need retry ... #" & iCounter)
@@ -405,12 +405,12 @@ JUMP_SEARCH_DEVICE:
 
 								eErrorCode = g_oFirmwareThread.ReadWebPortalHomeMenuHttpFunc(szCurrentThreadPhoneKey, oLoginInfo.szUsername, oLoginInfo.szPwd, oCurrentPhone.m_bHttps, bIsAdmin, bIsParental, bIsIpPnoneCheck, bIsIpStun, bIsDect, szErrString)
 
-								If (eErrorCode = ErrorCode.Success) Then
+								If (eErrorCode = ErrorCode.Ok) Then
 									Exit For
 								End If
 							Next
 
-							If (eErrorCode <> ErrorCode.Success) Then
+							If (eErrorCode <> ErrorCode.Ok) Then
 								oDataLog.OperationLog(szCurrentThreadPhoneKey, "Get home menu info fail." & vbNewLine & szErrString)
 								GoTo JUMP_PROCESS_END
 							End If
@@ -426,7 +426,7 @@ JUMP_SEARCH_DEVICE:
 
 								eErrorCode = g_oFirmwareThread.ReadPhoneInfoHttpFunc(szCurrentThreadPhoneKey, oLoginInfo.szUsername, oLoginInfo.szPwd, oCurrentPhone.m_bHttps, bIsParental, bIsIpPnoneCheck, bIsDect, szDeviceName, szLanIp, szWanIp, bIsRegistered, bIsLine1Reg, bIsAdminMode, bIsLineReady, szErrString)
 
-								If (eErrorCode = ErrorCode.Success) Then
+								If (eErrorCode = ErrorCode.Ok) Then
 									Exit For
 								End If
 							Next
@@ -439,7 +439,7 @@ JUMP_SEARCH_DEVICE:
 								eErrorCode = g_oFirmwareThread.ReadLsSeriesPhoneInfoHttpFunc(szCurrentThreadPhoneKey, oLoginInfo.szUsername, oLoginInfo.szPwd, oCurrentPhone.m_bHttps, cookieJar, szDeviceName, szLanIp, szWanIp, bIsLine1Reg, bIsLineReady, szErrString)
 								bIsRegistered = True
 								bIsAdminMode = True
-								If (eErrorCode = ErrorCode.Success) Then
+								If (eErrorCode = ErrorCode.Ok) Then
 									Exit For
 								End If
 							Next
@@ -452,7 +452,7 @@ JUMP_SEARCH_DEVICE:
 															 bIsRegistered, bIsLine1Reg, bIsLine2Reg, bIsAdminMode, bIsLineReady)
 				End If
 
-				If (eErrorCode = ErrorCode.Success) Then
+				If (eErrorCode = ErrorCode.Ok) Then
 					If (bIsRegistered = True) Then
 						If (bIsLine1Reg = True) Then
 							oCurrentPhone.m_szStatus = "Registered"
@@ -482,7 +482,7 @@ JUMP_PROCESS_END:
 
 			' Every result other than Success or StopRequest sets the status to "Unknown". Only
 			' DeviceNotFound also updates the grid history.
-			If (eErrorCode = ErrorCode.Success) Then
+			If (eErrorCode = ErrorCode.Ok) Then
 				oCurrentPhone.m_szOperationHistory = "Check the handset status of devices(s) success"
 				EditGridItemFunc(oCurrentPhone)
 				oDataLog.OperationLog(szCurrentThreadPhoneKey, "Check the handset status of devices(s) success")

@@ -113,7 +113,7 @@ Partial Public Class clsCfgThread
                         If i > 0 Then oDataLog.OperationLog(szIP, "Web login need retry ... #" & i)
                         If i > 0 Then oDataLog.HtmlLog(szIP, "Web login need retry ... #" & i)
                         Ret = g_oFirmwareThread.LoginWebPortalHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, LoginInfo.eModelSeries, oSipPhone.m_bHttps, bIsSupportWebfieldVerify, cookieJar, szResult)
-                        If Ret = ErrorCode.Success Then
+                        If Ret = ErrorCode.Ok Then
                             oDataLog.OperationLog(szIP, "Web login success ....")
                             Exit For
                         End If
@@ -125,7 +125,7 @@ Partial Public Class clsCfgThread
                     ' 500 ms before reconnecting.
                     For i = 0 To 5
                         Ret = oSipSocket.TcpConnect(szIP, LoginInfo.szUsername, LoginInfo.szPwd)
-                        If Ret = ErrorCode.Success Then
+                        If Ret = ErrorCode.Ok Then
                             oDataLog.OperationLog(szIP, "Telnet success ....")
                             Exit For
                         Else
@@ -138,20 +138,20 @@ Partial Public Class clsCfgThread
 
                 ' szResult is only filled by the web calls, so a telnet failure logs just
                 ' "Login fail".
-                If Ret <> ErrorCode.Success Then
+                If Ret <> ErrorCode.Ok Then
                     oDataLog.OperationLog(szIP, "Login fail" & vbNewLine & szResult)
                     Exit Do
                 End If
 
                 oDataLog.OperationLog(szIP, "Login success")
 
-                If Ret = ErrorCode.Success Then
+                If Ret = ErrorCode.Ok Then
 
                     'get mac and firmware version
                     If g_bIsWebLogin Then
                         'get MAC address and firmware version
                         'Read current firmware version
-                        If oSipPhone.m_eModelSeries = ModelSeriesList.US_Series Then
+                        If oSipPhone.m_eModelSeries = ModelSeries.CTM_CL_Series Then
                             ' US series devices and other series use different readers. Only
                             ' the non-US reader takes the cookie container; the US reader
                             ' takes bIsSupportWebfieldVerify instead.
@@ -159,7 +159,7 @@ Partial Public Class clsCfgThread
                                 If i > 0 Then oDataLog.OperationLog(szIP, "Web get firmware version need retry ... #" & i)
                                 If i > 0 Then oDataLog.HtmlLog(szIP, "Web get firmware version need retry ... #" & i)
                                 Ret = g_oFirmwareThread.ReadFirmwareVersionHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, oSipPhone.m_bHttps, bIsSupportWebfieldVerify, szMac, szCurrentFirmware, szHardwareID, szModelName, szHardwareVersion, szDeviceTime, szResult)
-                                If Ret = ErrorCode.Success Then Exit For
+                                If Ret = ErrorCode.Ok Then Exit For
                             Next
                         Else
                             For i = 0 To g_iWebRequestReTry
@@ -169,13 +169,13 @@ Partial Public Class clsCfgThread
                                 ' The non-US reader returns no device time, so a placeholder
                                 ' is stored instead.
                                 szDeviceTime = "-"
-                                If Ret = ErrorCode.Success Then Exit For
+                                If Ret = ErrorCode.Ok Then Exit For
                             Next
                         End If
                     Else
                         Ret = oSipSocket.GetDeviceInfoStatus(szIP, szStation, szMyNumber1, szMyNumber2, szMac, szCurrentFirmware, szHardwareID, szModelName, szHardwareVersion, szRegStatus1, szRegStatus2, bIsReady, bIsRegistered, bIsHttps, bIsLock, bIsSupportReset)
                     End If
-                    If Ret <> ErrorCode.Success Then
+                    If Ret <> ErrorCode.Ok Then
                         Exit Do
                     End If
 
@@ -205,9 +205,9 @@ Partial Public Class clsCfgThread
                         If i > 0 Then oDataLog.HtmlLog(szIP, "Delete HS retry..." & i)
 
                         Ret = g_oFirmwareThread.StartHttpDelHsDeviceFunc(szIP, oSipPhone.m_eModelSeries, LoginInfo.szUsername, LoginInfo.szPwd, oSipPhone.m_bHttps, cookieJar, szResult)
-                        If Ret = ErrorCode.Success Then Exit For
+                        If Ret = ErrorCode.Ok Then Exit For
                     Next
-                    If Ret <> ErrorCode.Success Then Exit Do
+                    If Ret <> ErrorCode.Ok Then Exit Do
                 Else
                     ' Up to 3 attempts. An attempt counts only if WatchDogReset succeeds and
                     ' CheckWatchDogReset(szIP, 10) then also succeeds; 500 ms pass between
@@ -217,9 +217,9 @@ Partial Public Class clsCfgThread
                         If i > 0 Then oDataLog.OperationLog(szIP, "Delete HS retry..." & i)
                         If i > 0 Then oDataLog.HtmlLog(szIP, "Delete HS retry..." & i)
                         Ret = oSipSocket.WatchDogReset(szIP)
-                        If Ret = ErrorCode.Success Then
+                        If Ret = ErrorCode.Ok Then
                             Ret = oSipSocket.CheckWatchDogReset(szIP, 10)
-                            If Ret = ErrorCode.Success Then
+                            If Ret = ErrorCode.Ok Then
                                 Exit For
                             End If
                         End If
@@ -229,7 +229,7 @@ Partial Public Class clsCfgThread
                     ' The telnet session is closed before the device goes away. A fresh
                     ' connection is opened after the ping check below.
                     oSipSocket.TcpClose()
-                    If Ret <> ErrorCode.Success Then
+                    If Ret <> ErrorCode.Ok Then
                         Exit Do
                     End If
                 End If
@@ -246,11 +246,11 @@ Partial Public Class clsCfgThread
                 ' succeeds and the second fails waits 1 s + 5 s.
                 For i = 0 To 15
                     Ret = oSipSocket.PingFunction(szIP, g_iPingMillisecondsTimeout)
-                    If Ret = ErrorCode.Success Then
+                    If Ret = ErrorCode.Ok Then
                         oDataLog.OperationLog(szIP, "Ping count = " & i)
                         Thread.Sleep(1000)
                         Ret = oSipSocket.PingFunction(szIP, g_iPingMillisecondsTimeout)
-                        If Ret = ErrorCode.Success Then
+                        If Ret = ErrorCode.Ok Then
                             oDataLog.OperationLog(szIP, "Ping2 count = " & i)
                             oDataLog.OperationLog(szIP, "Device is found")
                             Exit For
@@ -261,7 +261,7 @@ Partial Public Class clsCfgThread
 
                 ' If all 16 rounds fail, Ret is still a failure and the device is reported as
                 ' not found.
-                If Ret = ErrorCode.Success Then
+                If Ret = ErrorCode.Ok Then
                     If g_bIsWebLogin Then
                         For i = 0 To g_iWebRequestReTry
                             If i > 0 Then oDataLog.OperationLog(szIP, "Web login need retry ... #" & i)
@@ -271,14 +271,14 @@ Partial Public Class clsCfgThread
                             ' from g_iWebRequestReTry, not the fixed 4 used for the first
                             ' login.
                             Ret = g_oFirmwareThread.LoginWebPortalHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, LoginInfo.eModelSeries, oSipPhone.m_bHttps, bIsSupportWebfieldVerify, cookieJar, szResult)
-                            If Ret = ErrorCode.Success Then Exit For
+                            If Ret = ErrorCode.Ok Then Exit For
                         Next
                     Else
                         ' Reuses the login info fetched before the delete, with the same
                         ' 6-attempt, 500 ms pattern as the first telnet login.
                         For i = 0 To 5
                             Ret = oSipSocket.TcpConnect(szIP, LoginInfo.szUsername, LoginInfo.szPwd)
-                            If Ret = ErrorCode.Success Then
+                            If Ret = ErrorCode.Ok Then
                                 oDataLog.OperationLog(szIP, "Telnet success ....")
                                 Exit For
                             Else
@@ -295,34 +295,34 @@ Partial Public Class clsCfgThread
                 End If
 
 
-                If Ret = ErrorCode.Success Then
+                If Ret = ErrorCode.Ok Then
 
                     'get mac and firmware version
                     If g_bIsWebLogin Then
                         For i = 0 To g_iWebRequestReTry
                             If i > 0 Then oDataLog.OperationLog(szIP, "Web get firmware version need retry ... #" & i)
                             If i > 0 Then oDataLog.HtmlLog(szIP, "Web get firmware version need retry ... #" & i)
-                            If oSipPhone.m_eModelSeries = ModelSeriesList.US_Series Then
+                            If oSipPhone.m_eModelSeries = ModelSeries.CTM_CL_Series Then
                                 Ret = g_oFirmwareThread.ReadFirmwareVersionHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, oSipPhone.m_bHttps, bIsSupportWebfieldVerify, szMac, szCurrentFirmware, szHardwareID, szModelName, szHardwareVersion, szDeviceTime, szResult)
                             Else
                                 Ret = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, oSipPhone.m_bHttps, cookieJar, szMac, szCurrentFirmware, szHardwareID, szModelName, szHardwareVersion, szRegCode1, szResult)
                                 szDeviceTime = "-"
                             End If
-                            If Ret = ErrorCode.Success Then Exit For
+                            If Ret = ErrorCode.Ok Then Exit For
                         Next
-                        If Ret = ErrorCode.Success Then
-                            If oSipPhone.m_eModelSeries = ModelSeriesList.US_Series Then
+                        If Ret = ErrorCode.Ok Then
+                            If oSipPhone.m_eModelSeries = ModelSeries.CTM_CL_Series Then
                                 For i = 0 To g_iWebRequestReTry
                                     If i > 0 Then oDataLog.OperationLog(szIP, "Get home menu info need retry ... #" & i)
                                     If i > 0 Then oDataLog.HtmlLog(szIP, "Get home menu info need retry ... #" & i)
                                     Ret = g_oFirmwareThread.ReadWebPortalHomeMenuHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, oSipPhone.m_bHttps, bIsSupportWebfieldVerify, bIsHttpsEnabled, bIsHttp, bIsSupportSSH, bIsSupportFunctionkey, szResult)
-                                    If Ret = ErrorCode.Success Then Exit For
+                                    If Ret = ErrorCode.Ok Then Exit For
                                 Next
                                 ' For US series, both the home menu read and the phone info
                                 ' read must succeed. The home menu read supplies the
                                 ' HTTPS/HTTP/function-key flags that the phone info read takes
                                 ' as input.
-                                If Ret <> ErrorCode.Success Then
+                                If Ret <> ErrorCode.Ok Then
                                     oDataLog.OperationLog(szIP, "Get home menu info fail." & vbNewLine & szResult)
                                     Exit Do
                                 End If
@@ -331,7 +331,7 @@ Partial Public Class clsCfgThread
                                     If i > 0 Then oDataLog.OperationLog(szIP, "Get phone information need retry ... #" & i)
                                     If i > 0 Then oDataLog.HtmlLog(szIP, "Get phone information need retry ... #" & i)
                                     Ret = g_oFirmwareThread.ReadPhoneInfoHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, oSipPhone.m_bHttps, bIsHttpsEnabled, bIsHttp, bIsSupportFunctionkey, szStation, szMyNumber1, szMyNumber2, bIsReady, bIsRegistered, bIsLock, bIsSupportReset, szResult)
-                                    If Ret = ErrorCode.Success Then Exit For
+                                    If Ret = ErrorCode.Ok Then Exit For
                                 Next
                             Else
                                 For i = 0 To g_iWebRequestReTry
@@ -342,7 +342,7 @@ Partial Public Class clsCfgThread
                                     ' bIsRegistered.
                                     bIsReady = True
                                     bIsLock = True
-                                    If Ret = ErrorCode.Success Then Exit For
+                                    If Ret = ErrorCode.Ok Then Exit For
                                 Next
                             End If
                         End If
@@ -350,7 +350,7 @@ Partial Public Class clsCfgThread
                         Ret = oSipSocket.GetDeviceInfoStatus(szIP, szStation, szMyNumber1, szMyNumber2, szMac, szCurrentFirmware, szHardwareID, szModelName, szHardwareVersion, szRegStatus1, szRegStatus2, bIsReady, bIsRegistered, bIsHttps, bIsLock, bIsSupportReset)
                     End If
 
-                    If Ret = ErrorCode.Success Then
+                    If Ret = ErrorCode.Ok Then
                         If bIsReady Then
                             If bIsRegistered Then
                                 oSipPhone.m_szStatus = "Registered"
@@ -378,7 +378,7 @@ Partial Public Class clsCfgThread
 
             ' Runs after every exit from the single pass, whichever Exit Do was taken.
             oSipSocket.TcpClose()
-            If Ret = ErrorCode.Success Then
+            If Ret = ErrorCode.Ok Then
                 oSipPhone.m_szOperationHistory = "Device reboot success"
                 EditGridItemFunc(oSipPhone)
                 oDataLog.OperationLog(szIP, "Device reboot success")

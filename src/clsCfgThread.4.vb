@@ -144,7 +144,7 @@ Partial Public Class clsCfgThread
             If eRet = ErrorCode.Ok Then
 
                 If g_bIsWebLogin = True Then
-                    If myPhone.m_eModelSeries = DeviceSeries.BA Then
+                    If myPhone.m_eModelSeries = ModelSeries.CTM_CL_Series Then
                         ' Retries run g_iWebRequestReTry + 1 times, so a value of 3 gives four
                         ' requests.
                         For iCount = 0 To g_iWebRequestReTry
@@ -349,7 +349,7 @@ Rebooting:
                             oDataLog.HtmlLog(szIP, "Web get firmware version need retry ... #" & CStr(iCount))
                         End If
 
-                        If myPhone.m_eModelSeries = DeviceSeries.BA Then
+                        If myPhone.m_eModelSeries = ModelSeries.CTM_CL_Series Then
                             eRet = g_oFirmwareThread.ReadFirmwareVersionHttpFunc(szIP, myLoginInfo.szUsername, myLoginInfo.szPwd, myPhone.m_bHttps, bIsDefaultPassword, szMac, szLastOperation, szBuildVersion, szBaseVersion, szBootloaderVersion, szCynoRelVersion, szErrorMessage)
                         Else
                             eRet = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szIP, myLoginInfo.szUsername, myLoginInfo.szPwd, myPhone.m_bHttps, tmpCookie, szMac, szLastOperation, szBuildVersion, szBaseVersion, szBootloaderVersion, szLsHWVersion, szErrorMessage)
@@ -367,7 +367,7 @@ Rebooting:
                     ' menu failure ends this device here, while a phone info failure falls through
                     ' to the eRet check below.
                     If eRet = ErrorCode.Ok Then
-                        If myPhone.m_eModelSeries = DeviceSeries.BA Then
+                        If myPhone.m_eModelSeries = ModelSeries.CTM_CL_Series Then
                             For iCount = 0 To g_iWebRequestReTry
                                 If iCount > 0 Then
                                     oDataLog.OperationLog(szIP, "Get home menu info need retry ... #" & CStr(iCount))
@@ -719,7 +719,7 @@ PostExecute:
 
         DoShowMsgBox("Operation finished.", MessageBoxButtons.OK)
         DoEnableButtonGUI()
-        g_iToolRunTimeStatus = ToolStatus.Idle
+        g_iToolRunTimeStatus = RunTimeMode.Idle
         g_bDeviceConfigThreadEnd = True
     End Sub
 
@@ -774,7 +774,7 @@ PostExecute:
 
         DoShowMsgBox("Operation finished.", MessageBoxButtons.OK)
         DoEnableButtonGUI()
-        g_iToolRunTimeStatus = ToolStatus.Idle
+        g_iToolRunTimeStatus = RunTimeMode.Idle
         g_bDeviceConfigThreadEnd = True
     End Sub
 

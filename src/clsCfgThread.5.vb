@@ -61,14 +61,14 @@ Partial Public Class clsCfgThread
                 'Login here
                 For iWriteCfgTry = 0 To 5
                     oRet = oSIPSocket.TcpConnect(szIPAddress, g_szCurrentLoginId, g_szCurrentLoginPwd)
-                    If oRet = ErrorCode.Success Then
+                    If oRet = ErrorCode.Ok Then
                         Exit For
                     End If
                     oSIPSocket.TcpClose()
                     Thread.Sleep(500)
                     Application.DoEvents()
                 Next iWriteCfgTry
-                If oRet = ErrorCode.Success Then
+                If oRet = ErrorCode.Ok Then
                     If szStatus = "Unknown" Then
                         szStatus = "Ready"
                     End If
@@ -76,7 +76,7 @@ Partial Public Class clsCfgThread
                     ' The file commands below depend on being in the config directory. A failure
                     ' here skips straight to WriteCfgEnd with that error.
                     oRet = oSIPSocket.GoToDeviceConfigDirectory(szIPAddress)
-                    If oRet <> ErrorCode.Success Then
+                    If oRet <> ErrorCode.Ok Then
                         GoTo WriteCfgEnd
                     End If
                     oDataLog.OperationLog(szIPAddress, "Go to deivce config file path success ....")
@@ -85,7 +85,7 @@ Partial Public Class clsCfgThread
                     GoTo WriteCfgEnd
                 End If
                 oRet = oSIPSocket.GetDeviceFlashSize(szIPAddress, szDeviceFlashSize)
-                If oRet = ErrorCode.Success Then
+                If oRet = ErrorCode.Ok Then
                     ' The comparison ignores case. A ".small" device is reported as
                     ' SyslogFeatureNotSupport, and its config is not touched.
                     If szDeviceFlashSize.ToLower = ".small" Then
@@ -96,7 +96,7 @@ Partial Public Class clsCfgThread
                         Call EditGridItemFunc(oSipPhone)
                         oDataLog.OperationLog(szIPAddress, "Config << print_log_settings.cfg >>")
                         oRet = EditCfgContentMultipleParam(oSIPSocket, szIPAddress, "print_log_settings.cfg", g_dictPrintLogFieldToParams, szMessage)
-                        If oRet = ErrorCode.Success Then
+                        If oRet = ErrorCode.Ok Then
                             oDataLog.OperationLog(szIPAddress, "Edit parameter success ....")
                         Else
                             oDataLog.OperationLog(szIPAddress, "Error: " & szMessage)
@@ -106,7 +106,7 @@ Partial Public Class clsCfgThread
                         ' This file is created only after print_log_settings.cfg was written and
                         ' verified. A failed edit jumps past it.
                         oRet = oSIPSocket.CreateNewLinuxFile(szIPAddress, "tmp/", "BoaUpdateLoggingDebugReq")
-                        If oRet = ErrorCode.Success Then
+                        If oRet = ErrorCode.Ok Then
                             oDataLog.OperationLog(szIPAddress, "Create file success ....")
                         Else
                             oDataLog.OperationLog(szIPAddress, "Create file fail ....")
@@ -116,7 +116,7 @@ Partial Public Class clsCfgThread
                         oRet = oSIPSocket.GetDeviceInfoStatus(szIPAddress, szUnitSn, szSipAccountId, szSipPwd, szUnitName, szUnitLabel, szRegistrarServerPrimary, szRegistrarServerBackup, szOutboundProxyServer, szFirmwareVerOnDevice, szProductModelFromDevice, bLine1Registered, bLine2Registered, bHasCapability, bBlfSupported, bBlfEnabled)
                         ' If this read fails, oRet keeps that error, so the device is reported as
                         ' "Write config fail" even though the cfg was written.
-                        If oRet = ErrorCode.Success Then
+                        If oRet = ErrorCode.Ok Then
                             If bLine1Registered = True Then
                                 If bLine2Registered = True Then
                                     szStatus = "Registered"
@@ -149,7 +149,7 @@ WriteCfgEnd:
             ' Called on failure too. Fields not read are passed as empty strings, and szExtension
             ' is always empty here.
             myForm.UpdateSipInfo(szIPAddress, szUnitSn, szSipAccountId, szSipPwd, szStatus, szRegistrarServerPrimary, szRegistrarServerBackup, szOutboundProxyServer, szUnitLabel, szExtension, szSyslogStatus)
-            If oRet = ErrorCode.Success Then
+            If oRet = ErrorCode.Ok Then
                 oSipPhone.m_szOperationHistory = "Write config Success"
                 EditGridItemFunc(oSipPhone)
                 oDataLog.OperationLog(szIPAddress, "Write config Success")
@@ -229,7 +229,7 @@ WriteCfgEnd:
         Next i
         DoShowMsgBox("Operation finished.", MessageBoxButtons.OK)
         DoEnableButtonGUI()
-        g_iToolRunTimeStatus = ToolRunTimeStatus.None
+        g_iToolRunTimeStatus = RunTimeMode.Idle
         ' Set last, so anything waiting on it already sees g_iToolRunTimeStatus as None.
         g_bDeviceConfigThreadEnd = True
     End Sub
@@ -250,7 +250,7 @@ WriteCfgEnd:
         Dim oRet As ErrorCode
 
         oRet = oSIPSocket.CatFileContentFunc(szIpAddress, szDeviceCfgName, szCatMessage)
-        If oRet = ErrorCode.Success Then
+        If oRet = ErrorCode.Ok Then
             If szCatMessage <> "" Then
                 Dim i As Integer
                 Dim szTempString As String
@@ -310,9 +310,9 @@ WriteCfgEnd:
                     oDataLog.OperationLog(szIpAddress, "Re-write and verify cfg ...")
                 End If
                 oRet = oSIPSocket.CatWriteInLinux(szIpAddress, szDeviceCfgName, szConfigureContent, szError)
-                If oRet = ErrorCode.Success Then
+                If oRet = ErrorCode.Ok Then
                     oRet = VerifyCfgFunc(oSIPSocket, szIpAddress, szDeviceCfgName, szConfigureContent, szError)
-                    If oRet <> ErrorCode.Success Then
+                    If oRet <> ErrorCode.Ok Then
                         Continue For
                     End If
                     oDataLog.OperationLog(szIpAddress, "Write cfg to device success")
@@ -340,7 +340,7 @@ WriteCfgEnd:
         Dim bFieldFound As Boolean = False
         Dim oRet As ErrorCode
         oRet = oSIPSocket.CatFileContentFunc(szIpAddress, szDeviceCfgName, szCatMessage)
-        If oRet = ErrorCode.Success Then
+        If oRet = ErrorCode.Ok Then
             If szCatMessage <> "" Then
                 szCatMessage = szCatMessage.Replace(vbCr, "")
                 szSplitString = szCatMessage.Split(CChar(vbLf))
@@ -380,9 +380,9 @@ WriteCfgEnd:
                     oDataLog.OperationLog(szIpAddress, "Re-write and verify cfg ...")
                 End If
                 oRet = oSIPSocket.CatWriteInLinux(szIpAddress, szDeviceCfgName, szConfigureContent, szError)
-                If oRet = ErrorCode.Success Then
+                If oRet = ErrorCode.Ok Then
                     oRet = VerifyCfgFunc(oSIPSocket, szIpAddress, szDeviceCfgName, szConfigureContent, szError)
-                    If oRet <> ErrorCode.Success Then
+                    If oRet <> ErrorCode.Ok Then
                         Continue For
                     End If
                     oDataLog.OperationLog(szIpAddress, "Write cfg to device success")
@@ -440,7 +440,7 @@ WriteCfgEnd:
         Next i
         DoShowMsgBox("Operation finished.", MessageBoxButtons.OK)
         DoEnableButtonGUI()
-        g_iToolRunTimeStatus = ToolRunTimeStatus.None
+        g_iToolRunTimeStatus = RunTimeMode.Idle
         g_bDeviceConfigThreadEnd = True
     End Sub
 
@@ -519,7 +519,7 @@ WriteCfgEnd:
                 oRet = oSIPSocket.PingFunction(szIPAddress, g_iPingMillisecondsTimeout)
                 ' Continue Do bypasses ConfigHistoryDone, so this device gets only the grid
                 ' message, with no result line or trailing blank lines in its log.
-                If oRet <> ErrorCode.Success Then
+                If oRet <> ErrorCode.Ok Then
                     oDataLog.OperationLog(szIPAddress, "Device PING fail.")
                     DoUpdateDeviceGridOperationHistory(szIPAddress, "Warning: device not found")
                     Continue Do
@@ -537,20 +537,20 @@ WriteCfgEnd:
                     ' The session cookies land in oCookieCollection and are reused by the HTTP
                     ' reads and the push below.
                     oRet = g_oFirmwareThread.LoginWebPortalHttpFunc(szIPAddress, tLoginInfo.szUsername, tLoginInfo.szPwd, tLoginInfo.eModelSeries, oSipPhone.m_bHttps, bIsDefaultConfig, oCookieCollection, szMessage)
-                    If oRet = ErrorCode.Success Then
+                    If oRet = ErrorCode.Ok Then
                         Exit For
                     End If
                 Next iLoginTry
-                If oRet = ErrorCode.Success Then
+                If oRet = ErrorCode.Ok Then
                     oDataLog.OperationLog(szIPAddress, "Login web portal success")
                 Else
                     oDataLog.OperationLog(szIPAddress, "Web login error." & vbCrLf & szMessage)
                     GoTo ConfigHistoryDone
                 End If
-                ' LsSeries jumps out with oRet still Success. It is reported as "Done", and the
-                ' record's version, room, extensions and status are overwritten with the empty and
-                ' default values.
-                If oSipPhone.m_eModelSeries = DeviceModelSeries.LsSeries Then
+                ' A CTM/CL device takes no LS config file: it jumps out with oRet still Ok. It is
+                ' reported as "Done", and the record's version, room, extensions and status are
+                ' overwritten with the empty and default values.
+                If oSipPhone.m_eModelSeries = ModelSeries.CTM_CL_Series Then
                     bNoNeedConfig = True
                     oSipPhone.m_szOperationHistory = "No need to configure..."
                     Call EditGridItemFunc(oSipPhone)
@@ -559,11 +559,11 @@ WriteCfgEnd:
                 ' The loop bound is inclusive, so this makes g_iWebRequestReTry + 1 attempts.
                 For iWebRequestTry As Integer = 0 To g_iWebRequestReTry
                     oRet = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szIPAddress, tLoginInfo.szUsername, tLoginInfo.szPwd, oSipPhone.m_bHttps, oCookieCollection, szMac, szUnitLabel, szProductModel, szUnitName, szExtension, szCcbVersion, szMessage)
-                    If oRet = ErrorCode.Success Then
+                    If oRet = ErrorCode.Ok Then
                         Exit For
                     End If
                 Next iWebRequestTry
-                If oRet = ErrorCode.Success Then
+                If oRet = ErrorCode.Ok Then
                     'in the case power cycle late change ip, and those device already finished configure
                     If oSipPhone.m_szMac.ToLower <> szMac.Replace(":", "").ToLower Then
                         oDataLog.OperationLog(szIPAddress, "Error: [Device IP changed]. The mapping of IP and mac address is changed improperly.")
@@ -577,12 +577,12 @@ WriteCfgEnd:
                     Call EditGridItemFunc(oSipPhone)
                     oRet = g_oFirmwareThread.LsSeriesHttpWebPushCfgFile(szIPAddress, g_szGoldenLsSeriesCfgFolderPath, tLoginInfo.szUsername, tLoginInfo.szPwd, oSipPhone.m_bHttps, oCookieCollection, szKeyFileThatHasBeenWriteIn, szMessage)
 
-                    If oRet <> ErrorCode.Success Then
+                    If oRet <> ErrorCode.Ok Then
                         GoTo ConfigHistoryDone
                     End If
                     ' Any non-success result from the wait ends this device.
                     oRet = myForm.WaitTimeOutFunc(10)
-                    If oRet <> ErrorCode.Success Then
+                    If oRet <> ErrorCode.Ok Then
                         GoTo ConfigHistoryDone
                     End If
                     Dim iPingTry As Integer
@@ -594,14 +594,14 @@ WriteCfgEnd:
                         If oRet = ErrorCode.StopRequest Then
                             GoTo ConfigHistoryDone
                         End If
-                        If oRet = ErrorCode.Success Then
+                        If oRet = ErrorCode.Ok Then
                             oDataLog.OperationLog(szIPAddress, "Ping count = " & CStr(iPingTry))
                             Thread.Sleep(1000)
                             oRet = oSIPSocket.PingFunction(szIPAddress, g_iPingMillisecondsTimeout)
                             If oRet = ErrorCode.StopRequest Then
                                 GoTo ConfigHistoryDone
                             End If
-                            If oRet = ErrorCode.Success Then
+                            If oRet = ErrorCode.Ok Then
                                 oDataLog.OperationLog(szIPAddress, "Ping2 count = " & CStr(iPingTry))
                                 oDataLog.OperationLog(szIPAddress, "Device is found")
                                 Exit For
@@ -612,7 +612,7 @@ WriteCfgEnd:
 
                     ' Whatever the last ping returned, running out of rounds is reported as
                     ' DeviceNotFound.
-                    If oRet <> ErrorCode.Success Then
+                    If oRet <> ErrorCode.Ok Then
                         oRet = ErrorCode.DeviceNotFound
                         GoTo ConfigHistoryDone
                     End If
@@ -629,11 +629,11 @@ WriteCfgEnd:
                             oDataLog.HtmlLog(szIPAddress, "Web login need retry ... #" & CStr(iLoginTry))
                         End If
                         oRet = g_oFirmwareThread.LoginWebPortalHttpFunc(szIPAddress, tLoginInfo.szUsername, tLoginInfo.szPwd, tLoginInfo.eModelSeries, oSipPhone.m_bHttps, bIsDefaultConfig, oCookieCollection, szMessage)
-                        If oRet = ErrorCode.Success Then
+                        If oRet = ErrorCode.Ok Then
                             Exit For
                         End If
                     Next iLoginTry
-                    If oRet <> ErrorCode.Success Then
+                    If oRet <> ErrorCode.Ok Then
                         oDataLog.OperationLog(szIPAddress, "Web login error." & vbCrLf & szMessage)
                         GoTo ConfigHistoryDone
                     End If
@@ -648,7 +648,7 @@ WriteCfgEnd:
                             oDataLog.HtmlLog(szIPAddress, "Web get firmware version need retry ... #" & CStr(iWebRequestTry))
                         End If
                         oRet = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szIPAddress, tLoginInfo.szUsername, tLoginInfo.szPwd, oSipPhone.m_bHttps, oCookieCollection, szMac, szUnitLabel, szProductModel, szUnitName, szExtension, szCcbVersion, szMessage)
-                        If oRet = ErrorCode.Success Then
+                        If oRet = ErrorCode.Ok Then
                             Exit For
                         End If
                     Next iWebRequestTry
@@ -683,7 +683,7 @@ WriteCfgEnd:
                         ' then come from whatever the read left in the flags.
                         bRegisterInfoSupported = True
                         bBlfSupported = True
-                        If oRet = ErrorCode.Success Then
+                        If oRet = ErrorCode.Ok Then
                             Exit For
                         End If
                     Next iWebRequestTry
@@ -692,7 +692,7 @@ WriteCfgEnd:
 ConfigHistoryDone:
             oSIPSocket.TcpClose()
             ' Only on success are the read-back values copied into the phone record.
-            If oRet = ErrorCode.Success Then
+            If oRet = ErrorCode.Ok Then
                 oSipPhone.m_szCfgVer = szCcbVersion
                 oSipPhone.m_szRoomNumber = szPhoneNumber
                 oSipPhone.m_szLine1Extension = szLine1ExtensionRead

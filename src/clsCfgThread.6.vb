@@ -193,7 +193,7 @@ FinallyEnableButton:
         End If
         DoEnableButtonGUI()
 
-        g_iToolRunTimeStatus = WorkingStatus.Idle
+        g_iToolRunTimeStatus = RunTimeMode.Idle
         ' The end flag is set last, after the status is back to Idle.
         g_bDeviceConfigThreadEnd = True
 

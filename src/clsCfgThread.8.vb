@@ -68,7 +68,7 @@ Partial Public Class clsCfgThread
     Private Function ProcessWebLogin(ByVal szIpAddress As String, ByVal oSIPSocket As clsSIPSocket, ByRef oCookies As CookieContainer, ByRef oLoginInfo As LoginInfo, ByRef szErrorString As String) As ErrorCode
         Dim eRes As ErrorCode
         Dim bIsDefaultPage As Boolean
-        eRes = ErrorCode.NoError
+        eRes = ErrorCode.Ok
         bIsDefaultPage = False
 
         oDataLog.OperationLog(szIpAddress, "Find devices thru web portal.")
@@ -117,7 +117,7 @@ Partial Public Class clsCfgThread
                             End If
                         End If
                         eRes = g_oFirmwareThread.LoginWebPortalHttpFunc(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.eModelSeries, oLoginInfo.bIsHttps, bIsDefaultPage, oCookies, szErrorString)
-                        If eRes = ErrorCode.NoError Then
+                        If eRes = ErrorCode.Ok Then
                             Exit For
                         End If
                     Next
@@ -135,7 +135,7 @@ Partial Public Class clsCfgThread
                         Return eRes
                     End If
                     eRes = g_oFirmwareThread.LoginWebPortalHttpFunc(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.eModelSeries, oLoginInfo.bIsHttps, bIsDefaultPage, oCookies, szErrorString)
-                    If eRes = ErrorCode.NoError Then
+                    If eRes = ErrorCode.Ok Then
                         Return eRes
                     End If
                 Case EWebScanDeviceApproach.Gen2Http, EWebScanDeviceApproach.Gen2Https
@@ -151,7 +151,7 @@ Partial Public Class clsCfgThread
                     End If
 
                     eRes = g_oFirmwareThread.LoginWebPortalHttpFunc(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.eModelSeries, oLoginInfo.bIsHttps, bIsDefaultPage, oCookies, szErrorString)
-                    If eRes = ErrorCode.NoError Then
+                    If eRes = ErrorCode.Ok Then
                         Return eRes
                     End If
                 ' With only one admin password set, that series is used on both passes. With both
@@ -191,12 +191,12 @@ Partial Public Class clsCfgThread
                             oLoginInfo.bIsHttps = False
                         End If
                         eRes = g_oFirmwareThread.LoginWebPortalHttpFunc(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.eModelSeries, oLoginInfo.bIsHttps, bIsDefaultPage, oCookies, szErrorString)
-                        If eRes = ErrorCode.NoError Then
+                        If eRes = ErrorCode.Ok Then
                             Exit For
                         End If
                     Next
             End Select
-            If eRes = ErrorCode.NoError Then
+            If eRes = ErrorCode.Ok Then
                 Exit For
             End If
         Next
@@ -273,13 +273,13 @@ Partial Public Class clsCfgThread
         ' Any ping failure is reported as DeviceNotFound, whatever code the ping returned.
         oSipPhone.m_eErrorCode = oSIPSocket.PingFunction(szIpAddress, g_iPingMillisecondsTimeout)
 
-        If oSipPhone.m_eErrorCode <> ErrorCode.NoError Then
+        If oSipPhone.m_eErrorCode <> ErrorCode.Ok Then
             oSipPhone.m_eErrorCode = ErrorCode.DeviceNotFound
         ElseIf g_bIsWebLogin Then
 
             oSipPhone.m_eErrorCode = ProcessWebLogin(szIpAddress, oSIPSocket, oCookies, oLoginInfo, szErrorString)
 
-            If oSipPhone.m_eErrorCode = ErrorCode.NoError Then
+            If oSipPhone.m_eErrorCode = ErrorCode.Ok Then
                 oSipPhone.m_bHttps = oLoginInfo.bIsHttps
                 ' Makes g_iWebRequestReTry + 1 attempts; a value of 2 gives three. For LS series
                 ' each attempt repeats the whole chain (firmware, optional handset refresh,
@@ -302,7 +302,7 @@ Partial Public Class clsCfgThread
                         oSipPhone.m_eErrorCode = g_oFirmwareThread.ReadFirmwareVersionHttpFunc(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, bIsDefaultPaage, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szFlashSize, szErrorString)
                     Else
                         oSipPhone.m_eErrorCode = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, oCookies, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szCfgVer, szErrorString)
-                        If oSipPhone.m_eErrorCode = ErrorCode.NoError Then
+                        If oSipPhone.m_eErrorCode = ErrorCode.Ok Then
                             If bRefreshHsStatus Then
                                 For k As Integer = 0 To g_iWebRequestReTry
                                     oSipPhone.m_eErrorCode = g_oFirmwareThread.SendLsSeriesPostActionHttpsWebRequest(
@@ -314,11 +314,11 @@ Partial Public Class clsCfgThread
                                     oCookies,
                                         szShortHandsetStatus,
                                     szErrorString)
-                                    If oSipPhone.m_eErrorCode = ErrorCode.NoError Then
+                                    If oSipPhone.m_eErrorCode = ErrorCode.Ok Then
                                         Exit For
                                     End If
                                 Next
-                                If oSipPhone.m_eErrorCode <> ErrorCode.NoError Then
+                                If oSipPhone.m_eErrorCode <> ErrorCode.Ok Then
                                     oDataLog.OperationLog(szIpAddress, "Post check hs status fail." & vbCrLf & szErrorString)
                                     GoTo SetResult
                                 End If
@@ -343,17 +343,17 @@ Partial Public Class clsCfgThread
                             oSipPhone.m_eErrorCode = g_oFirmwareThread.ReadLsSeriesHsVersionHttpFunc2(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, oCookies, aszHsVer, aeHsRegStatus, aeHsLinkStatus, aszAndroidVer, aszHsIpei, szErrorString)
                         End If
 
-                        If oSipPhone.m_eErrorCode = ErrorCode.NoError Then
+                        If oSipPhone.m_eErrorCode = ErrorCode.Ok Then
                             oSipPhone.m_eErrorCode = g_oFirmwareThread.ReadLsSeriesCallSettingsHttpFunc(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, oCookies, bSubscribeRemoteMOH, szErrorString)
                         End If
                     End If
 
-                    If oSipPhone.m_eErrorCode = ErrorCode.NoError Then
+                    If oSipPhone.m_eErrorCode = ErrorCode.Ok Then
                         Exit For
                     End If
                 Next
 
-                If oSipPhone.m_eErrorCode = ErrorCode.NoError Then
+                If oSipPhone.m_eErrorCode = ErrorCode.Ok Then
 
                     ' The home menu read must succeed before phone info is read, because its flags
                     ' (call waiting, syslog support, syslog) are inputs to ReadPhoneInfoHttpFunc.
@@ -364,12 +364,12 @@ Partial Public Class clsCfgThread
                             End If
 
                             oSipPhone.m_eErrorCode = g_oFirmwareThread.ReadWebPortalHomeMenuHttpFunc(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, bIsDefaultPaage, bCallWaitingEnabled, bSysLogSupportDetail, bSysLogSupport, bSyslog, szErrorString)
-                            If oSipPhone.m_eErrorCode = ErrorCode.NoError Then
+                            If oSipPhone.m_eErrorCode = ErrorCode.Ok Then
                                 Exit For
                             End If
                         Next
 
-                        If oSipPhone.m_eErrorCode <> ErrorCode.NoError Then
+                        If oSipPhone.m_eErrorCode <> ErrorCode.Ok Then
                             oDataLog.OperationLog(szIpAddress, "Get home menu info fail." & vbCrLf & szErrorString)
                             GoTo SetResult
                         End If
@@ -380,7 +380,7 @@ Partial Public Class clsCfgThread
                             End If
 
                             oSipPhone.m_eErrorCode = g_oFirmwareThread.ReadPhoneInfoHttpFunc(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, bCallWaitingEnabled, bSysLogSupportDetail, bSyslog, szRoomNumber, szLine1Extension, szLine2Extension, bInfLinkStatus, bGetCallSettingOk, bGetCallSettingDetail, bSyslogEnabled, szErrorString)
-                            If oSipPhone.m_eErrorCode = ErrorCode.NoError Then
+                            If oSipPhone.m_eErrorCode = ErrorCode.Ok Then
                                 Exit For
                             End If
                         Next
@@ -396,13 +396,13 @@ Partial Public Class clsCfgThread
                             ' always Enabled or Disabled, never Ready or Not Supported.
                             bInfLinkStatus = True
                             bGetCallSettingDetail = True
-                            If oSipPhone.m_eErrorCode = ErrorCode.NoError Then
+                            If oSipPhone.m_eErrorCode = ErrorCode.Ok Then
                                 Exit For
                             End If
                         Next
                     End If
 
-                    If oSipPhone.m_eErrorCode <> ErrorCode.NoError Then
+                    If oSipPhone.m_eErrorCode <> ErrorCode.Ok Then
                         oDataLog.OperationLog(szIpAddress, "Read phone information fail." & vbCrLf & szErrorString)
                     End If
                 End If
@@ -414,7 +414,7 @@ Partial Public Class clsCfgThread
             ' made for telnet.
             oSipPhone.m_eErrorCode = oSIPSocket.TcpConnect(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd)
 
-            If oSipPhone.m_eErrorCode = ErrorCode.NoError Then
+            If oSipPhone.m_eErrorCode = ErrorCode.Ok Then
                 oSipPhone.m_eErrorCode = oSIPSocket.GetDeviceInfoStatus(szIpAddress, szRoomNumber, szLine1Extension, szLine2Extension, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szMacAddress, szSipStatus, bInfLinkStatus, bGetCallSettingOk, bTelnetCallWaiting, bGetCallSettingDetail, bSyslogEnabled)
             End If
 
@@ -463,7 +463,7 @@ SetResult:
 
         ' Status and syslog text are derived only on success. On failure the syslog text stays
         ' empty and DiscoveryThreadProc sets the status to Unknown.
-        If oSipPhone.m_eErrorCode = ErrorCode.NoError Then
+        If oSipPhone.m_eErrorCode = ErrorCode.Ok Then
             ' Link status plus a call settings read gives Registered, link status alone gives
             ' Unregistered, and no link status gives Ready.
             If bInfLinkStatus Then
@@ -533,7 +533,7 @@ SetResult:
                 ShowScanningIp(szIp)
                 oSipPhone = DiscoverSipDevice(szIp, False)
                 ShowScanningIpClear(szIp)
-                If oSipPhone.m_eErrorCode = ErrorCode.NoError Then
+                If oSipPhone.m_eErrorCode = ErrorCode.Ok Then
 
                     oSipPhone.m_szOperationHistory = ""
                     If eRunTimeMode = RunTimeMode.IpRefresh Then

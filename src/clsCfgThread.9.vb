@@ -212,7 +212,7 @@ SCAN_END:
 
                 ' Time slot 0 means a one-shot schedule, so schedule mode is cleared from the
                 ' settings file. Any other slot keeps the schedule and computes the next run.
-                If g_iToolRunTimeStatus = EToolState.State_Schedule_Scan_Mode_Start Then
+                If g_iToolRunTimeStatus = RunTimeMode.ScheduleScan Then
                     If g_iTimeSlot = 0 Then
                         SaveFileSetting(g_szShpToolFilePath, "ScheduleScanMode", "0")
                         SaveFileSetting(g_szShpToolFilePath, "IpRangeIndex", "")
@@ -226,7 +226,7 @@ SCAN_END:
                 DoShowBalloonTip("Manual scan finished.")
                 ' The state is set to stopped only after the report and schedule handling are
                 ' done.
-                g_iToolRunTimeStatus = EToolState.State_Stop
+                g_iToolRunTimeStatus = RunTimeMode.Idle
 
             End If
         End SyncLock
@@ -380,7 +380,7 @@ THREAD_STOP:
         SaveFileSetting(g_szShpToolFilePath, "IpRangeIndex", "")
         g_bScheduleScanMode = False
         DoEnableStartScheduleScanButton()
-        g_iToolRunTimeStatus = EToolState.State_Stop
+        g_iToolRunTimeStatus = RunTimeMode.Idle
 
     End Sub
 
@@ -565,7 +565,7 @@ SCAN_END:
                 GenerateMonitorReport()
                 ' Hide the progress bar 
                 DoLabelProgressHide()
-                If g_iToolRunTimeStatus = EToolState.State_Schedule_Scan_Mode_Start Then
+                If g_iToolRunTimeStatus = RunTimeMode.ScheduleScan Then
                     If g_iTimeSlot = 0 Then
                         SaveFileSetting(g_szShpToolFilePath, "ScheduleScanMode", "0")
                         SaveFileSetting(g_szShpToolFilePath, "IpRangeIndex", "")
@@ -578,7 +578,7 @@ SCAN_END:
                 End If
                 DoShowBalloonTip("Scan Finished.")
                 DoEnableButtonGUI()
-                g_iToolRunTimeStatus = EToolState.State_Stop
+                g_iToolRunTimeStatus = RunTimeMode.Idle
 
             End If
         End SyncLock

@@ -393,7 +393,7 @@ Partial Public Class clsFirmwareThread
         ' The scan and schedule controls are enabled again only when no scheduled scan is active
         ' and the tool is not in the FirmwareUpgrading state. In either of those cases every
         ' control in this group is left exactly as it is.
-        If g_bScheduleScanMode = False And g_iToolRunTimeStatus <> eToolRunStatus.FirmwareUpgrading Then
+        If g_bScheduleScanMode = False And g_iToolRunTimeStatus <> RunTimeMode.UpdateFirmware Then
 
 
             If myForm.chkScanMasterConfigFileNeed.InvokeRequired Then
@@ -779,6 +779,322 @@ Partial Public Class clsFirmwareThread
 
 
     End Sub
+
+#Region "Password and LS syslog jobs"
+    Private m_bCtmClPwdChange As Boolean
+    Private m_bLsSeriesPwdChange As Boolean
+    Private m_szCtmClNewPwd As String = ""
+    Private m_szLsSeriesOldPwd As String = ""
+    Private m_szLsSeriesNewPwd As String = ""
+    Private m_oCtmClLoginInfo As LoginInfo
+    Private m_oLsSeriesLoginInfo As LoginInfo
+    Private m_szLsSyslogPostData As String = ""
+    Private m_bLsSyslogEnable As Boolean
+
+    ''' <summary>
+    ''' Called on the UI thread. The inputs and the login passwords are taken now, because
+    ''' StartChangePassword clears the CTM login password after the first device.
+    ''' </summary>
+    Public Sub UpdateAllPwdThread(ByVal aszIPAddress() As String)
+        Dim oSipSocket As New clsSIPSocket
+        m_bCtmClPwdChange = myForm.chkEnableCtmClPwdChange.Checked
+        m_bLsSeriesPwdChange = myForm.chkEnableLsSeriesPwdChange.Checked
+        m_szCtmClNewPwd = myForm.txtFirstPwd.Text
+        m_szLsSeriesOldPwd = myForm.txtLsSeriesOldPwd.Text
+        m_szLsSeriesNewPwd = myForm.txtLsSeriesNewPwd.Text
+        m_oCtmClLoginInfo = oSipSocket.GetPasswordFunc(ModelSeries.CTM_CL_Series)
+        m_oLsSeriesLoginInfo = oSipSocket.GetPasswordFunc(ModelSeries.LS_Series)
+        InitFirmwareIPPool(aszIPAddress)
+        StartDeviceThread(AddressOf UpdatePwdProc, g_iMaxOfCfgThread)
+    End Sub
+
+    Private Sub UpdatePwdProc()
+        Dim szIp As String
+        Dim oPhoneInfo As clsSipPhone
+        Dim oLoginInfo As LoginInfo
+        Dim oCookies As System.Net.CookieContainer = Nothing
+        Dim eReturn As ErrorCode
+        Dim szPhoneBook As String = ""
+        Dim szNewPwd As String
+        Dim bWebRequestSuccess As Boolean
+        Dim bIsLsSeries As Boolean
+        Do
+            SyncLock m_oIpCountLock
+                m_iIpThreadIndex += 1
+                szIp = GetIpLoadFirmwareFromPool(m_iIpThreadIndex)
+            End SyncLock
+            If szIp = "" Then
+                Exit Do
+            End If
+            If Not g_dictSipPhone.ContainsKey(szIp) Then
+                Continue Do
+            End If
+            oPhoneInfo = g_dictSipPhone(szIp)
+            bIsLsSeries = (oPhoneInfo.m_eModelSeries = ModelSeries.LS_Series)
+            If (bIsLsSeries And Not m_bLsSeriesPwdChange) Or (Not bIsLsSeries And Not m_bCtmClPwdChange) Then
+                oPhoneInfo.m_szOperationHistory = "No need to configure..."
+                myCfgThreadForm.EditGridItemFunc(oPhoneInfo)
+                Continue Do
+            End If
+            oLoginInfo = If(bIsLsSeries, m_oLsSeriesLoginInfo, m_oCtmClLoginInfo)
+            szNewPwd = If(bIsLsSeries, m_szLsSeriesNewPwd, m_szCtmClNewPwd)
+            oCookies = Nothing
+            szPhoneBook = ""
+            oDataLog.OpenLog(szIp, oPhoneInfo.m_szMac, oPhoneInfo.m_szLine1Extension, oPhoneInfo.m_szLine2Extension, oPhoneInfo.m_szStatus, "Update password", True)
+
+            eReturn = LoginAndCheckMacHttpFunc(szIp, oPhoneInfo, oLoginInfo, oCookies, bWebRequestSuccess, szPhoneBook)
+            If eReturn = ErrorCode.Ok Then
+                oPhoneInfo.m_szOperationHistory = "Updating password..."
+                myCfgThreadForm.EditGridItemFunc(oPhoneInfo)
+                For iCount As Integer = 0 To g_iWebRequestReTry
+                    If iCount > 0 Then
+                        oDataLog.OperationLog(szIp, "Change password need retry ... #" & iCount)
+                    End If
+                    If bIsLsSeries Then
+                        eReturn = LsSeriesPostFormHttpFunc(szIp, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, oCookies, "system_admin_password.kl1", _
+                                                           "old_password=" & Uri.EscapeDataString(m_szLsSeriesOldPwd) & "&new_password=" & Uri.EscapeDataString(szNewPwd) & "&confirm_password=" & Uri.EscapeDataString(szNewPwd), _
+                                                           ErrorCode.UpdatePasswordFail, szPhoneBook)
+                    Else
+                        eReturn = StartChangePassword(szIp, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, szNewPwd, szPhoneBook)
+                    End If
+                    If eReturn = ErrorCode.Ok Then
+                        Exit For
+                    End If
+                Next
+                If eReturn = ErrorCode.Ok Then
+                    If bIsLsSeries Then
+                        g_szLoginLSSeriesAdminPwd = ""
+                    End If
+                    eReturn = LoginWebPortalHttpFunc(szIp, oLoginInfo.szUsername, szNewPwd, oLoginInfo.eModelSeries, oPhoneInfo.m_bHttps, bWebRequestSuccess, oCookies, szPhoneBook)
+                    If eReturn = ErrorCode.Ok Then
+                        oDataLog.OperationLog(szIp, "Login with new password success")
+                    Else
+                        oDataLog.OperationLog(szIp, "Login with new password fail")
+                    End If
+                End If
+            End If
+
+            If eReturn = ErrorCode.Ok Then
+                oPhoneInfo.m_szOperationHistory = "Update password success"
+            ElseIf eReturn = ErrorCode.StopRequest Then
+                oPhoneInfo.m_szOperationHistory = "Stop request"
+            ElseIf eReturn = ErrorCode.DeviceNotFound Then
+                oPhoneInfo.m_szOperationHistory = "Warning: device not found"
+            Else
+                oPhoneInfo.m_szOperationHistory = "Update password fail"
+                oDataLog.OperationLog(szIp, szPhoneBook)
+            End If
+            myCfgThreadForm.EditGridItemFunc(oPhoneInfo)
+            oDataLog.OperationLog(szIp, oPhoneInfo.m_szOperationHistory & ". Result: [" & eReturn.ToString & "]")
+            oDataLog.LogLineFeed(szIp, vbCrLf & vbCrLf)
+            oDataLog.HtmlLogLineFeed(szIp, vbCrLf & vbCrLf)
+        Loop
+    End Sub
+
+    ''' <summary>
+    ''' Called on the UI thread after the caller filled g_dictLsSeriesPrintLogFieldToParams. Only LS
+    ''' devices are written; CTM/CL print log goes through ConfigPrintLogInDevice.
+    ''' </summary>
+    Public Sub LsSeriesPrintLogThread(ByVal aszIPAddress() As String)
+        Dim aszLevel() As String = {"CRIT", "ERROR", "WARN", "INFO", "DEBUG", "ALL"}
+        Dim iLevel As Integer = 2
+        With g_dictLsSeriesPrintLogFieldToParams
+            m_bLsSyslogEnable = (.Item("Gen2PrintLogEnable") = "1")
+            If IsNumeric(.Item("Gen2PrintLogLevel")) AndAlso CInt(.Item("Gen2PrintLogLevel")) >= 0 AndAlso CInt(.Item("Gen2PrintLogLevel")) <= 5 Then
+                iLevel = CInt(.Item("Gen2PrintLogLevel"))
+            End If
+            m_szLsSyslogPostData = "syslog_enable=" & If(m_bLsSyslogEnable, "TRUE", "FALSE") & _
+                                   "&syslog_server=" & Uri.EscapeDataString(.Item("Gen2PrintSyslogServer").Trim) & _
+                                   "&syslog_port=" & Uri.EscapeDataString(.Item("Gen2PrintSyslogServerPort").Trim) & _
+                                   "&syslog_level=" & aszLevel(iLevel)
+        End With
+        m_oLsSeriesLoginInfo = (New clsSIPSocket).GetPasswordFunc(ModelSeries.LS_Series)
+        InitFirmwareIPPool(aszIPAddress)
+        StartDeviceThread(AddressOf LsSeriesPrintLogProc, g_iMaxOfCfgThread)
+    End Sub
+
+    Private Sub LsSeriesPrintLogProc()
+        Dim szIp As String
+        Dim oPhoneInfo As clsSipPhone
+        Dim oCookies As System.Net.CookieContainer = Nothing
+        Dim eReturn As ErrorCode
+        Dim szPhoneBook As String = ""
+        Dim bWebRequestSuccess As Boolean
+        Dim szRoomNumber As String = "", szLine1Extension As String = "", szLine2Extension As String = ""
+        Dim bRegistered As Boolean, bSyslogEnable As Boolean
+        Do
+            SyncLock m_oIpCountLock
+                m_iIpThreadIndex += 1
+                szIp = GetIpLoadFirmwareFromPool(m_iIpThreadIndex)
+            End SyncLock
+            If szIp = "" Then
+                Exit Do
+            End If
+            If Not g_dictSipPhone.ContainsKey(szIp) Then
+                Continue Do
+            End If
+            oPhoneInfo = g_dictSipPhone(szIp)
+            If oPhoneInfo.m_eModelSeries <> ModelSeries.LS_Series Then
+                oPhoneInfo.m_szOperationHistory = "No need to configure..."
+                myCfgThreadForm.EditGridItemFunc(oPhoneInfo)
+                Continue Do
+            End If
+            oCookies = Nothing
+            szPhoneBook = ""
+            oDataLog.OpenLog(szIp, oPhoneInfo.m_szMac, oPhoneInfo.m_szLine1Extension, oPhoneInfo.m_szLine2Extension, oPhoneInfo.m_szStatus, "Config LS syslog", True)
+
+            eReturn = LoginAndCheckMacHttpFunc(szIp, oPhoneInfo, m_oLsSeriesLoginInfo, oCookies, bWebRequestSuccess, szPhoneBook)
+            If eReturn = ErrorCode.Ok Then
+                oPhoneInfo.m_szOperationHistory = "Editing syslog settings..."
+                myCfgThreadForm.EditGridItemFunc(oPhoneInfo)
+                For iCount As Integer = 0 To g_iWebRequestReTry
+                    eReturn = LsSeriesPostFormHttpFunc(szIp, m_oLsSeriesLoginInfo.szUsername, m_oLsSeriesLoginInfo.szPwd, oPhoneInfo.m_bHttps, oCookies, "servicing_logs.kl1", m_szLsSyslogPostData, ErrorCode.CannotSaveBaseSettings, szPhoneBook)
+                    If eReturn = ErrorCode.Ok Then
+                        Exit For
+                    End If
+                Next
+            End If
+            If eReturn = ErrorCode.Ok Then
+                For iCount As Integer = 0 To g_iWebRequestReTry
+                    eReturn = ReadLsSeriesPhoneInfoHttpFunc(szIp, m_oLsSeriesLoginInfo.szUsername, m_oLsSeriesLoginInfo.szPwd, oPhoneInfo.m_bHttps, oCookies, szRoomNumber, szLine1Extension, szLine2Extension, bRegistered, bSyslogEnable, szPhoneBook)
+                    If eReturn = ErrorCode.Ok Then
+                        Exit For
+                    End If
+                Next
+                If eReturn = ErrorCode.Ok Then
+                    oPhoneInfo.m_szSyslogStatus = If(bSyslogEnable, "Enabled", "Disabled")
+                    If bSyslogEnable <> m_bLsSyslogEnable Then
+                        oDataLog.OperationLog(szIp, "Error: syslog state read back is " & oPhoneInfo.m_szSyslogStatus)
+                        eReturn = ErrorCode.CfgVerifyFail
+                    End If
+                End If
+            End If
+
+            If eReturn = ErrorCode.Ok Then
+                oPhoneInfo.m_szOperationHistory = "Write config Success"
+            ElseIf eReturn = ErrorCode.StopRequest Then
+                oPhoneInfo.m_szOperationHistory = "Stop request"
+            ElseIf eReturn = ErrorCode.DeviceNotFound Then
+                oPhoneInfo.m_szOperationHistory = "Warning: device not found"
+            Else
+                oPhoneInfo.m_szOperationHistory = "Write config fail"
+                oDataLog.OperationLog(szIp, szPhoneBook)
+            End If
+            myCfgThreadForm.EditGridItemFunc(oPhoneInfo)
+            oDataLog.OperationLog(szIp, oPhoneInfo.m_szOperationHistory & ". Result: [" & eReturn.ToString & "]")
+            oDataLog.LogLineFeed(szIp, vbCrLf & vbCrLf)
+            oDataLog.HtmlLogLineFeed(szIp, vbCrLf & vbCrLf)
+        Loop
+    End Sub
+
+    ''' <summary>
+    ''' Ping, web login (two tries), firmware read for the series, and the MAC check that every job
+    ''' does before it writes to a device.
+    ''' </summary>
+    Private Function LoginAndCheckMacHttpFunc(ByVal szIp As String, ByVal oPhoneInfo As clsSipPhone, ByVal oLoginInfo As LoginInfo, ByRef oCookies As System.Net.CookieContainer, ByRef bWebRequestSuccess As Boolean, ByRef szErrorString As String) As ErrorCode
+        Dim eReturn As ErrorCode
+        Dim szMac As String = "", szModel As String = "", szFwVer As String = "", szSerial As String = "", szBand As String = "", szOther As String = ""
+        Dim iCount As Integer
+
+        If g_bStopRequest Then
+            Return ErrorCode.StopRequest
+        End If
+        eReturn = (New clsSIPSocket).PingFunction(szIp, g_iPingMillisecondsTimeout)
+        If eReturn <> ErrorCode.Ok Then
+            oDataLog.OperationLog(szIp, "Device PING fail.")
+            Return If(eReturn = ErrorCode.StopRequest, eReturn, ErrorCode.DeviceNotFound)
+        End If
+        oPhoneInfo.m_szOperationHistory = "Login device..."
+        myCfgThreadForm.EditGridItemFunc(oPhoneInfo)
+        For iCount = 0 To 1
+            eReturn = LoginWebPortalHttpFunc(szIp, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.eModelSeries, oPhoneInfo.m_bHttps, bWebRequestSuccess, oCookies, szErrorString)
+            If eReturn = ErrorCode.Ok Then
+                Exit For
+            End If
+        Next
+        If eReturn <> ErrorCode.Ok Then
+            oDataLog.OperationLog(szIp, "Web login error.")
+            Return eReturn
+        End If
+        For iCount = 0 To g_iWebRequestReTry
+            If g_bStopRequest Then
+                Return ErrorCode.StopRequest
+            End If
+            If oLoginInfo.eModelSeries = ModelSeries.LS_Series Then
+                eReturn = ReadLsSeriesFirmwareVersionHttpFunc(szIp, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, oCookies, szMac, szModel, szFwVer, szSerial, szBand, szOther, szErrorString)
+            Else
+                eReturn = ReadFirmwareVersionHttpFunc(szIp, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, bWebRequestSuccess, szMac, szModel, szFwVer, szSerial, szBand, szOther, szErrorString)
+            End If
+            If eReturn = ErrorCode.Ok Then
+                Exit For
+            End If
+        Next
+        If eReturn <> ErrorCode.Ok Then
+            oDataLog.OperationLog(szIp, "Web get firmware version error.")
+            Return eReturn
+        End If
+        If szMac = "" Then
+            Return ErrorCode.WebMacAddressNotFound
+        End If
+        If oPhoneInfo.m_szMac.ToLower <> szMac.Replace(":", "").ToLower Then
+            oDataLog.OperationLog(szIp, "Error: [Device IP changed]. The mapping of IP and mac address is changed improperly.")
+            oDataLog.OperationLog(szIp, "Expect : " & szIp & " map to " & oPhoneInfo.m_szMac.ToLower)
+            oDataLog.OperationLog(szIp, "Current: " & szIp & " map to " & szMac.Replace(":", "").ToLower)
+            Return ErrorCode.DeviceNotFound
+        End If
+        Return ErrorCode.Ok
+    End Function
+
+    ''' <summary>
+    ''' POST {p}://ip/szPage?bypass=changepassword&amp;do=save, form-urlencoded. HTTPS uses the
+    ''' session cookies, HTTP uses Basic. A 200 page with "&gt;error&lt;/" returns eFailCode.
+    ''' </summary>
+    Private Function LsSeriesPostFormHttpFunc(ByVal szIpAddress As String, ByVal szLoginId As String, ByVal szLoginPwd As String, ByVal bIsHttps As Boolean, ByVal oCookies As System.Net.CookieContainer, _
+                                              ByVal szPage As String, ByVal szPostData As String, ByVal eFailCode As ErrorCode, ByRef szErrorString As String) As ErrorCode
+        Dim eReturn As ErrorCode
+        Dim szReturn As String = ""
+        Dim szUrl As String = If(bIsHttps, "https://", "http://") & szIpAddress & "/" & szPage & "?bypass=changepassword&do=save"
+
+        oDataLog.HtmlLog(szIpAddress, "<< POST " & szPage & " >>")
+        oDataLog.HtmlLog(szIpAddress, "Send URL: " & szUrl)
+        eReturn = HttpPostAction(szIpAddress, szLoginId, szLoginPwd, bIsHttps, szUrl, "", "/" & szPage, "application/x-www-form-urlencoded", If(bIsHttps, oCookies, Nothing), szPostData, szReturn, szErrorString)
+        oDataLog.HtmlLog(szIpAddress, szReturn)
+        If eReturn <> ErrorCode.Ok Then
+            oDataLog.HtmlLog(szIpAddress, "ErrorMsg: " & szErrorString)
+        ElseIf szReturn.ToLower.Contains(">error</") Then
+            szErrorString = "Get error message in web portal."
+            eReturn = eFailCode
+        End If
+        Return eReturn
+    End Function
+#End Region
+
+#Region "Firmware version compare"
+    ''' <summary>
+    ''' True while the device firmware differs from the image version, so an upload is needed.
+    ''' The device string loses its "SIP_" prefix; the comparison ignores case.
+    ''' </summary>
+    Private Function CompareImageAndDeviceVersionCheck(ByVal eModelSeries As ModelSeries, ByVal szImageFileName As String, ByVal szDeviceFirmwareVersion As String) As Boolean
+        Dim szImageVersion As String = TrimFirmwareImageName(szImageFileName)
+        If szImageVersion = "" Then
+            Return True
+        End If
+        Return Not String.Equals(szImageVersion, szDeviceFirmwareVersion.Replace("SIP_", "").Trim, StringComparison.OrdinalIgnoreCase)
+    End Function
+
+    ''' <summary>
+    ''' The version in an image file name: the first run of digit groups joined by dots, e.g.
+    ''' "SIP_1.2.3.large.bin" gives "1.2.3". Without such a run, the name without its extension.
+    ''' </summary>
+    Private Function TrimFirmwareImageName(ByVal szImageFileName As String) As String
+        Dim szName As String = szImageFileName.Substring(szImageFileName.LastIndexOfAny(New Char() {"\"c, "/"c}) + 1)
+        Dim oMatch As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(szName, "\d+(\.\d+)+")
+        If oMatch.Success Then
+            Return oMatch.Value
+        End If
+        Return Path.GetFileNameWithoutExtension(szName)
+    End Function
+#End Region
 
     'debug Thread
     Private Sub DebugLine(ByVal szIpAddress As String, ByVal szText As String)

@@ -2,6 +2,75 @@ Imports System.Threading
 Imports System.Net
 
 Partial Public Class clsFirmwareThread
+    Private myCfgThreadForm As clsCfgThread
+    ''' <summary>
+    ''' One pool serves the firmware, password and LS syslog jobs; the buttons let only one run at
+    ''' a time. Workers take the next key under m_oIpCountLock.
+    ''' </summary>
+    Private m_dictFirmwareIPPool As New Dictionary(Of Integer, String)
+    Private m_iIpThreadIndex As Integer
+    Private m_oIpCountLock As New Object()
+
+    Public Sub New(ByVal MainFrom As frmMain, ByVal CfgThreadForm As clsCfgThread)
+        myForm = MainFrom
+        myCfgThreadForm = CfgThreadForm
+        oDataLog = New clsDataLog
+    End Sub
+
+    Public Sub FirmwareDLThread(ByVal aszIPAddress() As String)
+        InitFirmwareIPPool(aszIPAddress)
+        StartDeviceThread(AddressOf FirmwareDLproc, g_iMaxOfDlThread)
+    End Sub
+
+    Private Function GetIpLoadFirmwareFromPool(ByVal iIpPoolIndex As Integer) As String
+        If m_dictFirmwareIPPool.ContainsKey(iIpPoolIndex) = True Then
+            Return m_dictFirmwareIPPool(iIpPoolIndex).ToString
+        Else
+            Return ""
+        End If
+    End Function
+
+    Private Sub InitFirmwareIPPool(ByVal aszIPAddress() As String)
+        m_iIpThreadIndex = -1
+        m_dictFirmwareIPPool.Clear()
+        For iLoop As Integer = 0 To aszIPAddress.Length - 1 Step 1
+            m_dictFirmwareIPPool.Add(iLoop, aszIPAddress(iLoop))
+        Next
+        myCfgThreadForm.ShowDeviceQueue(aszIPAddress)
+    End Sub
+
+    ''' <summary>
+    ''' Starts min(pool size, iMaxThread) workers on a background thread, joins them, then shows
+    ''' the finish message and returns the UI and run status to idle.
+    ''' </summary>
+    Private Sub StartDeviceThread(ByVal oWorker As ThreadStart, ByVal iMaxThread As Integer)
+        g_bDeviceConfigThreadEnd = False
+        Dim threadDevice As New Thread(Sub() StartDeviceProc(oWorker, iMaxThread))
+        threadDevice.IsBackground = True
+        threadDevice.Start()
+    End Sub
+
+    Private Sub StartDeviceProc(ByVal oWorker As ThreadStart, ByVal iMaxThread As Integer)
+        Dim iLoop As Integer
+        Dim iThreadCount As Integer = Math.Min(m_dictFirmwareIPPool.Count, iMaxThread)
+        Dim oDeviceThread(iThreadCount - 1) As Thread
+        For iLoop = 0 To iThreadCount - 1 Step 1
+            oDeviceThread(iLoop) = New Thread(oWorker)
+            oDeviceThread(iLoop).Name = iLoop.ToString
+            oDeviceThread(iLoop).IsBackground = True
+            oDeviceThread(iLoop).Start()
+        Next
+        For iLoop = 0 To iThreadCount - 1 Step 1
+            oDeviceThread(iLoop).Join()
+        Next
+        DoShowMsgBox("Operation finished.", MessageBoxButtons.OK)
+        ' Reset before DoEnableButtonGUI, which keeps the scan controls disabled while the status
+        ' still says UpdateFirmware.
+        g_iToolRunTimeStatus = RunTimeMode.Idle
+        DoEnableButtonGUI()
+        g_bDeviceConfigThreadEnd = True
+    End Sub
+
     ''' <summary>
     ''' Worker loop for the firmware upgrade. Each pass takes the next IP from the shared pool and
     ''' runs ping, login, an optional reboot, and the base firmware upload with up to three passes.
@@ -127,7 +196,7 @@ Partial Public Class clsFirmwareThread
                 ' DeviceNotFound so the grid shows "device not found", and both cases set the
                 ' status to Unknown.
                 eReturn = oSipSocket.PingFunction(szSendName, g_iPingMillisecondsTimeout)
-                If eReturn <> ErrorCode.Success Then
+                If eReturn <> ErrorCode.Ok Then
                     If eReturn = ErrorCode.StopRequest Then
                         oPhoneInfo.m_szStatus = "Unknown"
                         GoTo Exit_ThreadProc
@@ -159,12 +228,12 @@ Partial Public Class clsFirmwareThread
                     End If
 
                     eReturn = LoginWebPortalHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.eModelSeries, oPhoneInfo.m_bHttps, bWebRequestSuccess, oCookies, szPhoneBook)
-                    If eReturn = ErrorCode.Success Then
+                    If eReturn = ErrorCode.Ok Then
                         Exit For
                     End If
                 Next
 
-                If eReturn = ErrorCode.Success Then
+                If eReturn = ErrorCode.Ok Then
                     oDataLog.OperationLog(szSendName, "Login web portal success")
                 Else
                     oDataLog.OperationLog(szSendName, "Web login error." & vbCrLf & szPhoneBook)
@@ -187,17 +256,17 @@ Partial Public Class clsFirmwareThread
                                 oDataLog.HtmlLog(szSendName, "Prepare to upload retry..." & iCount)
                             End If
                             eReturn = g_oFirmwareThread.StartHttpRebootDeviceFunc(szSendName, oPhoneInfo.m_eModelSeries, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, oCookies, szPhoneBook)
-                            If eReturn = ErrorCode.Success Then
+                            If eReturn = ErrorCode.Ok Then
                                 ' Both reboot paths confirm the reset with CheckWatchDogReset; the
                                 ' web path passes 80 and the telnet path passes 10.
                                 eReturn = oSipSocket.CheckWatchDogReset(szSendName, 80)
-                                If eReturn = ErrorCode.Success Then
+                                If eReturn = ErrorCode.Ok Then
                                     Exit For
                                 End If
                             End If
                         Next
 
-                        If eReturn <> ErrorCode.Success Then
+                        If eReturn <> ErrorCode.Ok Then
                             GoTo Exit_ThreadProc
                         End If
                     Else
@@ -211,9 +280,9 @@ Partial Public Class clsFirmwareThread
                             End If
 
                             eReturn = oSipSocket.WatchDogReset(szSendName)
-                            If eReturn = ErrorCode.Success Then
+                            If eReturn = ErrorCode.Ok Then
                                 eReturn = oSipSocket.CheckWatchDogReset(szSendName, 10)
-                                If eReturn = ErrorCode.Success Then
+                                If eReturn = ErrorCode.Ok Then
                                     Exit For
                                 End If
                             End If
@@ -223,7 +292,7 @@ Partial Public Class clsFirmwareThread
                         ' The telnet session is closed whether or not the reset succeeded, before
                         ' the 60 s wait.
                         oSipSocket.TcpClose()
-                        If eReturn <> ErrorCode.Success Then
+                        If eReturn <> ErrorCode.Ok Then
                             GoTo Exit_ThreadProc
                         End If
                     End If
@@ -238,12 +307,12 @@ Partial Public Class clsFirmwareThread
                     For iCount = 0 To 30
                         eReturn = oSipSocket.PingFunction(szSendName, g_iPingMillisecondsTimeout)
 
-                        If eReturn = ErrorCode.Success Then
+                        If eReturn = ErrorCode.Ok Then
                             oDataLog.OperationLog(szSendName, "Ping count = " & iCount)
                             Threading.Thread.Sleep(1000)
 
                             eReturn = oSipSocket.PingFunction(szSendName, g_iPingMillisecondsTimeout)
-                            If eReturn = ErrorCode.Success Then
+                            If eReturn = ErrorCode.Ok Then
                                 oDataLog.OperationLog(szSendName, "Ping2 count = " & iCount)
                                 oDataLog.OperationLog(szSendName, "Device is found")
                                 Exit For
@@ -252,7 +321,7 @@ Partial Public Class clsFirmwareThread
                         Threading.Thread.Sleep(5000)
                     Next
 
-                    If eReturn = ErrorCode.Success Then
+                    If eReturn = ErrorCode.Ok Then
 
                         ' Web mode logs in again. Telnet mode tries TcpConnect up to six times,
                         ' closing the socket and pausing 500 ms after each failure.
@@ -266,7 +335,7 @@ Partial Public Class clsFirmwareThread
                                 End If
 
                                 eReturn = g_oFirmwareThread.LoginWebPortalHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.eModelSeries, oPhoneInfo.m_bHttps, bWebRequestSuccess, oCookies, szPhoneBook)
-                                If eReturn = ErrorCode.Success Then
+                                If eReturn = ErrorCode.Ok Then
                                     Exit For
                                 End If
                             Next
@@ -274,7 +343,7 @@ Partial Public Class clsFirmwareThread
                             For iCount = 0 To 5
                                 eReturn = oSipSocket.TcpConnect(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd)
 
-                                If eReturn = ErrorCode.Success Then
+                                If eReturn = ErrorCode.Ok Then
                                     oDataLog.OperationLog(szSendName, "Telnet success ....")
                                     Exit For
                                 Else
@@ -321,12 +390,12 @@ Partial Public Class clsFirmwareThread
                         End If
 
                         eReturn = ReadWebPortalHomeMenuHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, bWebRequestSuccess, bHandsetNum, bCordlessHandsetNum, bFirstWebRequestSuccess, bBlueToothMenu, szPhoneBook)
-                        If eReturn = ErrorCode.Success Then
+                        If eReturn = ErrorCode.Ok Then
                             Exit For
                         End If
                     Next
 
-                    If eReturn = ErrorCode.Success Then
+                    If eReturn = ErrorCode.Ok Then
                         oDataLog.OperationLog(szSendName, "Get home menu info success.")
                     Else
                         oDataLog.OperationLog(szSendName, "Get home menu info fail." & vbCrLf & szPhoneBook)
@@ -343,7 +412,7 @@ Partial Public Class clsFirmwareThread
                                 GoTo Exit_ThreadProc
                             End If
                             eReturn = oSipSocket.TcpConnect(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd)
-                            If eReturn = ErrorCode.Success Then
+                            If eReturn = ErrorCode.Ok Then
                                 oDataLog.OperationLog(szSendName, "Telnet success ....")
                                 Exit For
                             Else
@@ -353,17 +422,17 @@ Partial Public Class clsFirmwareThread
                             End If
                         Next
 
-                        If eReturn <> ErrorCode.Success Then
+                        If eReturn <> ErrorCode.Ok Then
                             GoTo Exit_ThreadProc
                         End If
 
                         eReturn = oSipSocket.GoToDeviceConfigDirectory(szSendName)
-                        If eReturn <> ErrorCode.Success Then
+                        If eReturn <> ErrorCode.Ok Then
                             GoTo Exit_ThreadProc
                         End If
 
                         eReturn = oSipSocket.GetDeviceFlashSize(szSendName, szFlashSuffix)
-                        If eReturn <> ErrorCode.Success Then
+                        If eReturn <> ErrorCode.Ok Then
                             GoTo Exit_ThreadProc
                         End If
 
@@ -402,7 +471,7 @@ Partial Public Class clsFirmwareThread
                         ' szFlashSuffix is passed to the version read. In web mode nothing earlier
                         ' in this pass sets it, and the CTM file name check below uses it.
                         eReturn = ReadFirmwareVersionHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, bWebRequestSuccess, szMac, szPhoneModel, szCurrentFirmwareVersion, szDate, szLanguage, szFlashSuffix, szPhoneBook)
-                        If eReturn = ErrorCode.Success Then
+                        If eReturn = ErrorCode.Ok Then
                             Exit For
                         End If
                     Next
@@ -420,7 +489,7 @@ Partial Public Class clsFirmwareThread
                         End If
 
                         eReturn = ReadLsSeriesFirmwareVersionHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, oCookies, szMac, szPhoneModel, szCurrentFirmwareVersion, szDate, szLanguage, szModelNo, szPhoneBook)
-                        If eReturn = ErrorCode.Success Then
+                        If eReturn = ErrorCode.Ok Then
                             Exit For
                         End If
                     Next
@@ -429,7 +498,7 @@ Partial Public Class clsFirmwareThread
                 ' The MAC comparison strips colons and ignores case, so "00:1A:2B:3C:4D:5E"
                 ' matches a stored "001a2b3c4d5e". A different MAC means the IP now answers for
                 ' another phone, and the run stops as DeviceNotFound before anything is uploaded.
-                If eReturn = ErrorCode.Success Then
+                If eReturn = ErrorCode.Ok Then
                     If szCurrentFirmwareVersion = "" Then
                         eReturn = ErrorCode.WebFirmwareVersionNotFound
                         GoTo Exit_ThreadProc
@@ -497,7 +566,7 @@ Partial Public Class clsFirmwareThread
                             GoTo Exit_ThreadProc
                         End If
                         eReturn = ToFirmwarePageHttpFunc(szSendName, szImageBaseFirmwarePath, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, bWebRequestSuccess, bFirstWebRequestSuccess, szPhoneBook)
-                        If eReturn <> ErrorCode.Success Then
+                        If eReturn <> ErrorCode.Ok Then
                             oDataLog.OperationLog(szSendName, "Get failure result in firmware upgrade ." & vbCrLf & szPhoneBook)
                             GoTo Exit_ThreadProc
                         End If
@@ -514,7 +583,7 @@ Partial Public Class clsFirmwareThread
                         eReturn = ErrorCode.StopRequest
                         GoTo Exit_ThreadProc
                     End If
-                    If eReturn = ErrorCode.Success Then
+                    If eReturn = ErrorCode.Ok Then
                         oDataLog.OperationLog(szSendName, "Upload firmware success")
                         oDataLog.OperationLog(szSendName, "Waiting for device reboot...")
                         oPhoneInfo.m_szOperationHistory = "Waiting for device reboot..."
@@ -523,7 +592,7 @@ Partial Public Class clsFirmwareThread
                         ' CheckWatchDogReset must succeed before the run goes on. CTM devices then
                         ' get an extra 100 s before Exit For leads to the ping stage.
                         eReturn = oSipSocket.CheckWatchDogReset(szSendName, 80)
-                        If eReturn <> ErrorCode.Success Then
+                        If eReturn <> ErrorCode.Ok Then
                             GoTo Exit_ThreadProc
                         End If
                         oDataLog.OperationLog(szSendName, "Device rebooting...")
@@ -559,14 +628,14 @@ Partial Public Class clsFirmwareThread
                         End If
 
                         eReturn = StartHttpRebootDeviceFunc(szSendName, oPhoneInfo.m_eModelSeries, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, oCookies, szPhoneBook)
-                        If eReturn = ErrorCode.Success Then
+                        If eReturn = ErrorCode.Ok Then
                             eReturn = oSipSocket.CheckWatchDogReset(szSendName, 80)
-                            If eReturn = ErrorCode.Success Then
+                            If eReturn = ErrorCode.Ok Then
                                 Exit For
                             End If
                         End If
                     Next
-                    If eReturn = ErrorCode.Success Then
+                    If eReturn = ErrorCode.Ok Then
                         oDataLog.OperationLog(szSendName, "Device rebooting...")
                     Else
                         oDataLog.OperationLog(szSendName, "Device fail to reboot ..." & vbCrLf & szPhoneBook)
@@ -585,12 +654,12 @@ Partial Public Class clsFirmwareThread
                     ' Continue For starts the next upload pass from ping and login.
                     For iCount = 0 To 15
                         eReturn = oSipSocket.PingFunction(szSendName, g_iPingMillisecondsTimeout)
-                        If eReturn = ErrorCode.Success Then
+                        If eReturn = ErrorCode.Ok Then
                             oDataLog.OperationLog(szSendName, "Ping count = " & iCount)
                             Threading.Thread.Sleep(1000)
 
                             eReturn = oSipSocket.PingFunction(szSendName, g_iPingMillisecondsTimeout)
-                            If eReturn = ErrorCode.Success Then
+                            If eReturn = ErrorCode.Ok Then
                                 oDataLog.OperationLog(szSendName, "Ping2 count = " & iCount)
                                 oDataLog.OperationLog(szSendName, "Device is found")
                                 Exit For
@@ -599,7 +668,7 @@ Partial Public Class clsFirmwareThread
                         Threading.Thread.Sleep(5000)
                     Next
 
-                    If eReturn = ErrorCode.Success Then
+                    If eReturn = ErrorCode.Ok Then
                         Continue For
                     End If
 
@@ -636,12 +705,12 @@ Partial Public Class clsFirmwareThread
                 End If
 
                 eReturn = oSipSocket.PingFunction(szSendName, g_iPingMillisecondsTimeout)
-                If eReturn = ErrorCode.Success Then
+                If eReturn = ErrorCode.Ok Then
                     oDataLog.OperationLog(szSendName, "Ping count = " & iCount)
                     Threading.Thread.Sleep(1000)
 
                     eReturn = oSipSocket.PingFunction(szSendName, g_iPingMillisecondsTimeout)
-                    If eReturn = ErrorCode.Success Then
+                    If eReturn = ErrorCode.Ok Then
                         oDataLog.OperationLog(szSendName, "Ping2 count = " & iCount)
                         oDataLog.OperationLog(szSendName, "Device is found")
                         Exit For
@@ -650,7 +719,7 @@ Partial Public Class clsFirmwareThread
                 myForm.WaitTimeOutFunc(5)
             Next
 
-            If eReturn <> ErrorCode.Success Then
+            If eReturn <> ErrorCode.Ok Then
                 If eReturn = ErrorCode.StopRequest Then
                     GoTo Exit_ThreadProc
                 Else
@@ -690,7 +759,7 @@ Phone_Firmware_Version_Already_Update:
 
                 eReturn = LoginWebPortalHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_eModelSeries, oPhoneInfo.m_bHttps, bWebRequestSuccess, oCookies, szPhoneBook)
 
-                If eReturn = ErrorCode.Success Then
+                If eReturn = ErrorCode.Ok Then
                     Exit For
                 End If
 
@@ -699,7 +768,7 @@ Phone_Firmware_Version_Already_Update:
 
             ' A failed login is only logged here. eReturn stays a failure and the run falls
             ' through to the result block.
-            If eReturn <> ErrorCode.Success Then
+            If eReturn <> ErrorCode.Ok Then
                 oDataLog.OperationLog(szSendName, "Web login error." & vbCrLf & szPhoneBook)
             Else
                 oDataLog.OperationLog(szSendName, "Login web portal again success ....")
@@ -727,14 +796,14 @@ Phone_Firmware_Version_Already_Update:
                     If oPhoneInfo.m_eModelSeries = ModelSeries.CTM_CL_Series Then
                         eReturn = ReadFirmwareVersionHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, bWebRequestSuccess, szMac, szPhoneModel, szCurrentFirmwareVersion, szDate, szLanguage, szFlashSuffix, szPhoneBook)
 
-                        If eReturn = ErrorCode.Success Then
+                        If eReturn = ErrorCode.Ok Then
                             Exit For
                         End If
                     Else
                         eReturn = ReadLsSeriesFirmwareVersionHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, oCookies, szMac, szPhoneModel, szCurrentFirmwareVersion, szDate, szLanguage, szModelNo, szPhoneBook)
                         szFlashSuffix = ""
 
-                        If eReturn = ErrorCode.Success Then
+                        If eReturn = ErrorCode.Ok Then
                             Exit For
                         End If
                     End If
@@ -775,7 +844,7 @@ Phone_Firmware_Version_Already_Update:
                         oPhoneInfo.m_szOperationHistory = "Uploading handset firmware..."
                         myCfgThreadForm.EditGridItemFunc(oPhoneInfo)
                         eReturn = UploadHsFirmware(szSendName, g_szLsSeriesHsFirmwareFilePath, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, oCookies, szPhoneBook)
-                        If eReturn <> ErrorCode.Success Then
+                        If eReturn <> ErrorCode.Ok Then
                             GoTo Exit_ThreadProc
                         End If
                     End If
@@ -788,7 +857,7 @@ Phone_Firmware_Version_Already_Update:
                         oPhoneInfo.m_szOperationHistory = "Uploading deskset/color handset firmware..."
                         myCfgThreadForm.EditGridItemFunc(oPhoneInfo)
                         eReturn = UploadDskFirmware(szSendName, g_szLsSeriesDskFirmwareFilePath, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, oCookies, szPhoneBook)
-                        If eReturn <> ErrorCode.Success Then
+                        If eReturn <> ErrorCode.Ok Then
                             GoTo Exit_ThreadProc
                         End If
                     End If
@@ -801,13 +870,13 @@ Phone_Firmware_Version_Already_Update:
                         oPhoneInfo.m_szOperationHistory = "Uploading MOH file ..."
                         myCfgThreadForm.EditGridItemFunc(oPhoneInfo)
                         eReturn = UploadMohFileStartHttpFunc(szSendName, g_szLsSeriesRemoteMohFilePath, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_eModelSeries, oPhoneInfo.m_bHttps, oCookies, bWebRequestSuccess, bFirstWebRequestSuccess, szPhoneBook)
-                        If eReturn <> ErrorCode.Success Then
+                        If eReturn <> ErrorCode.Ok Then
                             GoTo Exit_ThreadProc
                         End If
                     End If
 
                     'Get web portal home menu page information
-                    If eReturn = ErrorCode.Success Then 'Read CTM-Cl series web home menu page
+                    If eReturn = ErrorCode.Ok Then 'Read CTM-Cl series web home menu page
                         ' This collects line and registration details for the grid. In web mode,
                         ' CTM reads the home menu and then phone info, while LS reads phone info
                         ' with the session cookies. In telnet mode, GetDeviceInfoStatus supplies
@@ -827,12 +896,12 @@ Phone_Firmware_Version_Already_Update:
                                     End If
 
                                     eReturn = g_oFirmwareThread.ReadWebPortalHomeMenuHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, bWebRequestSuccess, bHandsetNum, bCordlessHandsetNum, bFirstWebRequestSuccess, bBlueToothMenu, szPhoneBook)
-                                    If eReturn = ErrorCode.Success Then
+                                    If eReturn = ErrorCode.Ok Then
                                         Exit For
                                     End If
                                 Next
 
-                                If eReturn <> ErrorCode.Success Then
+                                If eReturn <> ErrorCode.Ok Then
                                     oDataLog.OperationLog(szSendName, "Get home menu info fail." & vbCrLf & szPhoneBook)
                                     GoTo Exit_ThreadProc
                                 End If
@@ -849,7 +918,7 @@ Phone_Firmware_Version_Already_Update:
                                         GoTo Exit_ThreadProc
                                     End If
                                     eReturn = g_oFirmwareThread.ReadPhoneInfoHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, bHandsetNum, bCordlessHandsetNum, bBlueToothMenu, szLine1Extension, szLine2Extension, szRegisterGroup, bDeviceState, bLine1State, bBlueToothSupport, bBlueToothOn, szPhoneBook)
-                                    If eReturn = ErrorCode.Success Then
+                                    If eReturn = ErrorCode.Ok Then
                                         Exit For
                                     End If
                                 Next
@@ -868,7 +937,7 @@ Phone_Firmware_Version_Already_Update:
                                     eReturn = g_oFirmwareThread.ReadLsSeriesPhoneInfoHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, oCookies, szLine1Extension, szLine2Extension, szRegisterGroup, bLine1State, bBlueToothOn, szPhoneBook)
                                     bDeviceState = True 'Base model is always registered
                                     bBlueToothSupport = True
-                                    If eReturn = ErrorCode.Success Then
+                                    If eReturn = ErrorCode.Ok Then
                                         Exit For
                                     End If
                                 Next
@@ -880,7 +949,7 @@ Phone_Firmware_Version_Already_Update:
                                 End If
 
                                 eReturn = oSipSocket.TcpConnect(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd)
-                                If eReturn = ErrorCode.Success Then
+                                If eReturn = ErrorCode.Ok Then
                                     oDataLog.OperationLog(szSendName, "Telnet success ....")
                                     Exit For
                                 Else
@@ -890,7 +959,7 @@ Phone_Firmware_Version_Already_Update:
                                 End If
                             Next
 
-                            If eReturn = ErrorCode.Success Then
+                            If eReturn = ErrorCode.Ok Then
                                 Dim szTelnetModelNo As String = ""
                                 Dim szTelnetFirmwareVersion As String = ""
                                 Dim szTelnetMac As String = ""
@@ -907,14 +976,14 @@ Phone_Firmware_Version_Already_Update:
                                     End If
 
                                     eReturn = oSipSocket.GetDeviceInfoStatus(szSendName, szLine1Extension, szLine2Extension, szRegisterGroup, szTelnetModelNo, szPhoneModel, szTelnetFirmwareVersion, szTelnetMac, szTelnetDate, szTelnetLanguage, szTelnetIpAddress, bDeviceState, bLine1State, bLine2State, bBlueToothSupport, bBlueToothOn)
-                                    If eReturn = ErrorCode.Success Then
+                                    If eReturn = ErrorCode.Ok Then
                                         Exit For
                                     End If
                                 Next
                             End If
                         End If
 
-                        If eReturn = ErrorCode.Success Then
+                        If eReturn = ErrorCode.Ok Then
                             bPhoneInfoOK = True
                             If bDeviceState Then 'Registered
                                 If bLine1State Then
@@ -937,7 +1006,7 @@ Phone_Firmware_Version_Already_Update:
                             End If
                         End If
 
-                        If eReturn = ErrorCode.Success Then
+                        If eReturn = ErrorCode.Ok Then
                             If szCurrentFirmwareVersion <> "" Then
                                 oDataLog.OperationLog(szSendName, "The device base firmware version: '" & szCurrentFirmwareVersion & "'")
                                 ' With base update disabled, szDevLoadBaseFirmwarePath was never
@@ -987,7 +1056,7 @@ Exit_ThreadProc:
             myCfgThreadForm.ShowScanningIpClear(szSendName)
             oSipSocket.TcpClose()
 
-            If eReturn = ErrorCode.Success Then
+            If eReturn = ErrorCode.Ok Then
                 ' UpdateSipInfo returns the phone entry that receives the final status, and every
                 ' success branch writes the same "Upload success" text.
                 oPhoneInfo = myForm.UpdateSipInfo(szSendName, szLine1Extension, szLine2Extension, szRegisterGroup, szDeviceState, szCurrentFirmwareVersion, szDate, szLanguage, szPhoneModel, szModelNo, szBluetoothStatus)

@@ -8,7 +8,7 @@ Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
     Private Sub cmdStartChangeAllPwd_temp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdStartChangeAllPwd_temp.Click
-        g_iToolRunTimeStatus = eToolRunTimeStatus.UpdateAllPwd
+        g_iToolRunTimeStatus = RunTimeMode.UpdateRootPwd
         ' The button caption doubles as run state: "Apply" starts a run, and any other caption
         ' turns the click into a stop request.
         If cmdStartChangeAllPwd_temp.Text = "Apply" Then
@@ -53,7 +53,7 @@ Partial Public Class frmMain
                             ' in place.
                             ThreadPool.SetMaxThreads(g_iConcurrentThread, g_iConcurrentThread)
                             ButtonEnable(False, eButtonEnableCmd.cmdStartChangeAllPwd_temp)
-                            PrepareIpElementScan(eToolRunTimeStatus.UpdateAllPwd)
+                            PrepareIpElementScan(RunTimeMode.UpdateRootPwd)
                             Exit Sub
                         Else
                             Exit Sub
@@ -76,7 +76,7 @@ Partial Public Class frmMain
         End If
         ' Reached only when Apply ends at a validation message; the confirm, decline and stop
         ' paths all exit earlier.
-        g_iToolRunTimeStatus = eToolRunTimeStatus.Idle
+        g_iToolRunTimeStatus = RunTimeMode.Idle
     End Sub
 
     ''' <summary>
@@ -122,7 +122,7 @@ Partial Public Class frmMain
                     End If
                 End If
             End If
-            g_iToolRunTimeStatus = eToolRunTimeStatus.UpdateAllPwd
+            g_iToolRunTimeStatus = RunTimeMode.UpdateRootPwd
             StartChangePwd()
         Else
             g_bStopRequest = True
@@ -417,7 +417,7 @@ Partial Public Class frmMain
 
     Private Sub cmdPrintLogUpdate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPrintLogUpdate.Click
         If cmdPrintLogUpdate.Text = "Update" Then
-            g_iToolRunTimeStatus = eToolRunTimeStatus.UpdatePrintLog
+            g_iToolRunTimeStatus = RunTimeMode.ConfigPrintLog
             StartConfigPrintLog()
         Else
             g_bStopRequest = True
@@ -609,7 +609,7 @@ Partial Public Class frmMain
 
     Private Sub cmdPcapUpdate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPcapUpdate.Click
         If cmdPcapUpdate.Text = "Update" Then
-            g_iToolRunTimeStatus = eToolRunTimeStatus.UpdatePcap
+            g_iToolRunTimeStatus = RunTimeMode.ConfigPcapSettings
             StartConfigPcap()
         Else
             g_bStopRequest = True

@@ -297,7 +297,7 @@ Partial Public Class frmMain
             If (iCountProperModelIp = 0) Then Return
             Dim szIpList(iCountProperModelIp - 1) As String
             Dim i1 As Integer = 0
-            g_iToolRunTimeStatus = ToolRunTimeStatus.DeleteAllHs
+            g_iToolRunTimeStatus = RunTimeMode.DeviceReboot
 
             ' The stop flag is cleared before the run starts, so a stop left over from an earlier
             ' run cannot cancel this one.
@@ -365,7 +365,7 @@ Partial Public Class frmMain
             If (iCountProperModelIp = 0) Then Return
             Dim szIpList(iCountProperModelIp - 1) As String
             Dim i1 As Integer = 0
-            g_iToolRunTimeStatus = ToolRunTimeStatus.DeleteAllHs
+            g_iToolRunTimeStatus = RunTimeMode.DeviceReboot
 
             g_bStopRequest = False
 

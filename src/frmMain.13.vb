@@ -10,10 +10,9 @@ Partial Class frmMain
     Public WithEvents chkEnableLsSeriesDskFirmwareUpdate As System.Windows.Forms.CheckBox
 
     ''' <summary>
-    ''' Both delegates take no arguments and return nothing, so only parameterless Subs can be bound
-    ''' to them.
+    ''' This delegate takes no arguments and returns nothing, so only parameterless Subs can be bound
+    ''' to it.
     ''' </summary>
     Private Delegate Sub m_delGuiSelectMonitorScanIpRangeTableRow()
-    Private Delegate Sub m_delGuiShowMainWindow()
 
 End Class

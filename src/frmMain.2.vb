@@ -19,7 +19,7 @@ Partial Public Class frmMain
         'Check file existed
         If CheckFileExist(szFilePath) = False Then
             'file does not found, create new one
-            If CreateSHPToolFile() <> ErrorCode.FUNCTION_SUCCESS Then
+            If CreateSHPToolFile() <> ErrorCode.Ok Then
                 MsgBox("Error: Fail to write settings", MsgBoxStyle.Exclamation, g_szMsgBoxTitle)
                 Return False
             End If
@@ -271,7 +271,7 @@ Partial Public Class frmMain
             File.Delete(g_szHsCustomMenuForPushConfigFilePath)
         End If
         ' The mode has to be set before ShowDialog, which does not return until the dialog closes.
-        g_iHsMenuConfigMode = enuHsMenuConfigMode.HS_MENU_CONFIG_MODE_LS_SERIES_CONFIG_PUSHING
+        g_iHsMenuConfigMode = HsMenuConfigMode.PushConfig
         frmConfigHsMenu.ShowDialog()
 
     End Sub
@@ -299,7 +299,7 @@ Partial Public Class frmMain
                 End If
             End If
 
-            g_iToolRunTimeStatus = enuToolRunTimeStatus.TOOL_RUNTIME_STATUS_PUSH_GOLDEN_CONFIG_TO_SIP_ACCOUNT
+            g_iToolRunTimeStatus = RunTimeMode.UpdateDeviceCfg
             'Start push configuration
             StartWriteCfg()
         Else
@@ -383,7 +383,7 @@ Partial Public Class frmMain
                     If CheckFileExist(g_szGoldenCtmClSeriesCfgFolderPath) = True Then
                         'check the config file format
                         eCheckIpExistRet = CheckFileContent(g_szGoldenCtmClSeriesCfgFolderPath, "appl_version_log.cfg.ModelNumber", szReturn)
-                        If eCheckIpExistRet <> ErrorCode.FUNCTION_SUCCESS Then
+                        If eCheckIpExistRet <> ErrorCode.Ok Then
                             'incorrect format of the golden config file
                             MsgBox("Invalid format of golden configuration file in CTM and CL series." & vbCrLf & "Error[" & eCheckIpExistRet.ToString & "]", MsgBoxStyle.OkOnly, g_szMsgBoxTitle)
                             Exit Sub
@@ -411,7 +411,7 @@ Partial Public Class frmMain
                 If CheckFileExist(g_szGoldenLsSeriesCfgFolderPath) = True Then
                     'check the config file format
                     eCheckIpExistRet = CheckFileContent(g_szGoldenLsSeriesCfgFolderPath, "sip_account.1.user_id", szReturn)
-                    If eCheckIpExistRet <> ErrorCode.FUNCTION_SUCCESS Then
+                    If eCheckIpExistRet <> ErrorCode.Ok Then
                         'incorrect format of the golden config file
                         MsgBox("Invalid format of golden configuration file in LS series." & vbCrLf & "Error[" & eCheckIpExistRet.ToString & "]", MsgBoxStyle.OkOnly, g_szMsgBoxTitle)
                         Exit Sub
@@ -488,7 +488,7 @@ Partial Public Class frmMain
                 End If
             End If
 
-            g_iToolRunTimeStatus = enuToolRunTimeStatus.TOOL_RUNTIME_STATUS_PUSH_GOLDEN_CONFIG_TO_SIP_ACCOUNT
+            g_iToolRunTimeStatus = RunTimeMode.UpdateDeviceCfg
             'Start import configuration
             StartImportCfg()
         Else
@@ -563,7 +563,7 @@ Partial Public Class frmMain
     'update parameter in .cfg base on IP range selection
     Private Sub cmdEditCfgParam_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdEditCfgParam.Click
         If cmdEditCfgParam.Text = "Update" Then
-            g_iToolRunTimeStatus = enuToolRunTimeStatus.TOOL_RUNTIME_STATUS_EDIT_DEVICE_CONFIG_FIELD_AND_PARAM
+            g_iToolRunTimeStatus = RunTimeMode.EditDeviceCfgParam
             'Start Edit device's config parameter
             StartEditCfgParam()
         Else

@@ -265,7 +265,7 @@ Partial Public Class frmMain
             ' caption means a run is active, so the click becomes a stop request.
             If cmdLoadFirmware.Text = "Update" Then
                 ' The run status is set here. This method does not set it back on any exit path.
-                g_iToolRunTimeStatus = eToolRunTimeStatus.FIRMWARE_UPDATE
+                g_iToolRunTimeStatus = RunTimeMode.UpdateFirmware
                 StartLoadFirmware()
             Else
                 ' The stop flag is raised first, before any of the UI changes below.
@@ -322,7 +322,7 @@ Partial Public Class frmMain
         End If
         If chkEnableCtmClSeriesFirmwareUpdate.Checked Then
             ' szError is filled by CheckFileFormat and shown as the whole message.
-            If Not CheckFileFormat(g_szCtmClSeriesFirmwareFilePath, clsSipPhone.eModelSeries.eCtmClSeries, szError) Then
+            If Not CheckFileFormat(g_szCtmClSeriesFirmwareFilePath, ModelSeries.CTM_CL_Series, szError) Then
                 MsgBox(szError, , g_szMsgBoxTitle)
                 Exit Sub
             End If
@@ -332,7 +332,7 @@ Partial Public Class frmMain
             End If
         End If
         If chkEnableLsSeriesFirmwareUpdate.Checked Then
-            If Not CheckFileFormat(g_szLsSeriesFirmwareFilePath, clsSipPhone.eModelSeries.eLsSeries, szError) Then
+            If Not CheckFileFormat(g_szLsSeriesFirmwareFilePath, ModelSeries.LS_Series, szError) Then
                 MsgBox(szError, , g_szMsgBoxTitle)
                 Exit Sub
             End If
@@ -343,7 +343,7 @@ Partial Public Class frmMain
         End If
         If chkEnableLsSeriesHsFirmwareUpdate.Checked Then
             ' Handset firmware is checked against the LS series format, the same as base firmware.
-            If Not CheckFileFormat(g_szLsSeriesHsFirmwareFilePath, clsSipPhone.eModelSeries.eLsSeries, szError) Then
+            If Not CheckFileFormat(g_szLsSeriesHsFirmwareFilePath, ModelSeries.LS_Series, szError) Then
                 MsgBox(szError, , g_szMsgBoxTitle)
                 Exit Sub
             End If
@@ -354,7 +354,7 @@ Partial Public Class frmMain
         End If
         If chkEnableLsSeriesDskFirmwareUpdate.Checked Then
             ' Deskset firmware is also checked against the LS series format.
-            If Not CheckFileFormat(g_szLsSeriesDskFirmwareFilePath, clsSipPhone.eModelSeries.eLsSeries, szError) Then
+            If Not CheckFileFormat(g_szLsSeriesDskFirmwareFilePath, ModelSeries.LS_Series, szError) Then
                 MsgBox(szError, , g_szMsgBoxTitle)
                 Exit Sub
             End If
@@ -514,9 +514,9 @@ Partial Public Class frmMain
     Private Sub ConfigFileGeneratorOption66ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ConfigFileGeneratorOption66ToolStripMenuItem.Click
         ' ShowDialog is modal, so the reset to SELECT_FUNCTION runs only after the generator
         ' window closes.
-        g_iToolRunTimeStatus = eToolRunTimeStatus.GENERATE_CONFIG_FILE
+        g_iToolRunTimeStatus = RunTimeMode.CfgFileGenerate
         frmConfigGenerate.ShowDialog()
-        g_iToolRunTimeStatus = eToolRunTimeStatus.SELECT_FUNCTION
+        g_iToolRunTimeStatus = RunTimeMode.Idle
     End Sub
 
     Private Sub NewMasterFileToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles NewMasterFileToolStripMenuItem.Click
@@ -525,20 +525,20 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub UserSettingsExcelGeneratorToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles UserSettingsExcelGeneratorToolStripMenuItem.Click
-        g_iToolRunTimeStatus = eToolRunTimeStatus.EXPORT_USER_SETTINGS
+        g_iToolRunTimeStatus = RunTimeMode.UserSettingExcelGenerate
         frmUserSettingGenerator.ShowDialog()
-        g_iToolRunTimeStatus = eToolRunTimeStatus.SELECT_FUNCTION
+        g_iToolRunTimeStatus = RunTimeMode.Idle
     End Sub
     Private Sub ConfigFileGeneratorToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ConfigFileGeneratorToolStripMenuItem.Click
-        g_iToolRunTimeStatus = eToolRunTimeStatus.GENERATE_CONFIG_FILE
+        g_iToolRunTimeStatus = RunTimeMode.CfgFileGenerate
         frmConfigExportAndGenerate.ShowDialog()
-        g_iToolRunTimeStatus = eToolRunTimeStatus.SELECT_FUNCTION
+        g_iToolRunTimeStatus = RunTimeMode.Idle
     End Sub
 
     Private Sub HandsetConfigFileGeneratorToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles HandsetConfigFileGeneratorToolStripMenuItem.Click
-        g_iToolRunTimeStatus = eToolRunTimeStatus.EXPORT_HS_CONFIG_FILES
+        g_iToolRunTimeStatus = RunTimeMode.HsConfigFileGenerate
         frmHsConfigFileGenerate.ShowDialog()
-        g_iToolRunTimeStatus = eToolRunTimeStatus.SELECT_FUNCTION
+        g_iToolRunTimeStatus = RunTimeMode.Idle
     End Sub
 
     Private Sub SyslogServerToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SyslogServerToolStripMenuItem.Click
@@ -628,7 +628,7 @@ Partial Public Class frmMain
         Dim bDialogShow As Boolean = False
         ' Only the CTM/CL series uses the CTM/CL password. Every other series value falls to the
         ' LS password.
-        If oSipPhone.m_eModelSeries = clsSipPhone.eModelSeries.eCtmClSeries Then
+        If oSipPhone.m_eModelSeries = ModelSeries.CTM_CL_Series Then
             If g_szLoginCtmClSeriesAdminPwd = "" Then
                 bDialogShow = True
             End If

@@ -873,7 +873,7 @@ Partial Public Class frmMain
 
         ' The run status is set last, after all settings are parsed and all controls are in their
         ' starting state.
-        g_iToolRunTimeStatus = EToolRunTimeStatus.TOOL_INIT
+        g_iToolRunTimeStatus = RunTimeMode.Idle
 
         ' Records the window state as it is after setup, for later comparison with the form's
         ' state.

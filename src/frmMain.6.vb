@@ -406,13 +406,6 @@ Partial Public Class frmMain
         tabProvisioningControl.TabPages.Add(tabAdminConfig)
         tabProvisioningControl.TabPages.Add(tabPrintLog)
 
-        tabProvisioningControl.TabPages(0) = tabLoadConfigFile
-        tabProvisioningControl.TabPages(1) = TabEditConfig
-        tabProvisioningControl.TabPages(2) = tabLoadFirmware
-        tabProvisioningControl.TabPages(3) = tabMonitor
-        tabProvisioningControl.TabPages(4) = tabAdminConfig
-        tabProvisioningControl.TabPages(5) = tabPrintLog
-
         tabProvisioningControl.Refresh()
 
         NewMasterFileToolStripMenuItem.Visible = True
@@ -458,13 +451,6 @@ Partial Public Class frmMain
             tabProvisioningControl.TabPages.Add(tabAdminConfig)
             tabProvisioningControl.TabPages.Add(tabPrintLog)
 
-            tabProvisioningControl.TabPages(0) = tabLoadConfigFile
-            tabProvisioningControl.TabPages(1) = TabEditConfig
-            tabProvisioningControl.TabPages(2) = tabLoadFirmware
-            tabProvisioningControl.TabPages(3) = tabMonitor
-            tabProvisioningControl.TabPages(4) = tabAdminConfig
-            tabProvisioningControl.TabPages(5) = tabPrintLog
-
         Else
 
             tabProvisioningControl.TabPages.Clear()
@@ -474,12 +460,6 @@ Partial Public Class frmMain
             tabProvisioningControl.TabPages.Add(tabMonitor)
             tabProvisioningControl.TabPages.Add(tabAdminConfig)
             tabProvisioningControl.TabPages.Add(tabPrintLog)
-
-            tabProvisioningControl.TabPages(0) = tabLoadConfigFile
-            tabProvisioningControl.TabPages(1) = tabLoadFirmware
-            tabProvisioningControl.TabPages(2) = tabMonitor
-            tabProvisioningControl.TabPages(3) = tabAdminConfig
-            tabProvisioningControl.TabPages(4) = tabPrintLog
 
         End If
 
@@ -524,13 +504,6 @@ Partial Public Class frmMain
             tabProvisioningControl.TabPages.Add(tabAdminConfig)
             tabProvisioningControl.TabPages.Add(tabPrintLog)
 
-            tabProvisioningControl.TabPages(0) = tabLoadConfigFile
-            tabProvisioningControl.TabPages(1) = TabEditConfig
-            tabProvisioningControl.TabPages(2) = tabLoadFirmware
-            tabProvisioningControl.TabPages(3) = tabMonitor
-            tabProvisioningControl.TabPages(4) = tabAdminConfig
-            tabProvisioningControl.TabPages(5) = tabPrintLog
-
         Else
 
             tabProvisioningControl.TabPages.Clear()
@@ -540,12 +513,6 @@ Partial Public Class frmMain
             tabProvisioningControl.TabPages.Add(tabMonitor)
             tabProvisioningControl.TabPages.Add(tabAdminConfig)
             tabProvisioningControl.TabPages.Add(tabPrintLog)
-
-            tabProvisioningControl.TabPages(0) = tabLoadConfigFile
-            tabProvisioningControl.TabPages(1) = tabLoadFirmware
-            tabProvisioningControl.TabPages(2) = tabMonitor
-            tabProvisioningControl.TabPages(3) = tabAdminConfig
-            tabProvisioningControl.TabPages(4) = tabPrintLog
 
         End If
 

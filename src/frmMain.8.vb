@@ -328,7 +328,7 @@ Partial Public Class frmMain
     Private Sub cmdManualScanNow_Click(sender As Object, e As EventArgs) Handles cmdManualScanNow.Click
 
         Dim eRet As ErrorCode
-        g_iToolRunTimeStatus = ToolRunTimeStatus.ManualScan
+        g_iToolRunTimeStatus = RunTimeMode.ManualScan
 
         If Me.dgvMonitorIpRange.RowCount > 0 Then
             If Me.dgvMonitorIpRange.SelectedRows.Count > 0 Then
@@ -360,7 +360,7 @@ Partial Public Class frmMain
                             ' This limits both worker and I/O completion threads. The thread pool
                             ' ignores the call when the value is below the processor count.
                             ThreadPool.SetMaxThreads(g_iConcurrentThread, g_iConcurrentThread)
-                            PrepareIpElementScan(ToolRunTimeStatus.ManualScan)
+                            PrepareIpElementScan(RunTimeMode.ManualScan)
                             Exit Sub
                         Else
                             MsgBox("'" & Me.txtScanMasterConfigFilePath.Text & "'" & ControlChars.CrLf &
@@ -386,7 +386,7 @@ Partial Public Class frmMain
                     lblScannedDeviceCount.Text = "0 unit(s)"
 
                     ThreadPool.SetMaxThreads(g_iConcurrentThread, g_iConcurrentThread)
-                    PrepareIpElementScan(ToolRunTimeStatus.ManualScan)
+                    PrepareIpElementScan(RunTimeMode.ManualScan)
                     Exit Sub
 
                 End If
@@ -397,7 +397,7 @@ Partial Public Class frmMain
             MsgBox("Please enter IP address(s).",, g_szMsgBoxTitle)
         End If
 
-        g_iToolRunTimeStatus = ToolRunTimeStatus.Idle
+        g_iToolRunTimeStatus = RunTimeMode.Idle
 
     End Sub
 

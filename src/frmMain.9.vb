@@ -23,7 +23,7 @@ Partial Public Class frmMain
                         Exit Sub
                     End If
                 End If
-                g_iToolRunTimeStatus = ToolRunTimeStaus.ScheduleScanWorking
+                g_iToolRunTimeStatus = RunTimeMode.ScheduleScan
                 If txtTimeSlot.Text = "" Then
                     ScheduleScanTimer.Stop()
                 End If
@@ -32,7 +32,7 @@ Partial Public Class frmMain
                 ButtonEnable(False, ECurrentButton.cmdSipPhoneScan)
                 lblScannedDeviceCount.Text = "0 unit(s)"
                 SaveIpRangeSelectionIndex()
-                PrepareIpElementScan(ToolRunTimeStaus.ScheduleScanWorking)
+                PrepareIpElementScan(RunTimeMode.ScheduleScan)
             Else
                 'Show Error
                 StopScheduleScanFunc()
@@ -46,7 +46,7 @@ Partial Public Class frmMain
     Private Function CanScheduleScan() As Boolean
 
         If g_bScheduleScanMode = True Then
-            If g_iToolRunTimeStatus = ToolRunTimeStaus.NoAction Then
+            If g_iToolRunTimeStatus = RunTimeMode.Idle Then
                 Return True
             Else
                 Return False
@@ -580,7 +580,7 @@ Partial Public Class frmMain
                 'Check if Ip Address having a Ip format data
                 If row.Cells(ESipPhoneStatus.IPAddress).Value.ToString() <> "" Then
                     iCheckedDeviceCount = iCheckedDeviceCount + 1
-                    If row.Cells(ESipPhoneStatus.ModelName).Value.ToString() = ModelSeries.LS_Series.ToString Then
+                    If row.Cells(ESipPhoneStatus.ModelSeries).Value.ToString() = ModelSeries.LS_Series.ToString Then
                         bModelLSIsChecked = True
                     Else
                         bNonLSModelIsChecked = True
@@ -605,7 +605,7 @@ Partial Public Class frmMain
             Else
                 Dim listReturnCode(iCheckedDeviceCount - 1) As String
                 Dim iCount As Integer = 0
-                g_iToolRunTimeStatus = ToolRunTimeStaus.RebootWorking
+                g_iToolRunTimeStatus = RunTimeMode.DeviceReboot
                 g_bStopRequest = False
 
                 If dgvSipPhone.Rows.Count > 0 Then

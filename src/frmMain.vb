@@ -221,10 +221,6 @@ Partial Public Class frmMain
         tabProvisioningControl.TabPages.Add(tabLoadFirmware)
         tabProvisioningControl.TabPages.Add(tabMonitor)
         tabProvisioningControl.TabPages.Add(tabAdminConfig)
-        tabProvisioningControl.TabPages(0) = tabLoadConfigFile
-        tabProvisioningControl.TabPages(1) = tabLoadFirmware
-        tabProvisioningControl.TabPages(2) = tabMonitor
-        tabProvisioningControl.TabPages(3) = tabAdminConfig
         tabProvisioningControl.Refresh()
     End Sub
 

@@ -120,7 +120,7 @@ Public Class frmMasterFileGenerate
         SyncLock oAccessExcelLock
             ' Passes the enum member's name as text, not its numeric value.
             RetCode = g_SL.ReadExcelDefaultPage(szSource, ModelSeries.CTM_CL_Series.ToString, arrValue, arrItem, strMsg)
-            If RetCode <> ErrorCode.ER_SUCCESS Then
+            If RetCode <> ErrorCode.Ok Then
                 MsgBox(String.Concat("Error: [", RetCode.ToString, "] Create master file fail."), MsgBoxStyle.OkOnly, g_szMsgBoxTitle)
                 GoTo EnableButtons
             End If
@@ -128,7 +128,7 @@ Public Class frmMasterFileGenerate
             ' Fills the target's "DefaultValues" sheet with the values and items just read from
             ' the source.
             RetCode = g_SL.WriteExcelAll(szTarget, "DefaultValues", arrValue, arrItem, strMsg)
-            If RetCode <> ErrorCode.ER_SUCCESS Then
+            If RetCode <> ErrorCode.Ok Then
                 MsgBox(String.Concat("Error: [", RetCode.ToString, "] Write spreadsheet 'DefaultValues$' fail."), MsgBoxStyle.OkOnly, g_szMsgBoxTitle)
             End If
 

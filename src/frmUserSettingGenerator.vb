@@ -339,18 +339,18 @@ FuncErrorEnd:
         If lstCtmClHeaderList.Enabled And lstLsHeaderList.Enabled Then
             aszHeaderList = HeaderFilter(ModelSeries.CTM_CL_Series.ToString, m_aszNewHeader)
             iRet = g_SL.CreateExcelSheet(szOutputExcelFile, ModelSeries.CTM_CL_Series.ToString, aszHeaderList, ResultMsg)
-            If iRet <> ErrorCode.ERROR_SUCCESS Then
+            If iRet <> ErrorCode.Ok Then
                 DoShowMsgBox("Error: " & "[" & iRet.ToString & "] " & "Create spreadsheet '" & ModelSeries.CTM_CL_Series.ToString & "' fail.")
                 GoTo FuncErrorEnd
             Else
                 aszHeaderList = HeaderFilter(ModelSeries.LS_Series.ToString, m_aszNewHeader)
                 iRet = g_SL.AddSheet(szOutputExcelFile, ModelSeries.LS_Series.ToString, aszHeaderList, ResultMsg)
-                If iRet <> ErrorCode.ERROR_SUCCESS Then
+                If iRet <> ErrorCode.Ok Then
                     DoShowMsgBox("Error: " & "[" & iRet.ToString & "] " & "Add spreadsheet '" & ModelSeries.LS_Series.ToString.ToString & "' fail.")
                     GoTo FuncErrorEnd
                 Else
                     iRet = g_SL.SelectSheet(szOutputExcelFile, ModelSeries.CTM_CL_Series.ToString, ResultMsg)
-                    If iRet <> ErrorCode.ERROR_SUCCESS Then
+                    If iRet <> ErrorCode.Ok Then
                         DoShowMsgBox("Error: " & "[" & iRet.ToString & "] " & "Select spreadsheet '" & ModelSeries.CTM_CL_Series.ToString.ToString & "' fail.")
                         GoTo FuncErrorEnd
                     End If
@@ -359,17 +359,17 @@ FuncErrorEnd:
         ElseIf lstCtmClHeaderList.Enabled Then
             aszHeaderList = HeaderFilter(ModelSeries.CTM_CL_Series.ToString, m_aszNewHeader)
             iRet = g_SL.CreateExcelSheet(szOutputExcelFile, ModelSeries.CTM_CL_Series.ToString, aszHeaderList, ResultMsg)
-            If iRet <> ErrorCode.ERROR_SUCCESS Then
+            If iRet <> ErrorCode.Ok Then
                 DoShowMsgBox("Error: " & "[" & iRet.ToString & "] " & "Create spreadsheet '" & ModelSeries.CTM_CL_Series.ToString & "' fail.")
                 GoTo FuncErrorEnd
             Else
                 iRet = g_SL.AddBlankSheet(szOutputExcelFile, ModelSeries.LS_Series.ToString, ResultMsg)
-                If iRet <> ErrorCode.ERROR_SUCCESS Then
+                If iRet <> ErrorCode.Ok Then
                     DoShowMsgBox("Error: " & "[" & iRet.ToString & "] " & "Add spreadsheet '" & ModelSeries.LS_Series.ToString.ToString & "' fail.")
                     GoTo FuncErrorEnd
                 Else
                     iRet = g_SL.SelectSheet(szOutputExcelFile, ModelSeries.CTM_CL_Series.ToString, ResultMsg)
-                    If iRet <> ErrorCode.ERROR_SUCCESS Then
+                    If iRet <> ErrorCode.Ok Then
                         DoShowMsgBox("Error: " & "[" & iRet.ToString & "] " & "Select spreadsheet '" & ModelSeries.CTM_CL_Series.ToString.ToString & "' fail.")
                         GoTo FuncErrorEnd
                     End If
@@ -378,24 +378,24 @@ FuncErrorEnd:
         ElseIf lstLsHeaderList.Enabled Then
             aszHeaderList = HeaderFilter(ModelSeries.LS_Series.ToString, m_aszNewHeader)
             iRet = g_SL.CreateExcelSheet(szOutputExcelFile, ModelSeries.LS_Series.ToString, aszHeaderList, ResultMsg)
-            If iRet <> ErrorCode.ERROR_SUCCESS Then
+            If iRet <> ErrorCode.Ok Then
                 DoShowMsgBox("Error: " & "[" & iRet.ToString & "] " & "Create spreadsheet '" & ModelSeries.LS_Series.ToString & "' fail.")
                 GoTo FuncErrorEnd
             Else
                 iRet = g_SL.AddBlankSheet(szOutputExcelFile, ModelSeries.CTM_CL_Series.ToString, ResultMsg)
-                If iRet <> ErrorCode.ERROR_SUCCESS Then
+                If iRet <> ErrorCode.Ok Then
                     DoShowMsgBox("Error: " & "[" & iRet.ToString & "] " & "Add spreadsheet '" & ModelSeries.CTM_CL_Series.ToString.ToString & "' fail.")
                     GoTo FuncErrorEnd
                 Else
                     iRet = g_SL.SelectSheet(szOutputExcelFile, ModelSeries.LS_Series.ToString, ResultMsg)
-                    If iRet <> ErrorCode.ERROR_SUCCESS Then
+                    If iRet <> ErrorCode.Ok Then
                         DoShowMsgBox("Error: " & "[" & iRet.ToString & "] " & "Select spreadsheet '" & ModelSeries.LS_Series.ToString.ToString & "' fail.")
                         GoTo FuncErrorEnd
                     End If
                 End If
             End If
         End If
-        If iRet = ErrorCode.ERROR_SUCCESS Then
+        If iRet = ErrorCode.Ok Then
             DoShowMsgBox("Operation Finished." & vbCrLf _
                          & "[" & szOutputExcelFile & "] is created.")
         End If

@@ -410,6 +410,34 @@ Public Module modGlobal
         PushConfig
     End Enum
 
+    ''' <summary>
+    ''' Station numbers that frmMain.ButtonEnable takes (0 to 10), named after the job or button
+    ''' that locks the controls.
+    ''' </summary>
+    Public Enum eButtonEnableCmd
+        cmdStartChangeAllPwd_temp = 6
+        cmdStartChangeAllPwd = 7
+        cmdPrintLogUpdate = 8
+    End Enum
+
+    Public Enum ECurrentButton
+        cmdSipPhoneScan = 4
+        cmdDeviceReboot = 5
+    End Enum
+
+    Public Enum ButtonEnableMode
+        DisableAll = 4
+    End Enum
+
+    Public Enum DeviceStateGUI
+        Cancel = 5
+    End Enum
+
+    Public Enum enuSelectedTabPageIndex
+        TAB_PAGE_INDEX_IMPORT_CONFIG_IP_RANGE = 1
+        TAB_PAGE_INDEX_EDIT_CONFIG_PARAM = 2
+    End Enum
+
     Public Enum HsHotelIconMode
         MMC_HOTEL_ICON_MODE_SMALL = 0
         MMC_HOTEL_ICON_MODE_LARGE = 1
