@@ -656,6 +656,16 @@ Partial Public Class frmMain
     End Function
 
     Private Sub cmdDeviceOpenWebPortal_Click(sender As Object, e As EventArgs) Handles cmdDeviceOpenWebPortal.Click
+        If dgvSipPhone.SelectedRows.Count = 0 Then
+            MsgBox(ERR_MSG_SELECT_TARGET_DEVICES, , g_szMsgBoxTitle)
+            Exit Sub
+        End If
+        Dim szSipPhoneIp As String = dgvSipPhone.SelectedRows(0).Cells(ESipPhoneStatus.IPAddress).Value.ToString()
+        If g_dictSipPhone.ContainsKey(szSipPhoneIp) = False Then
+            MsgBox("Please refresh all devices", , g_szMsgBoxTitle)
+        ElseIf checkAndReEnterDevicePwd(g_dictSipPhone(szSipPhoneIp)) <> Windows.Forms.DialogResult.Cancel Then
+            ShowSipPhoneWebPortal(szSipPhoneIp, g_dictSipPhone(szSipPhoneIp))
+        End If
     End Sub
 
 End Class

@@ -1,0 +1,15 @@
+#!/usr/bin/env bash
+# Installs what the build and the tests need (Debian, as root), builds, starts the test hosts
+# (Xvfb, the phone stand-ins, a local SMTP server) and runs the tests.
+set -e
+cd "$(dirname "$0")/.."
+export DEBIAN_FRONTEND=noninteractive
+apt-get update -qq
+apt-get install -y -qq mono-complete xvfb lzma-alone python3-aiosmtpd xdg-utils iproute2 openssl socat xterm >/dev/null
+dotnet build src/CynoRel.vbproj
+export DISPLAY=${DISPLAY:-:99} MONO_IOMAP=all
+pgrep -x Xvfb >/dev/null || { Xvfb "$DISPLAY" -screen 0 1280x1024x24 >/dev/null 2>&1 & sleep 2; }
+bash stubs/phone/phones.sh
+mkdir -p /tmp/cynorel-mail
+pgrep -f "aiosmtpd.*2525" >/dev/null || { /usr/bin/python3 -m aiosmtpd -n -l 127.0.0.1:2525 -c aiosmtpd.handlers.Mailbox /tmp/cynorel-mail >/dev/null 2>&1 & }
+dotnet test tests
