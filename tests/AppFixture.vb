@@ -4,20 +4,36 @@
 ''' wait for the workers, which reach the form through Invoke.
 ''' </summary>
 Public Class AppFixture
-    Public Shared ReadOnly Property Form As frmMain
+    Private Shared ReadOnly s_oForm As New Lazy(Of frmMain)(AddressOf Start)
 
-    Shared Sub New()
+    Public Shared ReadOnly Property Form As frmMain
+        Get
+            Return s_oForm.Value
+        End Get
+    End Property
+
+    Private Shared Function Start() As frmMain
+        ' A fresh data folder, as on a first start: the settings come from the embedded
+        ' SHPTool.txt, and the data files that the build ships are copied in.
+        Dim szDataPath As String = Directory.GetParent(FileIO.SpecialDirectories.AllUsersApplicationData).FullName
+        Directory.Delete(szDataPath, True)
+        Directory.CreateDirectory(szDataPath)
+        For Each szFile As String In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data"))
+            File.Copy(szFile, Path.Combine(szDataPath, Path.GetFileName(szFile)))
+        Next
+        Dim oForm As frmMain = Nothing
         Dim oReady As New ManualResetEvent(False)
         Dim oUi As New Thread(Sub()
-                                  _Form = New frmMain()
-                                  AddHandler _Form.Shown, Sub() oReady.Set()
-                                  Application.Run(_Form)
+                                  oForm = New frmMain()
+                                  AddHandler oForm.Shown, Sub() oReady.Set()
+                                  Application.Run(oForm)
                               End Sub)
         oUi.SetApartmentState(ApartmentState.STA)
         oUi.IsBackground = True
         oUi.Start()
         If Not oReady.WaitOne(120000) Then Throw New TimeoutException("frmMain did not start")
-    End Sub
+        Return oForm
+    End Function
 
     ''' <summary>Runs the action on the form's thread and returns when it is done.</summary>
     Public Shared Sub OnUi(oAction As Action)
