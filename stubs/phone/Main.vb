@@ -40,8 +40,11 @@ Public Module Program
         If O("cert") <> "" Then Cert = New X509Certificate2(O("cert"), O("certpwd"), X509KeyStorageFlags.Exportable)
         If O("telnet", If(IsLs, "0", "1")) = "1" Then Listen(23, Sub(c) Telnet.Serve(c))
         If O("http", "1") = "1" Then Listen(80, Sub(c) Web.Serve(c, False))
-        If O("https", If(IsLs, "1", "0")) = "1" Then Listen(443, Sub(c) Web.Serve(c, True))
-        Console.WriteLine("phone {0} {1} up: MAC {2} FW {3} user {4}", Ip, If(IsLs, "LS", "CTM/CL"), O("mac"), Fw(), User)
+        If O("https", If(IsLs, "1", "0")) = "1" Then
+            If Cert Is Nothing Then Console.Error.WriteLine("--https 1 needs --cert F.p12 [--certpwd P]") : Environment.Exit(2)
+            Listen(443, Sub(c) Web.Serve(c, True))
+        End If
+        Console.WriteLine("phone {0} {1} up: MAC {2} FW {3} user {4}", Ip, If(IsLs, "LS", "CTM/CL"), Info("MAC"), Fw(), User)
         Thread.Sleep(Timeout.Infinite)
     End Sub
 
@@ -91,7 +94,7 @@ Public Module Program
                                 SyncLock Conns
                                     For Each c In Conns.ToArray() : c.Close() : Next
                                 End SyncLock
-                                Web.Sessions.Clear()
+                                SyncLock Web.Sessions : Web.Sessions.Clear() : End SyncLock
                                 Thread.Sleep(CInt(CDbl(O("dark", "8")) * 1000))
                                 SyncLock L : WriteRegStatus() : End SyncLock
                                 If ifc <> "" Then Run("ip", "link set " & ifc & " up")
@@ -138,7 +141,7 @@ Public Module Program
         If Not Fs.TryGetValue(CfgDir & "/" & file, text) Then Return ""
         For Each ln In text.Split(ChrW(10))
             Dim i = ln.IndexOf("="c)
-            If i > 0 AndAlso ln.Substring(0, i).Trim = key Then Return ln.Substring(i + 1).Trim.Trim(""""c, ChrW(13))
+            If i > 0 AndAlso ln.Substring(0, i).Trim = key Then Return ln.Substring(i + 1).Trim.Trim(""""c)
         Next
         Return ""
     End Function
@@ -158,8 +161,11 @@ Public Module Program
         PutFile(path, String.Join(vbLf, lines) & vbLf)
     End Sub
 
+    Function Info(key As String) As String
+        Return Cfg("appl_version_log.cfg", key)
+    End Function
     Function Fw() As String
-        Return Cfg("appl_version_log.cfg", "FirmwareVersion")
+        Return Info("FirmwareVersion")
     End Function
     Function Ext(n As Integer) As String
         Return Cfg("SIP_account_" & n & ".cfg", "user_name")
@@ -187,7 +193,7 @@ Public Module Program
     End Sub
 
     Sub WriteRegStatus()
-        PutFile("/mnt/flash/sip_account_reg_status", "MAC_Id=" & O("mac") & vbLf & "FW_Version=" & Fw() & vbLf &
+        PutFile("/mnt/flash/sip_account_reg_status", "MAC_Id=" & Info("MAC") & vbLf & "FW_Version=" & Fw() & vbLf &
                 "Account_1=" & Ext(1) & vbLf & "Account_2=" & Ext(2) & vbLf &
                 "Account_1_Status=" & If(Registered(1), 1, 0) & vbLf & "Account_2_Status=" & If(Lines() = 2 AndAlso Registered(2), 1, 0) & vbLf)
     End Sub
@@ -198,7 +204,7 @@ Public Module Program
         PutFile(CfgDir & "/hotel_user_setting.cfg", "RoomNumber=" & q & O("room", "101") & q & vbLf)
         PutFile(CfgDir & "/appl_version_log.cfg", "ModelNumber=" & q & O("model", If(IsLs, "LS-100", "CTM-100")) & q & vbLf &
                 "MAC=" & q & O("mac", "00:11:22:33:44:55") & q & vbLf & "FirmwareVersion=" & q & O("fw", "SIP_1.0.0") & q & vbLf &
-                "SerialNumber=" & q & O("serial", "SN0001") & q & vbLf & "FrequencyBand=" & q & O("band", "US") & q & vbLf &
+                "SerialNumber=" & q & O("serial", "SN" & O("mac", "00:11:22:33:44:55").Replace(":", "")) & q & vbLf & "FrequencyBand=" & q & O("band", "US") & q & vbLf &
                 "featureMask=" & q & O("mask", "0x8") & q & vbLf & "FlashSize=" & q & O("flash", ".large") & q & vbLf)
         For n = 1 To ext.Length
             PutFile(CfgDir & "/SIP_account_" & n & ".cfg", "user_name=" & q & ext(n - 1) & q & vbLf & "display_name=" & q & ext(n - 1) & q & vbLf)
@@ -206,7 +212,7 @@ Public Module Program
         PutFile(CfgDir & "/print_log_settings.cfg", "print_enable=" & q & O("syslog", "0") & q & vbLf & "print_level=" & q & "2" & q & vbLf &
                 "print_to=" & q & "0" & q & vbLf & "print_mask=" & q & "0x0000" & q & vbLf & "syslog_server_ip=" & q & q & vbLf)
         PutFile(CfgDir & "/phone_settings.cfg", "ConfigPath=" & q & q & vbLf & "FactoryDefaultModeEnable=" & q & "1" & q & vbLf)
-        PutFile(CfgDir & "/ls_syslog.cfg", "syslog_enable=FALSE" & vbLf & "syslog_server=" & vbLf & "syslog_port=514" & vbLf & "syslog_level=WARN" & vbLf)
+        If IsLs Then PutFile(CfgDir & "/ls_syslog.cfg", "syslog_enable=FALSE" & vbLf & "syslog_server=" & vbLf & "syslog_port=514" & vbLf & "syslog_level=WARN" & vbLf)
         PutFile(WwwDir & "/ConfLoggingDebugPage.html", "<HTML>" & vbLf & "<HEAD><TITLE>Logging and Debug Configuration</TITLE></HEAD>" & vbLf &
                 "<BODY>" & vbLf & "<H2>Print Log Settings</H2>" & vbLf & "</BODY>" & vbLf & "</HTML>" & vbLf)
         PutFile(WwwDir & "/index.html", "<HTML></HTML>" & vbLf)

@@ -21,7 +21,7 @@ Public Module Telnet
                 If c = 10 AndAlso LastCr AndAlso sb.Length = 0 Then LastCr = False : Continue Do
                 LastCr = (c = 13)
                 If c = 13 OrElse c = 10 Then Return sb.ToString()
-                If c <> 0 Then sb.Append(ChrW(c))
+                If c >= 32 Then sb.Append(ChrW(c))
             Loop
         End Function
         Function UntilEot() As String
@@ -135,33 +135,25 @@ Public Module Telnet
 
     ' ls, ls -1, ls -al of a folder (or one file)
     Function List(path As String, flags As String) As String
-        Dim names As New List(Of String)
-        Dim isDir As New HashSet(Of String)
+        Dim items As New List(Of String)   ' full paths
         SyncLock L
             If Fs.ContainsKey(path) Then
-                names.Add(path.Substring(path.LastIndexOf("/"c) + 1))
-            ElseIf Not Dirs.Contains(path) Then
-                Return "ls: " & path & ": No such file or directory" & vbCrLf
-            Else
+                items.Add(path)
+            ElseIf Dirs.Contains(path) Then
                 Dim pre = If(path = "/", "/", path & "/")
-                For Each p In Dirs.Concat(Fs.Keys)
-                    If p.StartsWith(pre) AndAlso p.Length > pre.Length AndAlso p.IndexOf("/"c, pre.Length) < 0 Then
-                        names.Add(p.Substring(pre.Length))
-                        If Dirs.Contains(p) Then isDir.Add(p.Substring(pre.Length))
-                    End If
-                Next
-                names.Sort(StringComparer.Ordinal)
+                items.AddRange(Dirs.Concat(Fs.Keys).Where(Function(x) x.StartsWith(pre) AndAlso x.Length > pre.Length AndAlso x.IndexOf("/"c, pre.Length) < 0).OrderBy(Function(x) x, StringComparer.Ordinal))
+            Else
+                Return "ls: " & path & ": No such file or directory" & vbCrLf
             End If
-            If flags.Contains("l") Then
-                Dim sb As New StringBuilder("total " & names.Count & vbCrLf)
-                For Each n In names
-                    Dim size = If(isDir.Contains(n), 0, If(Fs.ContainsKey(path & "/" & n), Fs(path & "/" & n).Length, 0))
-                    sb.AppendFormat("{0}    1 root     root     {1,8} Jan  1 00:00 {2}" & vbCrLf, If(isDir.Contains(n), "drwxr-xr-x", "-rw-r--r--"), size, n)
-                Next
-                Return sb.ToString()
-            End If
+            Dim names = items.Select(Function(x) x.Substring(x.LastIndexOf("/"c) + 1)).ToList()
+            If names.Count = 0 Then Return ""
+            If Not flags.Contains("l") Then Return String.Join(If(flags.Contains("1"), vbCrLf, "  "), names) & vbCrLf
+            Dim sb As New StringBuilder("total " & names.Count & vbCrLf)
+            For i = 0 To items.Count - 1
+                Dim d = Dirs.Contains(items(i))
+                sb.AppendFormat("{0}    1 root     root     {1,8} Jan  1 00:00 {2}" & vbCrLf, If(d, "drwxr-xr-x", "-rw-r--r--"), If(d, 0, Fs(items(i)).Length), names(i))
+            Next
+            Return sb.ToString()
         End SyncLock
-        If names.Count = 0 Then Return ""
-        Return String.Join(If(flags.Contains("1"), vbCrLf, "  "), names) & vbCrLf
     End Function
 End Module

@@ -44,6 +44,7 @@ End Class
 Public Module Web
     Public ReadOnly Latin1 As Encoding = Encoding.GetEncoding(28591)
     Public Sessions As New HashSet(Of String)
+    ReadOnly Reason As New Dictionary(Of Integer, String) From {{200, "OK"}, {302, "Found"}, {401, "Unauthorized"}, {404, "Not Found"}}
 
     Sub Serve(c As TcpClient, https As Boolean)
         c.ReceiveTimeout = 120000 : c.SendTimeout = 120000
@@ -58,9 +59,8 @@ Public Module Web
         Dim code = 200, body = "", extra = ""
         Handle(r, code, body, extra)
         If O("debug") = "1" Then Log(r.Method & " " & r.Path & "?" & r.Query & " -> " & code)
-        Dim reason = New Dictionary(Of Integer, String) From {{200, "OK"}, {302, "Found"}, {401, "Unauthorized"}, {404, "Not Found"}, {400, "Bad Request"}}
         Dim b = Encoding.UTF8.GetBytes(body)
-        Dim head = "HTTP/1.1 " & code & " " & reason(code) & vbCrLf & "Server: phone-stand-in" & vbCrLf &
+        Dim head = "HTTP/1.1 " & code & " " & Reason(code) & vbCrLf & "Server: phone-stand-in" & vbCrLf &
                    "Content-Type: text/html; charset=utf-8" & vbCrLf & "Content-Length: " & b.Length & vbCrLf &
                    "Cache-Control: no-cache" & vbCrLf & "Connection: close" & vbCrLf & extra & vbCrLf
         Dim hb = Latin1.GetBytes(head)
