@@ -266,4 +266,175 @@ Partial Public Class frmHsConfigFileGenerate
         Process.Start(m_szFolderPath)
     End Sub
 
+    ''' <summary>
+    ''' Writes config.txt (the key=value text that Load Config File reads), config.raw and the
+    ''' lzma-packed config.zip into the output folder.
+    ''' </summary>
+    Private Sub cmdHsMenuGenerate_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdHsMenuGenerate.Click
+        Dim aszFileContent As ArrayList
+        Dim eRet As ErrorCode = ErrorCode.Ok
+        Dim szErrorMsg As String = ""
+        Dim szZipFilePath As String = m_szFolderPath & "\config.zip"
+        Dim iWaitCount As Integer
+
+        ButtonControl(GeneratorState.GenerateFile)
+
+        Try
+            If (Dir(m_szFolderPath, vbDirectory) = "") Then
+                MkDir(m_szFolderPath)
+            End If
+
+            ' The menu IDs are numbered again from &H8000 on every run, so the root menu gets the
+            ' ID that DefaultMenuID always writes.
+            m_dictMenuHexIDToTreeTag.Clear()
+            m_iMenuIDBase = &H8000
+            AssignHsMenuHexID(TreeViewControl.Nodes(0))
+            AssignHsImageHexID()
+            AssignHsTextHexID()
+
+            aszFileContent = GetHsConfigFileContent()
+            IO.File.WriteAllLines(m_szFolderPath & "\config.txt", CType(aszFileContent.ToArray(GetType(String)), String()))
+            If GenerateConfigRawFile(aszFileContent) = False Then
+                eRet = ErrorCode.WriteFileFail
+            End If
+        Catch ex As Exception
+            eRet = ErrorCode.WriteFileFail
+            szErrorMsg = vbNewLine & ex.Message
+        End Try
+
+        If eRet <> ErrorCode.Ok Then
+            MsgBox("Error: [" & eRet.ToString & "] Generate config file fail." & szErrorMsg, MsgBoxStyle.OkOnly, g_szMsgBoxTitle)
+            GoTo EnableButtons
+        End If
+
+        ' lzma.exe is not waited for, so an old config.zip is removed first and the new one is
+        ' awaited for about 5 seconds.
+        Try
+            If IO.File.Exists(szZipFilePath) Then
+                IO.File.Delete(szZipFilePath)
+            End If
+            If PackFileIntoZip() Then
+                For iWaitCount = 0 To 10
+                    If IO.File.Exists(szZipFilePath) Then
+                        Exit For
+                    End If
+                    Threading.Thread.Sleep(500)
+                Next
+            End If
+        Catch ex As Exception
+            szErrorMsg = vbNewLine & ex.Message
+        End Try
+
+        If IO.File.Exists(szZipFilePath) Then
+            MsgBox("Operation Finished." & vbNewLine & "File: [" & szZipFilePath & "] is created.", MsgBoxStyle.OkOnly, g_szMsgBoxTitle)
+        Else
+            MsgBox("Error: [" & ErrorCode.FileNotExisted.ToString & "] Pack config file fail." & szErrorMsg, MsgBoxStyle.OkOnly, g_szMsgBoxTitle)
+        End If
+
+EnableButtons:
+        ButtonControl(GeneratorState.Idle)
+        ' As after a reset or a click on it, the root menu offers neither edit nor remove.
+        If TreeViewControl.SelectedNode Is Nothing OrElse TreeViewControl.SelectedNode.Level = 0 Then
+            cmdHsEditSubMenu.Visible = False
+            cmdHsRemoveSubMenu.Visible = False
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Builds the key=value lines that LoadSettingsFromFile reads. The menu hex IDs must be
+    ''' assigned first: menus and tree are written in that (parent before children) order.
+    ''' </summary>
+    Private Function GetHsConfigFileContent() As ArrayList
+        Dim aszFileContent As New ArrayList
+        Dim szDefaultCallMenu As String = "MENU_DEFAULT"
+        Dim i As Integer
+        Dim j As Integer
+
+        ' GenerateConfigRawFile lays out its header in line order and stops after VoicemailMsgID,
+        ' so the settings come first and in this order.
+        aszFileContent.Add("setting.HotelName=" & txtHsInfoHotelName.Text)
+        aszFileContent.Add("setting.InfoVersion=" & txtInfoVersion.Text)
+        aszFileContent.Add("setting.HotelInfoMode=" & cboHsSettingsHotelInfoMode.Text)
+        aszFileContent.Add("setting.RestaurantInfoMode=" & cboHsSettingsRestaurantInfoMode.Text)
+        aszFileContent.Add("setting.LineMode=" & cboHsSettingsLineMode.Text)
+        aszFileContent.Add("setting.DisLangMask=" & m_iDisableLangMask)
+        aszFileContent.Add("setting.PageWiseMenu=" & CheckBoxState(chkSettingsFeaturesPageWiseMenu))
+        aszFileContent.Add("setting.HomeButton=" & CheckBoxState(chkSettingsFeaturesHomeButton))
+        aszFileContent.Add("setting.LangIcon=" & CheckBoxState(chkSettingsFeaturesLangIcon))
+        aszFileContent.Add("setting.MenuIcon=" & CheckBoxState(chkSettingsFeaturesMenuIcon))
+        aszFileContent.Add("setting.InfoKeyMode=" & cboHsSettingsFeaturesInfoKeyMode.Text)
+        aszFileContent.Add("setting.DirectDial=" & CheckBoxState(chkSettingsFeaturesDirectDial))
+        aszFileContent.Add("setting.DirectDialNumber=" & CheckBoxState(chkSettingsFeaturesDirectDialNumber))
+        aszFileContent.Add("setting.DirectDialEndKey=" & CheckBoxState(chkSettingsFeaturesDirectDialEndKey))
+        aszFileContent.Add("setting.CallerID=" & CheckBoxState(chkSettingsFeaturesCallerID))
+        aszFileContent.Add("setting.HotelIconMode=" & cboHsSettingsFeaturesHotelIconMode.Text)
+        aszFileContent.Add("setting.HotelInfoInSubmenu=" & CheckBoxState(chkSettingsFeaturesHotelInfoInSubmenu))
+        aszFileContent.Add("setting.AutoAnswer=" & CheckBoxState(chkSettingsFeaturesAutoAnswer))
+        aszFileContent.Add("setting.AutoHangup=" & CheckBoxState(chkSettingsFeaturesAutoHangup))
+        For Each szColorKey As String In New String() {"IconBar", "IconBarBG", "Body", "BodyIcon", "BodyBG", "MenuBar", "MenuBarBG"}
+            aszFileContent.Add("setting." & szColorKey & "=" & m_dictHsColor(szColorKey))
+        Next
+        aszFileContent.Add("setting.DefaultMenuID=" & txtDefaultMenuName.Text)
+        ' Item 0 is MENU_DEFAULT. Other items are menu names, or tree tags after a load, and
+        ' GenerateConfigRawFile wants the tree tag.
+        If cboHsMenuDefaultCallMenu.SelectedIndex > 0 Then
+            For Each szTag As String In m_dictMenuHexIDToTreeTag.Values
+                If szTag = cboHsMenuDefaultCallMenu.Text Or m_dictTreeTagToMenuName(szTag) = cboHsMenuDefaultCallMenu.Text Then
+                    szDefaultCallMenu = szTag
+                    Exit For
+                End If
+            Next
+        End If
+        aszFileContent.Add("setting.DefaultCallID=" & szDefaultCallMenu)
+        aszFileContent.Add("setting.HotelIconID=" & cboConfigHotelIconID.Text)
+        aszFileContent.Add("setting.WallpaperIDNormal=" & cboConfigWallpaperIDNormal.Text)
+        aszFileContent.Add("setting.WallpaperIDCall=" & cboConfigWallpaperIDCall.Text)
+        aszFileContent.Add("setting.VoicemailMsgID=" & cboConfigVoicemailMsgID.Text)
+
+        ' Image and text numbers are 1-based from their pool base, as LoadSettingsFromFile reads.
+        For i = 0 To dgvHsImageInfo.Rows.Count - 1
+            With dgvHsImageInfo.Rows(i)
+                j = .Cells(0).Value - m_iImagePoolIndexBase + 1
+                aszFileContent.Add("image_" & j & ".name=" & .Cells(2).Value)
+                aszFileContent.Add("image_" & j & ".key=" & .Cells(1).Value)
+                aszFileContent.Add("image_" & j & ".path=" & .Cells(3).Value)
+            End With
+        Next
+        For i = 0 To dgvHsLangTextInfo.Rows.Count - 1
+            With dgvHsLangTextInfo.Rows(i)
+                j = .Cells(0).Value - m_iTextPPoolIndexBase + 1
+                aszFileContent.Add("text_" & j & ".key=" & .Cells(1).Value)
+                For iLang As Integer = 1 To 6
+                    aszFileContent.Add("text_" & j & ".lang_" & iLang & "=" & .Cells(iLang + 1).Value)
+                Next
+            End With
+        Next
+
+        ' Built-in IDs are written by enum name and custom ones by their pool name, as
+        ' SelectAndShowMenuInfo shows them.
+        i = 0
+        For Each szTag As String In m_dictMenuHexIDToTreeTag.Values
+            i = i + 1
+            With m_dictHsMenuNameToMenuInfo(m_dictTreeTagToMenuName(szTag))
+                aszFileContent.Add("menu_" & i & ".MenuName=" & .szMenuName)
+                aszFileContent.Add("menu_" & i & ".Type=" & .iMenuType.ToString)
+                aszFileContent.Add("menu_" & i & ".TitleID=" & If(CInt(.iTitleID) < m_iTextPPoolIndexBase Or .iTitleID = HsMenuTextID.MMC_TEXT_ID_DEFAULT, .iTitleID.ToString, m_dictHsMenuCustomTextPool(.iTitleID)))
+                aszFileContent.Add("menu_" & i & ".Image=" & If(CInt(.iImage) < m_iImagePoolIndexBase Or .iImage = HsMenuImageID.MMC_IMAGE_ID_DEFAULT, .iImage.ToString, m_dictHsMenuCustomImagePool(.iImage)))
+                aszFileContent.Add("menu_" & i & ".ImageSel=" & If(CInt(.iImageSel) < m_iImagePoolIndexBase Or .iImageSel = HsMenuImageID.MMC_IMAGE_ID_DEFAULT, .iImageSel.ToString, m_dictHsMenuCustomImagePool(.iImageSel)))
+                aszFileContent.Add("menu_" & i & ".SoftkeyID=" & If(CInt(.iSoftkeyID) < m_iTextPPoolIndexBase Or .iSoftkeyID = HsMenuTextID.MMC_TEXT_ID_DEFAULT, .iSoftkeyID.ToString, m_dictHsMenuCustomTextPool(.iSoftkeyID)))
+                aszFileContent.Add("menu_" & i & ".PredialMsgID=" & If(CInt(.iPredialMsgID) < m_iTextPPoolIndexBase Or .iPredialMsgID = HsMenuTextID.MMC_TEXT_ID_DEFAULT, .iPredialMsgID.ToString, m_dictHsMenuCustomTextPool(.iPredialMsgID)))
+                aszFileContent.Add("menu_" & i & ".SpDialID=" & .iSpDialID)
+                aszFileContent.Add("menu_" & i & ".DialNum=" & .szDialNumber)
+            End With
+        Next
+
+        aszFileContent.Add("[HS_MENU_TREE_START]")
+        For Each szTag As String In m_dictMenuHexIDToTreeTag.Values
+            aszFileContent.Add(szTag & "=" & m_dictTreeTagToMenuName(szTag))
+        Next
+        aszFileContent.Add("[HS_MENU_TREE_END]")
+
+        Return aszFileContent
+    End Function
+
 End Class

@@ -9,8 +9,8 @@ Partial Public Class frmHsConfigFileGenerate
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Only Idle, AddMenu and EditMenu change anything in ButtonControl and VisibleHsMenuInfo.
-    ''' Passing any other state leaves the controls as they are.
+    ''' Only Idle, AddMenu and EditMenu change anything in ButtonControl and VisibleHsMenuInfo,
+    ''' and GenerateFile in ButtonControl. Passing any other state leaves the controls as they are.
     ''' </summary>
     Enum GeneratorState
 
@@ -19,6 +19,7 @@ Partial Public Class frmHsConfigFileGenerate
         EditMenu
         SaveMenu
         UpdateMenu
+        GenerateFile
 
     End Enum
 
@@ -503,6 +504,13 @@ Partial Public Class frmHsConfigFileGenerate
             cmdHsRemoveSubMenu.Enabled = False
             cmdHsMenuGenerate.Enabled = False
 
+        ElseIf iState = GeneratorState.GenerateFile Then
+
+            ' The tree buttons stay disabled while the config file is written and packed.
+            cmdHsAddSubMenu.Enabled = False
+            cmdHsEditSubMenu.Enabled = False
+            cmdHsRemoveSubMenu.Enabled = False
+            cmdHsMenuGenerate.Enabled = False
 
         End If
 
