@@ -184,6 +184,143 @@ Partial Public Class clsFirmwareThread
     End Function
 #End Region
 
+#Region "Http Read Firmware Version LS series"
+    ''' <summary>
+    ''' Reads MAC, model, firmware version, serial number, frequency band and configuration version from
+    ''' the rows of system_status.kl1 ("&lt;td&gt;Label:&lt;/td&gt;" with the value on the next line). A page
+    ''' without firmware version or MAC is an error.
+    ''' </summary>
+    Public Function ReadLsSeriesFirmwareVersionHttpFunc(ByVal szIpAddress As String, ByVal szLoginId As String, ByVal szLoginPwd As String, ByVal bIsHttps As Boolean, ByVal oCookies As CookieContainer, _
+                                                        ByRef szMac As String, ByRef szModelNumber As String, ByRef szFirmwareVersion As String, _
+                                                        ByRef szSerialNumber As String, ByRef szFrequencyBand As String, ByRef szCfgVer As String, _
+                                                        ByRef szErrorString As String) As modGlobal.ErrorCode
+        Dim szResponseString As String = ""
+        Dim Err As modGlobal.ErrorCode
+        Dim szResult() As String
+        Dim szUrl As String = If(bIsHttps, "https://", "http://") & szIpAddress & "/system_status.kl1?bypass=changepassword"
+
+        szMac = ""
+        szModelNumber = ""
+        szFirmwareVersion = ""
+        szSerialNumber = ""
+        szFrequencyBand = ""
+        szCfgVer = ""
+        szErrorString = ""
+
+        oDataLog.HtmlLog(szIpAddress, "<< GetFirmwareVersion >>")
+        oDataLog.HtmlLog(szIpAddress, "Send URL: " & szUrl)
+        Err = SendHttpWebRequest(szUrl, szLoginId, szLoginPwd, If(bIsHttps, oCookies, Nothing), szResponseString, szErrorString)
+        oDataLog.HtmlLog(szIpAddress, szResponseString)
+        If (Err <> modGlobal.ErrorCode.Ok) Then
+            oDataLog.HtmlLog(szIpAddress, "ErrorMsg: " & szErrorString)
+            Return Err
+        End If
+
+        szResult = szResponseString.Replace(Chr(&HD), "").Split(Chr(&HA))
+        szMac = GetLsSeriesTableValue(szResult, "MAC Address")
+        szModelNumber = GetLsSeriesTableValue(szResult, "Model")
+        szFirmwareVersion = GetLsSeriesTableValue(szResult, "Firmware Version")
+        szSerialNumber = GetLsSeriesTableValue(szResult, "Serial Number")
+        szFrequencyBand = GetLsSeriesTableValue(szResult, "Frequency Band")
+        szCfgVer = GetLsSeriesTableValue(szResult, "Configuration Version")
+        oDataLog.OperationLog(szIpAddress, "Get model [" & szModelNumber & "], MAC [" & szMac & "], firmware version [" & szFirmwareVersion & "], configuration version [" & szCfgVer & "]")
+
+        If (szFirmwareVersion = "") Then
+            szErrorString = "Error: Cannot find the firmware version in web portal."
+            Return modGlobal.ErrorCode.WebFirmwareVersionNotFound
+        ElseIf (szMac = "") Then
+            szErrorString = "Error: Cannot find the MAC address in web portal."
+            Return modGlobal.ErrorCode.WebMacAddressNotFound
+        End If
+        Return modGlobal.ErrorCode.Ok
+    End Function
+
+    ''' <summary>
+    ''' Value of the table row whose label cell is "&lt;td&gt;szLabel:&lt;/td&gt;": the next line without
+    ''' cell tags; "" when there is no such row.
+    ''' </summary>
+    Private Function GetLsSeriesTableValue(ByVal szResult() As String, ByVal szLabel As String) As String
+        Dim i As Integer
+        For i = 0 To szResult.Length - 2
+            If (szResult(i).IndexOf("<td>" & szLabel & ":</td>") > -1) Then
+                Return StripLsSeriesTableCell(szResult(i + 1))
+            End If
+        Next i
+        Return ""
+    End Function
+
+    Private Function StripLsSeriesTableCell(ByVal szLine As String) As String
+        Return szLine.Replace(Chr(&HD), "").Replace("<tr>", "").Replace("</tr>", "").Replace("<td>", "").Replace("</td>", "").Trim()
+    End Function
+#End Region
+
+#Region "Http Read Handset Status LS series"
+    ''' <summary>
+    ''' Reads the handset status page into the four handset slots (index 0 to 3 = handset 1 to 4): registration
+    ''' state, and for a registered handset its IPEI, firmware version, Android version ("-" when the page has
+    ''' no Android column) and link state. Row layout as in ReadLsSeriesHsVersionHttpFunc.
+    ''' </summary>
+    Public Function ReadLsSeriesHsVersionHttpFunc2(ByVal szIpAddress As String, ByVal szLoginId As String, ByVal szLoginPwd As String, ByVal bIsHttps As Boolean, ByVal oCookies As CookieContainer, _
+                                                   ByRef aszHsVer() As String, ByRef aeHsRegStatus() As EHandsetRegStatus, ByRef aeHsLinkStatus() As EHandsetLinkStatus, _
+                                                   ByRef aszAndroidVer() As String, ByRef aszHsIpei() As String, _
+                                                   ByRef szErrorString As String) As modGlobal.ErrorCode
+        Dim szResponseString As String = ""
+        Dim Err As modGlobal.ErrorCode
+        Dim szResult() As String
+        Dim szHsStatus As String
+        Dim bIsAndroidType As Boolean
+        Dim i, iHs As Integer
+        Dim szUrl As String = If(bIsHttps, "https://", "http://") & szIpAddress & "/system_handset_status.kl1?bypass=changepassword"
+
+        For iHs = 0 To 3
+            aszHsVer(iHs) = ""
+            aeHsRegStatus(iHs) = EHandsetRegStatus.None
+            aeHsLinkStatus(iHs) = EHandsetLinkStatus.None
+            aszAndroidVer(iHs) = ""
+            aszHsIpei(iHs) = ""
+        Next
+        szErrorString = ""
+
+        oDataLog.HtmlLog(szIpAddress, "<< GetHsVersion >>")
+        oDataLog.HtmlLog(szIpAddress, "Send URL: " & szUrl)
+        Err = SendHttpWebRequest(szUrl, szLoginId, szLoginPwd, If(bIsHttps, oCookies, Nothing), szResponseString, szErrorString)
+        oDataLog.HtmlLog(szIpAddress, szResponseString)
+        If (Err <> modGlobal.ErrorCode.Ok) Then
+            oDataLog.HtmlLog(szIpAddress, "ErrorMsg: " & szErrorString)
+            Return Err
+        End If
+
+        bIsAndroidType = szResponseString.ToLower().Contains("<th>android version")
+        szResult = szResponseString.Split(Chr(&HA))
+        For iHs = 0 To 3
+            ' Line i holds "<td>N:</td>"; i+2 status, i+3 IPEI, i+4 version, i+5 Android version, i+7 link state.
+            For i = 0 To szResult.Length - 8
+                If szResult(i).IndexOf("<td>" & (iHs + 1) & ":</td>") > -1 Then
+                    szHsStatus = StripLsSeriesTableCell(szResult(i + 2))
+                    If szHsStatus.Contains("Unregistered") Then
+                        aeHsRegStatus(iHs) = EHandsetRegStatus.Unregistered
+                    ElseIf szHsStatus.Contains("Registered") Then
+                        aeHsRegStatus(iHs) = EHandsetRegStatus.Registered
+                        aszHsIpei(iHs) = StripLsSeriesTableCell(szResult(i + 3))
+                        aszHsVer(iHs) = StripLsSeriesTableCell(szResult(i + 4)).Replace(" ", "")
+                        aszAndroidVer(iHs) = If(bIsAndroidType, StripLsSeriesTableCell(szResult(i + 5)).Replace(" ", ""), "-")
+                        Select Case StripLsSeriesTableCell(szResult(i + 7))
+                            Case "Synchronized"
+                                aeHsLinkStatus(iHs) = EHandsetLinkStatus.Synchronized
+                            Case "Out Of Range"
+                                aeHsLinkStatus(iHs) = EHandsetLinkStatus.OutOfRange
+                        End Select
+                    End If
+                    oDataLog.OperationLog(szIpAddress, "Get handset " & (iHs + 1) & " [" & aeHsRegStatus(iHs).ToString & "] IPEI [" & aszHsIpei(iHs) & "] version [" & aszHsVer(iHs) & "] link [" & aeHsLinkStatus(iHs).ToString & "]")
+                    Exit For
+                End If
+            Next i
+        Next iHs
+
+        Return modGlobal.ErrorCode.Ok
+    End Function
+#End Region
+
 #Region "Http System Call Settings"
     ''' <summary>
     ''' Reports remote music-on-hold support when the call settings page shows the label.

@@ -7,6 +7,110 @@ Imports System.Web
 Partial Public Class clsFirmwareThread
 
     ''' <summary>
+    ''' Reads MAC, model, firmware version, serial number, frequency band and flash size from the CTM/CL
+    ''' status page (cgi-bin/loadHTML.cgi?action=StatusPage when the portal uses loadHTML.cgi pages, else
+    ''' cgi-bin/config.cgi?action=1). A page without firmware version or MAC is an error.
+    ''' </summary>
+    Public Function ReadFirmwareVersionHttpFunc(ByVal szIpAddress As String, ByVal szLoginId As String, ByVal szLoginPwd As String,
+                                                ByVal bIsHttps As Boolean, ByVal bHaveLoadHtmlCgiUrl As Boolean,
+                                                ByRef szMac As String, ByRef szModelNumber As String, ByRef szFirmwareVersion As String,
+                                                ByRef szSerialNumber As String, ByRef szFrequencyBand As String, ByRef szFlashSize As String,
+                                                ByRef szErrorString As String) As ErrorCode
+        Dim ReturnCode As ErrorCode
+        Dim szResponseResult As String = ""
+        Dim szUrl As String = If(bIsHttps, "https://", "http://") & szIpAddress & If(bHaveLoadHtmlCgiUrl, "/cgi-bin/loadHTML.cgi?action=StatusPage", "/cgi-bin/config.cgi?action=1")
+
+        szMac = ""
+        szModelNumber = ""
+        szFirmwareVersion = ""
+        szSerialNumber = ""
+        szFrequencyBand = ""
+        szFlashSize = ""
+        szErrorString = ""
+        Call oDataLog.HtmlLog(szIpAddress, "<< ReadFirmwareVersion >>")
+        Call oDataLog.HtmlLog(szIpAddress, "Send URL: " & szUrl)
+        ReturnCode = SendHttpWebRequest(szUrl, szLoginId, szLoginPwd, Nothing, szResponseResult, szErrorString)
+        Call oDataLog.HtmlLog(szIpAddress, szResponseResult)
+        If ReturnCode <> ErrorCode.Ok Then
+            Call oDataLog.HtmlLog(szIpAddress, "ErrorMsg: " & szErrorString)
+            Return ReturnCode
+        End If
+
+        szMac = GetJsElementValue(szResponseResult, "MacAddressValue")
+        szModelNumber = GetJsElementValue(szResponseResult, "ModelNumberValue")
+        szFirmwareVersion = GetJsElementValue(szResponseResult, "FirmwareVersionValue")
+        szSerialNumber = GetJsElementValue(szResponseResult, "SerialNumberValue")
+        szFrequencyBand = GetJsElementValue(szResponseResult, "FrequencyBandValue")
+        szFlashSize = GetJsElementValue(szResponseResult, "FlashSizeValue")
+        Call oDataLog.OperationLog(szIpAddress, "Get model [" & szModelNumber & "], MAC [" & szMac & "], firmware version [" & szFirmwareVersion & "], flash size [" & szFlashSize & "]")
+
+        If szFirmwareVersion = "" Then
+            szErrorString = "Error: Cannot find the firmware version in web portal."
+            Return ErrorCode.WebFirmwareVersionNotFound
+        ElseIf szMac = "" Then
+            szErrorString = "Error: Cannot find the MAC address in web portal."
+            Return ErrorCode.WebMacAddressNotFound
+        End If
+        Return ErrorCode.Ok
+    End Function
+
+    ''' <summary>
+    ''' Reads the CTM/CL home menu (cgi-bin/loadHTML.cgi?action=HomeMenu or HomeMenu.html) and tells from its
+    ''' links which page set the portal has: the flags feed ReadPhoneInfoHttpFunc (hotel page, merged SIP
+    ''' account page, logging page) and the firmware upload (confirm page).
+    ''' </summary>
+    Public Function ReadWebPortalHomeMenuHttpFunc(ByVal szIpAddress As String, ByVal szLoginId As String, ByVal szLoginPwd As String,
+                                                  ByVal bIsHttps As Boolean, ByVal bHaveLoadHtmlCgiUrl As Boolean,
+                                                  ByRef bIsCgiHotelInfoPage As Boolean, ByRef bMergeLine1Line2SipAccountPage As Boolean,
+                                                  ByRef bHaveFirmwareConfirmPage As Boolean, ByRef bHaveSyslogDebugFeature As Boolean,
+                                                  ByRef szErrorString As String) As ErrorCode
+        Dim ReturnCode As ErrorCode
+        Dim szResponseResult As String = ""
+        Dim szUrl As String = If(bIsHttps, "https://", "http://") & szIpAddress & If(bHaveLoadHtmlCgiUrl, "/cgi-bin/loadHTML.cgi?action=HomeMenu", "/HomeMenu.html")
+
+        bIsCgiHotelInfoPage = False
+        bMergeLine1Line2SipAccountPage = False
+        bHaveFirmwareConfirmPage = False
+        bHaveSyslogDebugFeature = False
+        szErrorString = ""
+        Call oDataLog.HtmlLog(szIpAddress, "<< ReadWebPortalHomeMenu >>")
+        Call oDataLog.HtmlLog(szIpAddress, "Send URL: " & szUrl)
+        ReturnCode = SendHttpWebRequest(szUrl, szLoginId, szLoginPwd, Nothing, szResponseResult, szErrorString)
+        Call oDataLog.HtmlLog(szIpAddress, szResponseResult)
+        If ReturnCode <> ErrorCode.Ok Then
+            Call oDataLog.HtmlLog(szIpAddress, "ErrorMsg: " & szErrorString)
+            Return ReturnCode
+        End If
+
+        bIsCgiHotelInfoPage = szResponseResult.Contains("loadHTML.cgi?action=confHotelInfoPage")
+        bMergeLine1Line2SipAccountPage = szResponseResult.Contains("loadHTML.cgi?action=confSipAccountPage")
+        bHaveFirmwareConfirmPage = szResponseResult.Contains("AdminUpgradeConfirmPage")
+        bHaveSyslogDebugFeature = szResponseResult.Contains("loadHTML.cgi?action=confLoggingDebug")
+        Call oDataLog.OperationLog(szIpAddress, "Get home menu: hotel info cgi page [" & bIsCgiHotelInfoPage & "], merged sip account page [" & bMergeLine1Line2SipAccountPage & "], firmware confirm page [" & bHaveFirmwareConfirmPage & "], logging debug page [" & bHaveSyslogDebugFeature & "]")
+        Return ReturnCode
+    End Function
+
+    ''' <summary>
+    ''' Value of the statement document.getElementById("szKey").value="..."; in a CTM/CL page, without
+    ''' quotes; "" when the page has no such statement.
+    ''' </summary>
+    Private Function GetJsElementValue(ByVal szResponseResult As String, ByVal szKey As String) As String
+        Dim szStatement As String
+        Dim index As Integer
+
+        For Each szStatement In szResponseResult.Split(Chr(59))
+            index = szStatement.IndexOf(".value")
+            If InStr(szStatement, "document.getElementById") > 0 And InStr(szStatement, Chr(34) & szKey & Chr(34)) > 0 And index > -1 Then
+                index = szStatement.IndexOf("=", index)
+                If index > -1 Then
+                    Return szStatement.Substring(index + 1).Replace(Chr(34), "").Trim
+                End If
+            End If
+        Next
+        Return ""
+    End Function
+
+    ''' <summary>
     ''' Reads the phone's web pages in a fixed order and parses JavaScript assignments of the form
     ''' document.getElementById(...).value=... . The first request that is not Ok is returned as is.
     ''' Fields that are absent from a page leave their output at "" or False without an error. The
@@ -448,13 +552,32 @@ Partial Public Class clsFirmwareThread
     End Function
 
     ''' <summary>
-    ''' Uploads the handset firmware, then confirms the version from the response. Only a version
-    ''' match ends the loop early. Every other outcome, including call in progress and invalid file,
-    ''' is retried. The code from the last attempt is returned.
+    ''' Uploads the handset firmware (servicing_firmware_manual.kl1, field hs_userfile).
     ''' </summary>
     Private Function UploadHsFirmware(ByVal szIpAddress As String, ByVal szFirmwareFilePath As String, ByVal szLoginId As String, ByVal szLoginPwd As String,
                                       ByVal bIsHttps As Boolean, ByVal oCookies As CookieContainer,
                                       ByRef szErrorString As String) As ErrorCode
+        Return UploadLsSeriesHandsetFirmware(szIpAddress, szFirmwareFilePath, szLoginId, szLoginPwd, bIsHttps, oCookies, "hs_upload", "hs_userfile", "Hs", szErrorString)
+    End Function
+
+    ''' <summary>
+    ''' Uploads the deskset/color handset firmware (servicing_firmware_manual.kl1, field dsk_userfile), checked
+    ''' like the handset firmware.
+    ''' </summary>
+    Public Function UploadDskFirmware(ByVal szIpAddress As String, ByVal szFirmwareFilePath As String, ByVal szLoginId As String, ByVal szLoginPwd As String,
+                                      ByVal bIsHttps As Boolean, ByVal oCookies As CookieContainer,
+                                      ByRef szErrorString As String) As ErrorCode
+        Return UploadLsSeriesHandsetFirmware(szIpAddress, szFirmwareFilePath, szLoginId, szLoginPwd, bIsHttps, oCookies, "dsk_upload", "dsk_userfile", "Dsk", szErrorString)
+    End Function
+
+    ''' <summary>
+    ''' Uploads a handset firmware file to servicing_firmware_manual.kl1?do=szDoAction, then confirms the
+    ''' version from the response. Only a version match ends the loop early. Every other outcome,
+    ''' including call in progress and invalid file, is retried. The code from the last attempt is returned.
+    ''' </summary>
+    Private Function UploadLsSeriesHandsetFirmware(ByVal szIpAddress As String, ByVal szFirmwareFilePath As String, ByVal szLoginId As String, ByVal szLoginPwd As String,
+                                                   ByVal bIsHttps As Boolean, ByVal oCookies As CookieContainer, ByVal szDoAction As String, ByVal szFieldName As String,
+                                                   ByVal szKind As String, ByRef szErrorString As String) As ErrorCode
 
         Dim ReturnCode As ErrorCode
         Dim szResponseResult As String = ""
@@ -466,8 +589,8 @@ Partial Public Class clsFirmwareThread
 
         szErrorString = ""
 
-        Call oDataLog.HtmlLog(szIpAddress, "<< UpgradeHsFirmware >>")
-        Call oDataLog.OperationLog(szIpAddress, "Start to upload hs firmware ...")
+        Call oDataLog.HtmlLog(szIpAddress, "<< Upgrade" & szKind & "Firmware >>")
+        Call oDataLog.OperationLog(szIpAddress, "Start to upload " & szKind.ToLower & " firmware ...")
         ' This runs g_iWebRequestReTry + 1 attempts; a value of 3 gives 4 uploads. The stop flag
         ' is checked only at the start of each attempt, so an upload already in progress is not
         ' interrupted.
@@ -476,10 +599,10 @@ Partial Public Class clsFirmwareThread
                 Return ErrorCode.StopRequest
             End If
             If j > 0 Then
-                Call oDataLog.OperationLog(szIpAddress, "UpgradeHsFirmware retry ... #" & j)
+                Call oDataLog.OperationLog(szIpAddress, "Upgrade" & szKind & "Firmware retry ... #" & j)
             End If
             If j > 0 Then
-                Call oDataLog.HtmlLog(szIpAddress, "UpgradeHsFirmware retry ... #" & j)
+                Call oDataLog.HtmlLog(szIpAddress, "Upgrade" & szKind & "Firmware retry ... #" & j)
             End If
 
             ' Cleared so that a failed attempt cannot be parsed or reported with the previous
@@ -489,49 +612,39 @@ Partial Public Class clsFirmwareThread
             ' The same cookie container is passed to every attempt, so any session state it holds
             ' carries over between retries.
             ReturnCode = LsSeriesHttpWebUploadFile(szIpAddress, szFirmwareFilePath, szLoginId, szLoginPwd, bIsHttps,
-                                                   "servicing_firmware_manual.kl1?bypass=changepassword&do=hs_upload", oCookies, "hs_userfile", szResponseResult, szErrorString)
+                                                   "servicing_firmware_manual.kl1?bypass=changepassword&do=" & szDoAction, oCookies, szFieldName, szResponseResult, szErrorString)
             Call oDataLog.HtmlLog(szIpAddress, szResponseResult)
 
             If ReturnCode = ErrorCode.Ok Then
-                ' An error page is recognized by ">error</" in any case. "active call in progress"
-                ' is tested before "invalid firmware file", and any other error page maps to
-                ' WebUpgradeResultFail.
-                If szResponseResult.ToLower.Contains(">error</") Then
-                    If szResponseResult.ToLower.Contains("<li>active call in progress") Then
-                        ReturnCode = ErrorCode.WebUpgradeResultFailCallInProgress
-                    ElseIf szResponseResult.ToLower.Contains("<li>invalid firmware file") Then
-                        ReturnCode = ErrorCode.WebUpgradeResultFailInvalidHsFirmwareFile
-                    Else
-                        ReturnCode = ErrorCode.WebUpgradeResultFail
-                    End If
-                Else
-                    '// Check HS firmware revision
-                    szHsFirmwareVersion = System.IO.Path.GetFileName(szFirmwareFilePath)
-                    szHsFirmwareVersionArray = szResponseResult.Split(ControlChars.Lf)
-                    For index = 0 To szHsFirmwareVersionArray.Length - 1
-                        ' A line counts as a match only when it occurs inside the firmware file
-                        ' name after its first character. IndexOf returns 0 for an empty line and
-                        ' for a match at the very start, so neither counts. For example, the file
-                        ' "HS_v0123.bin" and a response line " v0123 " trim to a match at index 3.
-                        If szHsFirmwareVersion.IndexOf(szHsFirmwareVersionArray(index).Trim) > 0 Then
-                            bIsHsFirmwareVersionMatched = True
-                            Exit For
-                        End If
-                    Next
-
-                    If bIsHsFirmwareVersionMatched Then
+                ReturnCode = CheckWebUpgradeResult(szResponseResult, "<li>invalid firmware file", ErrorCode.WebUpgradeResultFailInvalidHsFirmwareFile, szErrorString)
+            End If
+            If ReturnCode = ErrorCode.Ok Then
+                '// Check HS firmware revision
+                szHsFirmwareVersion = System.IO.Path.GetFileName(szFirmwareFilePath)
+                szHsFirmwareVersionArray = szResponseResult.Split(ControlChars.Lf)
+                For index = 0 To szHsFirmwareVersionArray.Length - 1
+                    ' A line counts as a match only when it occurs inside the firmware file
+                    ' name after its first character. IndexOf returns 0 for an empty line and
+                    ' for a match at the very start, so neither counts. For example, the file
+                    ' "HS_v0123.bin" and a response line " v0123 " trim to a match at index 3.
+                    If szHsFirmwareVersion.IndexOf(szHsFirmwareVersionArray(index).Trim) > 0 Then
+                        bIsHsFirmwareVersionMatched = True
                         Exit For
-                    Else
-                        szErrorString = "Error: Cannot match hs firmware between file and web portal. [" & szResponseResult & "]"
-                        Call oDataLog.OperationLog(szIpAddress, szErrorString)
-                        ReturnCode = ErrorCode.HsFirmwareVersionNotMatched
                     End If
+                Next
+
+                If bIsHsFirmwareVersionMatched Then
+                    Exit For
+                Else
+                    szErrorString = "Error: Cannot match " & szKind.ToLower & " firmware between file and web portal. [" & szResponseResult & "]"
+                    Call oDataLog.OperationLog(szIpAddress, szErrorString)
+                    ReturnCode = ErrorCode.HsFirmwareVersionNotMatched
                 End If
             Else
                 ' For WebPageShowConnectionProblem a fixed message is logged instead of
                 ' szErrorString.
                 If Not ReturnCode = ErrorCode.WebPageShowConnectionProblem Then
-                    Call oDataLog.OperationLog(szIpAddress, "Upload HS firmware fail." & ControlChars.NewLine & szErrorString)
+                    Call oDataLog.OperationLog(szIpAddress, "Upload " & szKind.ToUpper & " firmware fail." & ControlChars.NewLine & szErrorString)
                 Else
                     Call oDataLog.OperationLog(szIpAddress, "Error: Web portal cannot display the webpage ...")
                 End If

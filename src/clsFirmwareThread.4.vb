@@ -108,6 +108,43 @@ Partial Public Class clsFirmwareThread
 		Return True
 	End Function
 
+	''' <summary>
+	''' Logs in to the web portal. CTM/CL: GET / with Basic; bHaveLoadHtmlCgiUrl tells whether the portal
+	''' links its pages through cgi-bin/loadHTML.cgi. LS https: form POST to login.kl1, oCookies gets the
+	''' session cookie that every later LS https request needs. LS http: GET system_status.kl1 with Basic.
+	''' </summary>
+	Public Function LoginWebPortalHttpFunc(szIpAddress As String, szLoginId As String, szLoginPwd As String, eModelSeries As ModelSeries, bIsHttps As Boolean, ByRef bHaveLoadHtmlCgiUrl As Boolean, ByRef oCookies As CookieContainer, ByRef szErrorString As String) As ErrorCode
+		Dim iRet As ErrorCode
+		Dim szReturn As String = ""
+		Dim szURL As String = ""
+		Dim szHttp As String = If(bIsHttps, "https://", "http://")
+
+		bHaveLoadHtmlCgiUrl = False
+		szErrorString = ""
+		If eModelSeries = ModelSeries.CTM_CL_Series Then
+			szURL = szHttp & szIpAddress & "/"
+		ElseIf bIsHttps Then
+			szURL = szHttp & szIpAddress & "/login.kl1?login=1"
+		Else
+			szURL = szHttp & szIpAddress & "/system_status.kl1?bypass=changepassword"
+		End If
+		oDataLog.HtmlLog(szIpAddress, "<< LoginWebPortal >>")
+		oDataLog.HtmlLog(szIpAddress, "Send URL: " & szURL)
+		If eModelSeries <> ModelSeries.CTM_CL_Series And bIsHttps Then
+			iRet = LoginLsSeriesHttpsWebRequest(szIpAddress, szURL, szLoginId, szLoginPwd, "username=" & szLoginId & "&password=" & szLoginPwd, oCookies, szReturn, szErrorString)
+		Else
+			iRet = LoginCtmSeriesHttpWebRequest(szURL, szLoginId, szLoginPwd, Nothing, szReturn, szErrorString)
+			If iRet = ErrorCode.Ok And eModelSeries = ModelSeries.CTM_CL_Series Then
+				bHaveLoadHtmlCgiUrl = szReturn.Contains("loadHTML.cgi")
+			End If
+		End If
+		oDataLog.HtmlLog(szIpAddress, szReturn)
+		If iRet <> ErrorCode.Ok Then
+			oDataLog.HtmlLog(szIpAddress, "ErrorMsg: " & szErrorString)
+		End If
+		Return iRet
+	End Function
+
 	Public Function LoginLsSeriesHttpsWebRequest(szIpAddress As String, szURL As String, szUserName As String, szPassword As String, szPostData As String, ByRef oCookies As System.Net.CookieContainer, ByRef szReturn As String, Optional ByRef szErrorString As String = "") As ErrorCode
 		Dim iRet As ErrorCode
 		Dim oWebCookies As New System.Net.CookieContainer()
@@ -157,6 +194,10 @@ Partial Public Class clsFirmwareThread
 				ElseIf szReturn.ToLower.Contains("you have reached the limit for login attempts") Then
 					iRet = ErrorCode.WebLoginReachLimitOfLoginAttempt
 					szErrorString = "Http web status = " & oWebResponse.StatusCode
+				Else
+					' A 200 without redirect is the login page again: no session cookie was given.
+					iRet = ErrorCode.WebLoginFail
+					szErrorString = "Http web status = " & oWebResponse.StatusCode
 				End If
 			ElseIf oWebResponse.StatusCode = Net.HttpStatusCode.NotImplemented Then
 				iRet = ErrorCode.WebState501NotImplemented
@@ -168,6 +209,8 @@ Partial Public Class clsFirmwareThread
 		Catch ex As Exception
 			If (ex.ToString.IndexOf("Unable to connect to the remote server") > -1) Then
 				iRet = ErrorCode.WebUnableToConnectToRemoteServer
+			ElseIf (ex.ToString.IndexOf("(401) Unauthorized") > -1) Then
+				iRet = ErrorCode.WebState401Unauthorized
 			ElseIf (ex.ToString.IndexOf("(501) Not Implemented") > -1) Then
 				iRet = ErrorCode.WebState501NotImplemented
 			Else

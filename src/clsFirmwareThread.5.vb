@@ -440,7 +440,190 @@ Partial Public Class clsFirmwareThread
     End Function
 #End Region
 
+#Region "Http Firmware Upload And Actions"
+    ''' <summary>
+    ''' CTM/CL: opens the firmware upgrade page before the upload. The page must offer the FirmwareFile
+    ''' form field, else WebGoToUpgradeConfirmPageFail. The image file must exist.
+    ''' </summary>
+    Public Function ToFirmwarePageHttpFunc(ByVal szIpAddress As String, ByVal szImageFilePath As String, ByVal szLoginId As String, ByVal szLoginPwd As String, ByVal bIsHttps As Boolean,
+                                           ByVal bHaveLoadHtmlCgiUrl As Boolean, ByVal bHaveFirmwareConfirmPage As Boolean, ByRef szErrorString As String) As ErrorCode
+        Dim nResultCode As ErrorCode
+        Dim szReturn As String = ""
+        Dim szProtocol As String = If(bIsHttps, "https://", "http://")
+        Dim szUrl As String = szProtocol & szIpAddress & If(bHaveLoadHtmlCgiUrl, "/cgi-bin/loadHTML.cgi?action=AdminUpgradePage", "/AdminUpgradePage.html")
+
+        szErrorString = ""
+        If Not File.Exists(szImageFilePath) Then
+            szErrorString = "Error: firmware image file not found: " & szImageFilePath
+            oDataLog.OperationLog(szIpAddress, szErrorString)
+            Return ErrorCode.FileNotExisted
+        End If
+        oDataLog.HtmlLog(szIpAddress, "<< ToFirmwarePage >>")
+        oDataLog.HtmlLog(szIpAddress, "Send URL: " & szUrl)
+        nResultCode = ClickFirmwareUpgradeHttpWebRequest(szUrl, szLoginId, szLoginPwd, szProtocol & szIpAddress & "/", szReturn, szErrorString)
+        oDataLog.HtmlLog(szIpAddress, szReturn)
+        If (nResultCode = ErrorCode.Ok) And (InStr(szReturn, "FirmwareFile") = 0) Then
+            nResultCode = ErrorCode.WebGoToUpgradeConfirmPageFail
+            szErrorString = "Error: firmware upgrade page has no FirmwareFile field."
+        End If
+        If (nResultCode <> ErrorCode.Ok) Then
+            oDataLog.HtmlLog(szIpAddress, "ErrorMsg: " & szErrorString)
+        End If
+        Return nResultCode
+    End Function
+
+    ''' <summary>
+    ''' Uploads the base firmware. CTM/CL: admin.cgi, then the confirm step when the portal has the
+    ''' confirm page. LS: servicing_firmware_manual.kl1?do=upload, field userfile. On Ok the device
+    ''' reboots into the new firmware.
+    ''' </summary>
+    Public Function UploadBaseFirmwareHttpFunc(ByVal szIpAddress As String, ByVal szImageFilePath As String, ByVal szLoginId As String, ByVal szLoginPwd As String, ByVal eModelSeries As ModelSeries,
+                                               ByVal bIsHttps As Boolean, ByVal oCookies As CookieContainer, ByVal bHaveLoadHtmlCgiUrl As Boolean, ByVal bHaveFirmwareConfirmPage As Boolean,
+                                               ByRef szErrorString As String) As ErrorCode
+        Dim nResultCode As ErrorCode
+        Dim szReturn As String = ""
+
+        szErrorString = ""
+        oDataLog.HtmlLog(szIpAddress, "<< UploadBaseFirmware >>")
+        oDataLog.OperationLog(szIpAddress, "Start to upload base firmware ...")
+        If (eModelSeries = ModelSeries.CTM_CL_Series) Then
+            nResultCode = CtmClSeriesHttpWebUploadFile(szIpAddress, szImageFilePath, szLoginId, szLoginPwd, bIsHttps, bHaveFirmwareConfirmPage, szReturn, szErrorString)
+        Else
+            nResultCode = LsSeriesHttpWebUploadFile(szIpAddress, szImageFilePath, szLoginId, szLoginPwd, bIsHttps, "servicing_firmware_manual.kl1?bypass=changepassword&do=upload", oCookies, "userfile", szReturn, szErrorString)
+        End If
+        oDataLog.HtmlLog(szIpAddress, szReturn)
+        If (nResultCode = ErrorCode.Ok) Then
+            nResultCode = CheckWebUpgradeResult(szReturn, "<li>invalid firmware file", ErrorCode.WebUpgradeResultFailInvalidBsFirmwareFile, szErrorString)
+        End If
+
+        If (nResultCode = ErrorCode.Ok) And (eModelSeries = ModelSeries.CTM_CL_Series) And bHaveFirmwareConfirmPage Then
+            If (InStr(szReturn, "FWUpgradeConfirm") = 0) Then
+                nResultCode = ErrorCode.WebGoToUpgradeConfirmPageFail
+                szErrorString = "Error: firmware upgrade confirm page not found."
+            Else
+                oDataLog.HtmlLog(szIpAddress, "<< FirmwareUpgradePressConfirm >>")
+                nResultCode = HttpFirmwareUpgradePressConfirm(szIpAddress, szLoginId, szLoginPwd, bIsHttps, szReturn, szErrorString)
+                oDataLog.HtmlLog(szIpAddress, szReturn)
+                If (nResultCode <> ErrorCode.Ok) Then
+                    nResultCode = ErrorCode.WebUpgradeConfirmFail
+                End If
+            End If
+        End If
+
+        If (nResultCode <> ErrorCode.Ok) Then
+            oDataLog.OperationLog(szIpAddress, "Upload base firmware fail." & ControlChars.NewLine & szErrorString)
+        End If
+        Return nResultCode
+    End Function
+
+    ''' <summary>
+    ''' LS: uploads the remote music-on-hold file (system_call_settings.kl1?do=moh_upload, field moh_userfile).
+    ''' </summary>
+    Public Function UploadMohFileStartHttpFunc(ByVal szIpAddress As String, ByVal szMohFilePath As String, ByVal szLoginId As String, ByVal szLoginPwd As String, ByVal eModelSeries As ModelSeries,
+                                               ByVal bIsHttps As Boolean, ByVal oCookies As CookieContainer, ByVal bHaveLoadHtmlCgiUrl As Boolean, ByVal bHaveFirmwareConfirmPage As Boolean,
+                                               ByRef szErrorString As String) As ErrorCode
+        Dim nResultCode As ErrorCode
+        Dim szReturn As String = ""
+
+        szErrorString = ""
+        If (eModelSeries = ModelSeries.CTM_CL_Series) Then
+            szErrorString = "Error: remote MOH file upload is supported by LS series only."
+            oDataLog.OperationLog(szIpAddress, szErrorString)
+            Return ErrorCode.GeneralError
+        End If
+        oDataLog.HtmlLog(szIpAddress, "<< UploadMohFile >>")
+        oDataLog.OperationLog(szIpAddress, "Start to upload MOH file ...")
+        nResultCode = LsSeriesHttpWebUploadFile(szIpAddress, szMohFilePath, szLoginId, szLoginPwd, bIsHttps, "system_call_settings.kl1?bypass=changepassword&do=moh_upload", oCookies, "moh_userfile", szReturn, szErrorString)
+        oDataLog.HtmlLog(szIpAddress, szReturn)
+        If (nResultCode = ErrorCode.Ok) Then
+            nResultCode = CheckWebUpgradeResult(szReturn, "<li>invalid moh file", ErrorCode.WebUpgradeResultFailInvalidMohFile, szErrorString)
+        End If
+        If (nResultCode <> ErrorCode.Ok) Then
+            oDataLog.OperationLog(szIpAddress, "Upload MOH file fail." & ControlChars.NewLine & szErrorString)
+        End If
+        Return nResultCode
+    End Function
+
+    Public Function StartHttpRebootDeviceFunc(ByVal szIpAddress As String, ByVal eModelSeries As ModelSeries, ByVal szLoginId As String, ByVal szLoginPwd As String, ByVal bIsHttps As Boolean, ByVal oCookies As CookieContainer, ByRef szErrorString As String) As ErrorCode
+        Return StartHttpActionFunc(szIpAddress, eModelSeries, szLoginId, szLoginPwd, bIsHttps, oCookies, "Reboot device",
+                                   "/cgi-bin/admin.cgi", "/AdminRebootPage.html", "Admin_Reboot=AdminRebootPage", "Rebooting",
+                                   "/servicing_reboot.kl1?bypass=changepassword&do=reboot", "/servicing_reboot.kl1", ErrorCode.WebRebootResultFail, szErrorString)
+    End Function
+
+    Public Function StartHttpSearchHsDeviceFunc(ByVal szIpAddress As String, ByVal eModelSeries As ModelSeries, ByVal szLoginId As String, ByVal szLoginPwd As String, ByVal bIsHttps As Boolean, ByVal oCookies As CookieContainer, ByRef szErrorString As String) As ErrorCode
+        Return StartHttpActionFunc(szIpAddress, eModelSeries, szLoginId, szLoginPwd, bIsHttps, oCookies, "Search handset",
+                                   "/cgi-bin/config.cgi", "/HandsetPage.html", "Handset=HandsetPage&handset_action=search", "Applying",
+                                   "/servicing_logs.kl1?do=checkhandsetstatus", "/servicing_logs.kl1", ErrorCode.WebUpgradeResultFail, szErrorString)
+    End Function
+
+    Public Function StartHttpDelHsDeviceFunc(ByVal szIpAddress As String, ByVal eModelSeries As ModelSeries, ByVal szLoginId As String, ByVal szLoginPwd As String, ByVal bIsHttps As Boolean, ByVal oCookies As CookieContainer, ByRef szErrorString As String) As ErrorCode
+        Return StartHttpActionFunc(szIpAddress, eModelSeries, szLoginId, szLoginPwd, bIsHttps, oCookies, "Delete all handsets",
+                                   "/cgi-bin/config.cgi", "/HandsetPage.html", "Handset=HandsetPage&handset_action=delete_all", "Applying",
+                                   "/system_handset_status.kl1?bypass=changepassword&do=deleteallhandsets", "/system_handset_status.kl1", ErrorCode.WebUpgradeResultFail, szErrorString)
+    End Function
+#End Region
+
 #Region "Private Sub Functions"
+    ''' <summary>
+    ''' Posts a device action. CTM/CL: form post szCtmPostData to szCtmUrl with Basic, Ok needs
+    ''' szCtmSuccessText in the reply. LS: empty post to szLsUrl (cookie on https, Basic on http), an
+    ''' error page in the reply fails. Failures not reported by the request give eFailCode.
+    ''' </summary>
+    Private Function StartHttpActionFunc(ByVal szIpAddress As String, ByVal eModelSeries As ModelSeries, ByVal szLoginId As String, ByVal szLoginPwd As String, ByVal bIsHttps As Boolean, ByVal oCookies As CookieContainer,
+                                         ByVal szAction As String, ByVal szCtmUrl As String, ByVal szCtmReferer As String, ByVal szCtmPostData As String, ByVal szCtmSuccessText As String,
+                                         ByVal szLsUrl As String, ByVal szLsReferer As String, ByVal eFailCode As ErrorCode, ByRef szErrorString As String) As ErrorCode
+        Dim nResultCode As ErrorCode
+        Dim szReturn As String = ""
+        Dim szProtocol As String = If(bIsHttps, "https://", "http://")
+
+        szErrorString = ""
+        oDataLog.HtmlLog(szIpAddress, "<< " & szAction & " >>")
+        If (eModelSeries = ModelSeries.CTM_CL_Series) Then
+            oDataLog.HtmlLog(szIpAddress, "Send URL: " & szProtocol & szIpAddress & szCtmUrl)
+            nResultCode = HttpPostAction(szIpAddress, szLoginId, szLoginPwd, bIsHttps, szProtocol & szIpAddress & szCtmUrl, "", szCtmReferer, "application/x-www-form-urlencoded", Nothing, szCtmPostData, szReturn, szErrorString)
+            If (nResultCode = ErrorCode.Ok) And (InStr(szReturn, szCtmSuccessText) = 0) Then
+                nResultCode = eFailCode
+                szErrorString = "Get error message in web portal when " & szAction.ToLower & "."
+            End If
+        Else
+            oDataLog.HtmlLog(szIpAddress, "Send URL: " & szProtocol & szIpAddress & szLsUrl)
+            If bIsHttps And (Not oCookies Is Nothing) Then
+                nResultCode = SendLsSeriesPostActionHttpsWebRequest(szIpAddress, 11, szProtocol & szIpAddress & szLsUrl, szProtocol & szIpAddress & szLsReferer, "", oCookies, szReturn, szErrorString)
+            Else
+                nResultCode = HttpPostAction(szIpAddress, szLoginId, szLoginPwd, bIsHttps, szProtocol & szIpAddress & szLsUrl, "", szLsReferer, "application/x-www-form-urlencoded", Nothing, "", szReturn, szErrorString)
+            End If
+            If (nResultCode = ErrorCode.Ok) And szReturn.ToLower.Contains(">error</") Then
+                nResultCode = If(szReturn.ToLower.Contains("<li>active call in progress"), ErrorCode.WebUpgradeResultFailCallInProgress, eFailCode)
+                szErrorString = "Get error message in web portal when " & szAction.ToLower & ". [" & szReturn & "]"
+            End If
+        End If
+        oDataLog.HtmlLog(szIpAddress, szReturn)
+        If (nResultCode <> ErrorCode.Ok) Then
+            oDataLog.HtmlLog(szIpAddress, "ErrorMsg: " & szErrorString)
+            oDataLog.OperationLog(szIpAddress, szAction & " fail." & ControlChars.NewLine & szErrorString)
+        End If
+        Return nResultCode
+    End Function
+
+    ''' <summary>
+    ''' Result of an upgrade/upload reply: an LS-style error page (">error&lt;/") gives call in progress,
+    ''' eInvalidFileCode when szInvalidFileText is listed, else WebUpgradeResultFail. No error page is Ok.
+    ''' </summary>
+    Private Function CheckWebUpgradeResult(ByVal szReturn As String, ByVal szInvalidFileText As String, ByVal eInvalidFileCode As ErrorCode, ByRef szErrorString As String) As ErrorCode
+        Dim szLower As String = szReturn.ToLower
+
+        If Not szLower.Contains(">error</") Then
+            Return ErrorCode.Ok
+        End If
+        szErrorString = "Get error message in web portal. [" & szReturn & "]"
+        If szLower.Contains("<li>active call in progress") Then
+            Return ErrorCode.WebUpgradeResultFailCallInProgress
+        ElseIf szLower.Contains(szInvalidFileText) Then
+            Return eInvalidFileCode
+        End If
+        Return ErrorCode.WebUpgradeResultFail
+    End Function
+
     Private Function HttpPostAction(ByVal szIpAddress As String, ByVal szLoginId As String, ByVal szLoginPwd As String, ByVal bIsHttps As Boolean, ByVal szUrl As String, ByVal szPostMsg As String, ByVal szReferer As String, ByVal szContentType As String, ByVal oCookies As CookieContainer, ByVal szHttpAction As String, ByRef szReturn As String, Optional ByRef szErrorString As String = "") As ErrorCode
         Dim nResultCode As ErrorCode
         Dim szProtocol As String = ""
