@@ -64,7 +64,8 @@ Public Class frmWebBrowser
 
         Dim lpBuffNow As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(4)
         Runtime.InteropServices.Marshal.WriteInt32(lpBuffNow, 3)
-        InternetSetOption(IntPtr.Zero, 81, lpBuffNow, 4)
+        ' wininet.dll exists only on Windows; elsewhere the browser control has no such option.
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then InternetSetOption(IntPtr.Zero, 81, lpBuffNow, 4)
         Runtime.InteropServices.Marshal.FreeHGlobal(lpBuffNow)
 
         If oLoginInfo.eModelSeries = ModelSeries.CTM_CL_Series Then

@@ -1,10 +1,20 @@
+Imports System.Reflection
+
+' One main window is shared by every test, so the tests run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Starts the program as My.Application does: frmMain runs its message loop on its own thread,
 ''' with the settings seeded from the embedded SHPTool.txt. Tests run handlers on that thread and
-''' wait for the workers, which reach the form through Invoke.
+''' wait for the workers, which reach the form through Invoke. A watcher answers every message box
+''' and keeps its text.
 ''' </summary>
 Public Class AppFixture
     Private Shared ReadOnly s_oForm As New Lazy(Of frmMain)(AddressOf Start)
+    Private Shared ReadOnly s_aszMessages As New List(Of String)
+
+    ''' <summary>The button clicked on a message box that has it; otherwise its first button.</summary>
+    Public Shared Answer As String = "Yes"
 
     Public Shared ReadOnly Property Form As frmMain
         Get
@@ -23,8 +33,9 @@ Public Class AppFixture
         Next
         Dim oForm As frmMain = Nothing
         Dim oReady As New ManualResetEvent(False)
+        ' The main window is the default instance, as in the program: other forms reach it by name.
         Dim oUi As New Thread(Sub()
-                                  oForm = New frmMain()
+                                  oForm = CynoRel.My.MyProject.Forms.frmMain
                                   AddHandler oForm.Shown, Sub() oReady.Set()
                                   Application.Run(oForm)
                               End Sub)
@@ -32,7 +43,46 @@ Public Class AppFixture
         oUi.IsBackground = True
         oUi.Start()
         If Not oReady.WaitOne(120000) Then Throw New TimeoutException("frmMain did not start")
+        Dim oWatcher As New Thread(AddressOf AnswerMessageBoxes) With {.IsBackground = True}
+        oWatcher.Start()
         Return oForm
+    End Function
+
+    ''' <summary>Mono's message box is a form; each one is answered once, on its own thread.</summary>
+    Private Shared Sub AnswerMessageBoxes()
+        Dim oAnswered As New HashSet(Of Form)
+        Do
+            Thread.Sleep(100)
+            Dim aoBoxes As Form()
+            Try
+                aoBoxes = Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible).ToArray()
+            Catch ex As InvalidOperationException
+                Continue Do
+            End Try
+            oAnswered.IntersectWith(aoBoxes)
+            For Each oBox As Form In aoBoxes
+                If oAnswered.Add(oBox) Then oBox.BeginInvoke(Sub() Click(oBox))
+            Next
+        Loop
+    End Sub
+
+    Private Shared Sub Click(oBox As Form)
+        Dim eFlags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic
+        SyncLock s_aszMessages
+            s_aszMessages.Add(CStr(oBox.GetType().GetField("msgbox_text", eFlags).GetValue(oBox)))
+        End SyncLock
+        Dim aoButtons As Button() = CType(oBox.GetType().GetField("buttons", eFlags).GetValue(oBox), Button()).Where(Function(b) b IsNot Nothing).ToArray()
+        Dim oButton As Button = If(aoButtons.FirstOrDefault(Function(b) b.Text.Replace("&", "") = Answer), aoButtons(0))
+        oBox.DialogResult = oButton.DialogResult
+    End Sub
+
+    ''' <summary>The texts of the message boxes answered since the last call.</summary>
+    Public Shared Function Said() As String
+        SyncLock s_aszMessages
+            Dim szText As String = String.Join(vbLf, s_aszMessages)
+            s_aszMessages.Clear()
+            Return szText
+        End SyncLock
     End Function
 
     ''' <summary>Runs the action on the form's thread and returns when it is done.</summary>
@@ -44,7 +94,27 @@ Public Class AppFixture
         Return CType(Form.Invoke(oFunc), T)
     End Function
 
-    ''' <summary>Waits until the condition holds, answering any message box with its first button.</summary>
+    ''' <summary>Starts an action that opens a dialog; Finish waits for it to return.</summary>
+    Public Shared Function Begin(oAction As Action) As IAsyncResult
+        Return Form.BeginInvoke(oAction)
+    End Function
+
+    Public Shared Sub Finish(oResult As IAsyncResult)
+        If Not WaitFor(Function() oResult.IsCompleted, 60) Then Throw New TimeoutException("the action did not return")
+        Form.EndInvoke(oResult)
+    End Sub
+
+    ''' <summary>Waits for the shown modal dialog of type T.</summary>
+    Public Shared Function Dialog(Of T As Form)() As T
+        Dim oDialog As T = Nothing
+        If Not WaitFor(Function()
+                           oDialog = OnUi(Function() Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible AndAlso f.Modal))
+                           Return oDialog IsNot Nothing
+                       End Function, 30) Then Throw New TimeoutException(GetType(T).Name & " did not open")
+        Return oDialog
+    End Function
+
+    ''' <summary>Waits until the condition holds.</summary>
     Public Shared Function WaitFor(oCondition As Func(Of Boolean), iSeconds As Integer) As Boolean
         Dim dtEnd As Date = Now.AddSeconds(iSeconds)
         While Now < dtEnd
