@@ -10,6 +10,6 @@ dotnet build src/CynoRel.vbproj
 export DISPLAY=${DISPLAY:-:99} MONO_IOMAP=all
 pgrep -x Xvfb >/dev/null || { Xvfb "$DISPLAY" -screen 0 1280x1024x24 >/dev/null 2>&1 & sleep 2; }
 bash stubs/phone/phones.sh
-mkdir -p /tmp/cynorel-mail
+mkdir -p /tmp/cynorel-mail/new /tmp/cynorel-mail/cur /tmp/cynorel-mail/tmp
 pgrep -f "aiosmtpd.*2525" >/dev/null || { /usr/bin/python3 -m aiosmtpd -n -l 127.0.0.1:2525 -c aiosmtpd.handlers.Mailbox /tmp/cynorel-mail >/dev/null 2>&1 & }
 dotnet test tests
