@@ -73,7 +73,7 @@ Public Class AppFixture
         End SyncLock
         Dim aoButtons As Button() = CType(oBox.GetType().GetField("buttons", eFlags).GetValue(oBox), Button()).Where(Function(b) b IsNot Nothing).ToArray()
         Dim oButton As Button = If(aoButtons.FirstOrDefault(Function(b) b.Text.Replace("&", "") = Answer), aoButtons(0))
-        oBox.DialogResult = oButton.DialogResult
+        oButton.PerformClick()
     End Sub
 
     ''' <summary>The texts of the message boxes answered since the last call.</summary>
@@ -92,6 +92,12 @@ Public Class AppFixture
 
     Public Shared Function OnUi(Of T)(oFunc As Func(Of T)) As T
         Return CType(Form.Invoke(oFunc), T)
+    End Function
+
+    ''' <summary>An action running the named event handler of a form, as its control would.</summary>
+    Public Shared Function Handler(oForm As Form, szName As String) As Action
+        Dim oMethod As MethodInfo = oForm.GetType().GetMethod(szName, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
+        Return Sub() oMethod.Invoke(oForm, {Nothing, EventArgs.Empty})
     End Function
 
     ''' <summary>Starts an action that opens a dialog; Finish waits for it to return.</summary>

@@ -1,0 +1,237 @@
+Imports System.Text.RegularExpressions
+Imports SpreadsheetLight
+
+''' <summary>
+''' Device jobs (J2-J12) started from their buttons against the phone stand-ins. Each test finds its
+''' phones first and leaves them as it found them, so the order of the tests does not matter.
+''' </summary>
+Public Class DeviceTests
+    Public Sub New()
+        Passwords("1234", "admin")
+    End Sub
+
+    Private Shared Function History(szIp As String) As String
+        Return Cell(szIp, ESipPhoneStatus.OperationHistory)
+    End Function
+
+    <Fact>
+    Public Sub DiscoverFindsBothSeriesOverWebAndTelnetThenRefreshes()
+        ' Web: CTM over HTTP, LS over HTTPS; the CL phone has another password, one address no phone.
+        AppFixture.OnUi(Sub() F.dgvSipPhone.Rows.Clear())
+        g_dictSipPhone.Clear()
+        Discover(False, Ctm, Ls, Cl, NoPhone)
+        Dim aszCtm = Row(Ctm), aszLs = Row(Ls), aszCl = Row(Cl)
+        Assert.Equal({"001A2B3C0001", "Registered", "Discover device success", "CTM_CL_Series", "HTTP"},
+                     {aszCtm(ESipPhoneStatus.MacAddress), aszCtm(ESipPhoneStatus.Status), aszCtm(ESipPhoneStatus.OperationHistory), aszCtm(ESipPhoneStatus.ModelSeries), aszCtm(ESipPhoneStatus.HttpHttps)})
+        Assert.Contains("""" & aszCtm(ESipPhoneStatus.CurrentFirmware) & """", Page(Ctm, "cgi-bin/config.cgi?action=1", "root", "1234"))
+        Assert.Equal({"001A2B3C0002", "Discover device success", "LS_Series", "HTTPS", "201", "202"},
+                     {aszLs(ESipPhoneStatus.MacAddress), aszLs(ESipPhoneStatus.OperationHistory), aszLs(ESipPhoneStatus.ModelSeries), aszLs(ESipPhoneStatus.HttpHttps), aszLs(ESipPhoneStatus.Line1Extension), aszLs(ESipPhoneStatus.Line2Extension)})
+        Assert.Contains("<td>" & aszLs(ESipPhoneStatus.CurrentFirmware) & "</td>", Page(Ls, "system_status.kl1", "admin", "admin"))
+        Assert.NotEqual("", aszLs(ESipPhoneStatus.Hs1Ver))
+        ' Not logged in: no row, or a row with nothing read.
+        Assert.True(aszCl Is Nothing OrElse (aszCl(ESipPhoneStatus.Status) = "Unknown" And aszCl(ESipPhoneStatus.MacAddress) = ""), String.Join("|", aszCl))
+        Assert.Null(Row(NoPhone))
+
+        ' Telnet login method: the CL phone's empty root password.
+        Discover(True, Cl)
+        Assert.Equal({"001A2B3C0003", "301", "302", "Discover device success"},
+                     {Cell(Cl, ESipPhoneStatus.MacAddress), Cell(Cl, ESipPhoneStatus.Line1Extension), Cell(Cl, ESipPhoneStatus.Line2Extension), History(Cl)})
+
+        ' Refresh selected: re-reads the chosen rows only.
+        AppFixture.OnUi(Sub()
+                            SelectRows(F.dgvSipPhone, ESipPhoneStatus.IPAddress, {Ctm, Ls})
+                            Click(F.cmdRefreshSelected)
+                        End Sub)
+        Assert.True(AppFixture.WaitFor(Function() AppFixture.OnUi(Function() F.cmdRefreshSipStatusGrid.Text) = "Discover", 120))
+        Assert.Equal({"Refresh device success", "Refresh device success", "Discover device success"}, {History(Ctm), History(Ls), History(Cl)})
+    End Sub
+
+    <Fact>
+    Public Sub ManualScanShowsPhonesAndWritesReport()
+        Dim szReports As String = Path.Combine(g_szDataPath, "Monitoring_Report")
+        Dim iBefore As Integer = If(Directory.Exists(szReports), Directory.GetFiles(szReports).Length, 0)
+        AppFixture.OnUi(Sub()
+                            AddIps({Ctm, Ls, NoPhone})
+                            F.chkMonitorHsDetection.Checked = False
+                            F.chkScanMasterConfigFileNeed.Checked = False
+                            SelectRows(F.dgvMonitorIpRange, 0, {Ctm, Ls, NoPhone})
+                            Click(F.cmdManualScanNow)
+                        End Sub)
+        Assert.True(AppFixture.WaitFor(Function() g_iToolRunTimeStatus = RunTimeMode.Idle, 300), "scan did not end")
+        Assert.Equal({"Manual scan device success", "Manual scan device success"}, {History(Ctm), History(Ls)})
+        Dim aszFiles = Directory.GetFiles(szReports, "VT_Monitor_*.txt").OrderBy(Function(f) File.GetLastWriteTime(f)).ToArray()
+        Assert.Equal(iBefore + 1, aszFiles.Length)
+        Dim szReport As String = File.ReadAllText(aszFiles.Last())
+        Assert.Matches("198\.18\.1\.2 +001A2B3C0001 +Y +SIP_", szReport)
+        Assert.Matches("198\.18\.2\.2 +001A2B3C0002 +Y +SIP_", szReport)
+    End Sub
+
+    <Fact>
+    Public Sub PushConfigFromMasterWorkbook()
+        Discover(False, Ctm, Ls)
+        Dim szMaster As String = Path.Combine(Work, "master.xlsx")
+        Dim szGolden As String = Path.GetDirectoryName(WriteFile("golden/hotel_user_setting.cfg", "RoomNumber=""101""" & vbLf))
+        WriteFile("golden/SIP_account_1.cfg", "user_name=""101""" & vbLf & "display_name=""101""" & vbLf)
+        Dim szLsGolden As String = WriteFile("ls_golden.cfg", "sip_account.1.user_id=201" & vbLf & "sip_account.1.display_name=201" & vbLf)
+        ' CTM over Telnet with the golden cfg folder, LS over the web with its golden cfg; rows found by MAC.
+        Dim aaszSheets = {({"CTM_CL_Series", "MacAddress", "SIP_account_1/user_name", "hotel_user_setting/RoomNumber", "001A2B3C0001", "101", "1101"}),
+                          ({"LS_Series", "MacAddress", "sip_account.1.user_id", "sip_account.1.display_name", "001A2B3C0002", "201", "Room201"})}
+        Dim oBook As New SLDocument()
+        For Each aszSheet In aaszSheets
+            If aszSheet(0) = "CTM_CL_Series" Then oBook.RenameWorksheet(SLDocument.DefaultFirstSheetName, aszSheet(0)) Else oBook.AddWorksheet(aszSheet(0))
+            For i = 1 To 6
+                oBook.SetCellValue((i - 1) \ 3 + 1, (i - 1) Mod 3 + 1, aszSheet(i))
+            Next
+        Next
+        oBook.SaveAs(szMaster)
+        AppFixture.OnUi(Sub()
+                            F.txtLoadCfgFilePath.Text = szMaster
+                            F.chkEnableCtmClPushConfig.Checked = True
+                            F.chkEnableLsPushConfig.Checked = True
+                            F.chkNeedPhoneCfgFile.Checked = True
+                            F.optPushConfigFileSetSelect.Checked = True
+                            F.txtLoadCfgFolderPath.Text = szGolden
+                            F.txtLoadLsSeriesSingleCfgFilePath.Text = szLsGolden
+                            F.chkPushCfgByMac.Checked = True
+                            F.chkEnableHsMenuConfig.Checked = False
+                        End Sub)
+        RunJob(F.cmdWriteCfg, 400, Ctm, Ls)
+        Assert.Equal({"Push config success", "Push config success"}, {History(Ctm), History(Ls)})
+        Assert.Contains("""1101""", Page(Ctm, "cgi-bin/loadHTML.cgi?action=confHotelInfoPage", "root", "1234"))
+        Assert.Contains("configuration imported, 001A2B3C0002.cfg", PhoneLog(2))
+    End Sub
+
+    <Fact>
+    Public Sub ImportLsConfigFileGoesToLsPhonesOnly()
+        Discover(False, Ctm, Ls)
+        Dim szFile As String = WriteFile("import_" & Now.Ticks & ".cfg", "sip_account.1.display_name=Lobby" & vbLf)
+        AppFixture.OnUi(Sub() F.txtImportLsSeriesSingleCfgFilePath.Text = szFile)
+        RunJob(F.cmdImportLsSeriesSingleCfg, 200, Ctm, Ls)
+        Assert.Equal({"Done", "Push config file success"}, {History(Ctm), History(Ls)})
+        Assert.Contains("configuration imported, " & Path.GetFileName(szFile), PhoneLog(2))
+    End Sub
+
+    ''' <summary>"SIP_1.0.7" gives "1.0.8": each run uploads a newer image than the phone has.</summary>
+    Private Shared Function Bump(szVersion As String) As String
+        Dim asz = szVersion.Replace("SIP_", "").Split("."c)
+        asz(asz.Length - 1) = CStr(CInt(asz(asz.Length - 1)) + 1)
+        Return String.Join(".", asz)
+    End Function
+
+    <Fact>
+    Public Sub FirmwareUploadUpdatesCtmBaseAndLsBaseHandsetDesksetAndMoh()
+        Discover(False, Ctm, Ls)
+        Dim szCtm = Bump(Cell(Ctm, ESipPhoneStatus.CurrentFirmware)), szLs = Bump(Cell(Ls, ESipPhoneStatus.CurrentFirmware)), szHs = Bump(Cell(Ls, ESipPhoneStatus.Hs1Ver))
+        Dim aszFiles = {WriteFile("SIP_" & szCtm & ".large.bin", "ctm image"), WriteFile("LS_" & szLs & ".img", "ls image"),
+                        WriteFile("HS_" & szHs & ".bin", "hs image"), WriteFile("DSK_2.0.1.bin", "dsk image"), WriteFile("moh.wav", "RIFF")}
+        AppFixture.OnUi(Sub()
+                            Dim aoChecks = {F.chkEnableCtmClSeriesFirmwareUpdate, F.chkEnableLsSeriesFirmwareUpdate, F.chkEnableLsSeriesHsFirmwareUpdate, F.chkEnableLsSeriesDskFirmwareUpdate, F.chkEnableLsSeriesRemoteMOH}
+                            Dim aoPaths = {F.txtLoadCtmClSeriesFirmwareFilePath, F.txtLoadLsSeriesFirmwareFilePath, F.txtLoadLsSeriesHsFirmwareFilePath, F.txtLoadLsSeriesDskFirmwareFilePath, F.txtLoadLsSeriesRemoteMOH}
+                            For i = 0 To 4
+                                aoChecks(i).Checked = True
+                                aoPaths(i).Text = aszFiles(i)
+                            Next
+                        End Sub)
+        RunJob(F.cmdLoadFirmware, 900, Ctm, Ls)
+        Assert.Equal({"Upload success", "SIP_" & szCtm, "Upload success", "SIP_" & szLs},
+                     {History(Ctm), Cell(Ctm, ESipPhoneStatus.CurrentFirmware), History(Ls), Cell(Ls, ESipPhoneStatus.CurrentFirmware)})
+        Assert.Contains("""SIP_" & szCtm & """", Page(Ctm, "cgi-bin/config.cgi?action=1", "root", "1234"))
+        Assert.Contains("<td>SIP_" & szLs & "</td>", Page(Ls, "system_status.kl1", "admin", "admin"))
+        Assert.Contains("<td>" & szHs & "</td>", Page(Ls, "system_handset_status.kl1", "admin", "admin"))
+        Assert.Contains("dsk_upload 2.0.1", PhoneLog(2))
+        Assert.Contains("MOH file moh.wav", PhoneLog(2))
+    End Sub
+
+    ''' <summary>Runs a job that reboots the phones, and counts the reboots the phones logged.</summary>
+    Private Shared Sub RunRebootingJob(oButton As Button, iSeconds As Integer, szReason As String, szResult As String)
+        Discover(False, Ctm, Ls)
+        Dim iBefore = {Regex.Matches(PhoneLog(1), szReason).Count, Regex.Matches(PhoneLog(2), szReason).Count}
+        RunJob(oButton, iSeconds, Ctm, Ls)
+        Assert.Equal({szResult, szResult}, {History(Ctm), History(Ls)})
+        Assert.Equal({iBefore(0) + 1, iBefore(1) + 1}, {Regex.Matches(PhoneLog(1), szReason).Count, Regex.Matches(PhoneLog(2), szReason).Count})
+    End Sub
+
+    <Fact>
+    Public Sub RebootRestartsBothSeries()
+        RunRebootingJob(F.cmdDeviceReboot, 400, "reboot \(web reboot\)", "Device reboot success")
+    End Sub
+
+    <Fact>
+    Public Sub HandsetStatusMakesPhonesSearchTheirHandsets()
+        RunRebootingJob(F.cmdHandsetStatus, 400, "reboot \(handsets: (search|check status)\)", "Check the handset status of devices(s) success")
+    End Sub
+
+    <Fact>
+    Public Sub DeleteAllHandsetsEmptiesTheLsHandsetList()
+        Try
+            RunRebootingJob(F.cmdDeviceDeleteAllHs, 400, "reboot \(handsets: delete", "Device reboot success")
+            Assert.DoesNotContain("<td>1:</td>", Page(Ls, "system_handset_status.kl1", "admin", "admin"))
+        Finally
+            RestartPhone(2)
+        End Try
+    End Sub
+
+    Private Shared Sub SetPasswords(bCtm As Boolean, szCtmNew As String, bLs As Boolean, szLsOld As String, szLsNew As String)
+        AppFixture.OnUi(Sub()
+                            F.chkEnableCtmClPwdChange.Checked = bCtm
+                            F.txtFirstPwd.Text = szCtmNew
+                            F.txtSecondPwd.Text = szCtmNew
+                            F.chkEnableLsSeriesPwdChange.Checked = bLs
+                            F.txtLsSeriesOldPwd.Text = szLsOld
+                            F.txtLsSeriesNewPwd.Text = szLsNew
+                            F.txtLsSeriesConfirmPwd.Text = szLsNew
+                        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ChangeAdminPasswordsOfBothSeries()
+        Discover(False, Ctm, Ls)
+        Try
+            ' A wrong old LS password: the phone refuses and keeps its password.
+            SetPasswords(False, "", True, "wrong", "admin2")
+            RunJob(F.cmdStartChangeAllPwd, 120, Ls)
+            Assert.Equal("Update password fail", History(Ls))
+            Assert.Contains("Account 1:", Page(Ls, "system_status.kl1", "admin", "admin"))
+
+            Passwords("1234", "admin")
+            SetPasswords(True, "5678", True, "admin", "admin2")
+            RunJob(F.cmdStartChangeAllPwd, 120, Ctm, Ls)
+            Assert.Equal({"Update password success", "Update password success"}, {History(Ctm), History(Ls)})
+            Assert.Contains("FirmwareVersionValue", Page(Ctm, "cgi-bin/config.cgi?action=1", "root", "5678"))
+            Assert.Contains("Account 1:", Page(Ls, "system_status.kl1", "admin", "admin2"))
+        Finally
+            RestartPhone(1)
+            RestartPhone(2)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PrintLogSettingsCtmOverTelnetLsOverWeb()
+        ' CTM/CL: print_log_settings.cfg over Telnet (root with the empty password: the CL phone).
+        Discover(True, Cl)
+        Dim bCtmOn As Boolean = Not Page(Cl, "cgi-bin/loadHTML.cgi?action=confLoggingDebug", "root", "").Contains(".checked=true")
+        AppFixture.OnUi(Sub()
+                            F.chkPrintLogEnable.Checked = bCtmOn
+                            F.cboPrintLevel.SelectedIndex = 1
+                            F.txtPrintModulesMask.Text = "00FF"
+                            F.txtSyslogServerIP.Text = NoPhone
+                        End Sub)
+        RunJob(F.cmdPrintLogUpdate, 120, Cl)
+        Assert.Equal("Write config Success", History(Cl))
+        Assert.Contains(".checked=" & bCtmOn.ToString.ToLower & ";", Page(Cl, "cgi-bin/loadHTML.cgi?action=confLoggingDebug", "root", ""))
+
+        ' LS: the syslog form over the web; a CTM row is left alone.
+        Discover(False, Ctm, Ls)
+        Dim bLsOn As Boolean = Not Page(Ls, "servicing_logs.kl1", "admin", "admin").Contains("checked=""checked""")
+        AppFixture.OnUi(Sub()
+                            F.chkLsSeriesSyslogEnable.Checked = bLsOn
+                            F.txtLsSeriesSyslogServerIP.Text = NoPhone
+                            F.txtLsSeriesSyslogServerPort.Text = "514"
+                            F.cboLsSeriesLogLevel.SelectedIndex = 3
+                        End Sub)
+        RunJob(F.cmdPrintLogDebugUpdate, 120, Ctm, Ls)
+        Assert.Equal({"No need to configure...", "Write config Success", If(bLsOn, "Enabled", "Disabled")},
+                     {History(Ctm), History(Ls), Cell(Ls, ESipPhoneStatus.SyslogStatus)})
+        Assert.Equal(bLsOn, Page(Ls, "servicing_logs.kl1", "admin", "admin").Contains("checked=""checked"""))
+    End Sub
+End Class

@@ -1,0 +1,56 @@
+''' <summary>J1: the IP range table on the Admin Config tab and its IPRange_ lines in SHPTool.txt.</summary>
+Public Class IpRangeTests
+    Private Shared Function IpLines() As String()
+        Return File.ReadAllLines(g_szShpToolFilePath).Where(Function(l) l.StartsWith("IPRange_")).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub AddedAddressAndRangeAreSavedThenRemoved()
+        Dim oForm As frmMain = AppFixture.Form
+        AppFixture.OnUi(Sub()
+                            oForm.txtAddSingleIp.Text = " 10.1.1.5 "
+                            oForm.cmdAddSingleIp.PerformClick()
+                            ' Given backwards, the range is stored from low to high.
+                            oForm.txtAddStartIp.Text = "10.1.2.20"
+                            oForm.txtAddEndIp.Text = "10.1.2.1"
+                            oForm.cmdAddRangeIp.PerformClick()
+                        End Sub)
+        Assert.Equal({"IPRange_0=10.1.1.5,0", "IPRange_1=10.1.2.1-10.1.2.20,0"}, IpLines())
+
+        AppFixture.Said()
+        AppFixture.OnUi(Sub()
+                            ' As a user does: the grid takes focus, and its selection enables Remove.
+                            oForm.tabProvisioningControl.SelectedTab = oForm.tabAdminConfig
+                            oForm.dgvShowIpRange.Focus()
+                            oForm.dgvShowIpRange.CurrentCell = oForm.dgvShowIpRange(0, 0)
+                            oForm.dgvShowIpRange.SelectAll()
+                            oForm.cmdClearIpRange.PerformClick()
+                        End Sub)
+        Assert.Equal("Remove selected IP(s)?", AppFixture.Said())
+        Assert.Empty(IpLines())
+        Assert.Equal(0, AppFixture.OnUi(Function() oForm.dgvShowIpRange.Rows.Count + oForm.dgvMonitorIpRange.Rows.Count))
+        Assert.EndsWith("[IP-Range]", File.ReadAllText(g_szShpToolFilePath).TrimEnd())
+    End Sub
+
+    <Fact>
+    Public Sub MalformedAddressesAreRefused()
+        Dim oForm As frmMain = AppFixture.Form
+        Dim aszBad As String() = {"10.1.1", "0.1.1.5", "10.1.1.0", "10.1.1.256", "10.1..5", "10.1.1.x", "10.1.1.-5"}
+        Dim szBefore As String = File.ReadAllText(g_szShpToolFilePath)
+        Dim iRows As Integer = AppFixture.OnUi(Function() oForm.dgvShowIpRange.Rows.Count)
+        AppFixture.Said()
+        AppFixture.OnUi(Sub()
+                            For Each szIp As String In aszBad
+                                oForm.txtAddSingleIp.Text = szIp
+                                oForm.cmdAddSingleIp.PerformClick()
+                            Next
+                            oForm.txtAddStartIp.Text = "10.1.3.1"
+                            oForm.txtAddEndIp.Text = "10.1.3.300"
+                            oForm.cmdAddRangeIp.PerformClick()
+                        End Sub)
+        Dim aszSaid As String() = AppFixture.Said().Split(CChar(vbLf))
+        Assert.Equal(Enumerable.Repeat("Please enter a valid IP address.", aszBad.Length).Concat({"Please enter a valid end IP address."}), aszSaid)
+        Assert.Equal(iRows, AppFixture.OnUi(Function() oForm.dgvShowIpRange.Rows.Count))
+        Assert.Equal(szBefore, File.ReadAllText(g_szShpToolFilePath))
+    End Sub
+End Class

@@ -1,0 +1,57 @@
+''' <summary>J13: the models-and-passwords dialog (frmEnterModelsLoginPwd).</summary>
+Public Class LoginPasswordTests
+    ''' <summary>Ticks a model as a click does: the item is selected, then checked.</summary>
+    Private Shared Sub Tick(oList As CheckedListBox, szModel As String, bChecked As Boolean)
+        oList.SelectedIndex = oList.Items.IndexOf(szModel)
+        oList.SetItemChecked(oList.SelectedIndex, bChecked)
+    End Sub
+
+    Private Shared Function ApplyEnabledAfterTick(oDialog As frmEnterModelsLoginPwd) As Boolean
+        Thread.Sleep(600)
+        Return AppFixture.OnUi(Function() oDialog.cmdPhoneLoginPwdApply.Enabled)
+    End Function
+
+    <Fact>
+    Public Sub TickedModelAndPasswordSetTheSeriesPassword()
+        Dim oForm As frmMain = AppFixture.Form
+        Dim oOpen As IAsyncResult = AppFixture.Begin(Sub() oForm.cmdChangeAdminPwd.PerformClick())
+        Dim oDialog As frmEnterModelsLoginPwd = AppFixture.Dialog(Of frmEnterModelsLoginPwd)()
+        Try
+            AppFixture.OnUi(Sub()
+                                Tick(oDialog.chklstAllModels, "LS-Series", True)
+                                oDialog.txtPhoneLoginLsSeriesPwd.Text = "secret"
+                            End Sub)
+            Assert.True(ApplyEnabledAfterTick(oDialog))
+            AppFixture.OnUi(Sub() oDialog.cmdPhoneLoginPwdApply.PerformClick())
+            AppFixture.Finish(oOpen)
+            Assert.Equal({"", "secret"}, {g_szLoginCtmClSeriesAdminPwd, g_szLoginLSSeriesAdminPwd})
+            Assert.True(g_dicAllModel("LS-Series").m_bIsSelected)
+            Assert.Contains("ModelsForAdminLogin=LS-Series", File.ReadAllLines(g_szShpToolFilePath))
+        Finally
+            g_szLoginLSSeriesAdminPwd = ""
+            g_dicAllModel("LS-Series").m_bIsSelected = False
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ApplyStaysDisabledWithoutAModelAndItsPassword()
+        Dim oForm As frmMain = AppFixture.Form
+        Dim oOpen As IAsyncResult = AppFixture.Begin(Sub() oForm.cmdChangeAdminPwd.PerformClick())
+        Dim oDialog As frmEnterModelsLoginPwd = AppFixture.Dialog(Of frmEnterModelsLoginPwd)()
+        AppFixture.OnUi(Sub()
+                            oDialog.txtPhoneLoginCtmClSeriesPwd.Text = "pw"
+                            oDialog.txtPhoneLoginLsSeriesPwd.Text = "pw"
+                        End Sub)
+        Assert.False(ApplyEnabledAfterTick(oDialog))
+        ' A ticked model whose series has no password is not enough either.
+        AppFixture.OnUi(Sub()
+                            Tick(oDialog.chklstAllModels, "CTM-Series", True)
+                            oDialog.txtPhoneLoginCtmClSeriesPwd.Text = ""
+                        End Sub)
+        Assert.False(ApplyEnabledAfterTick(oDialog))
+        AppFixture.OnUi(Sub() oDialog.cmdCancel.PerformClick())
+        AppFixture.Finish(oOpen)
+        Assert.False(g_dicAllModel("CTM-Series").m_bIsSelected)
+        Assert.Equal("", g_szLoginCtmClSeriesAdminPwd)
+    End Sub
+End Class
