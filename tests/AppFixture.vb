@@ -85,6 +85,16 @@ Public Class AppFixture
         End SyncLock
     End Function
 
+    ''' <summary>Waits for a message box whose text holds szPart; returns every text seen meanwhile.</summary>
+    Public Shared Function WaitForMessage(szPart As String, iSeconds As Integer) As String
+        Dim szSeen As String = ""
+        WaitFor(Function()
+                    szSeen &= Said() & vbLf
+                    Return szSeen.Contains(szPart)
+                End Function, iSeconds)
+        Return szSeen
+    End Function
+
     ''' <summary>Runs the action on the form's thread and returns when it is done.</summary>
     Public Shared Sub OnUi(oAction As Action)
         Form.Invoke(oAction)
@@ -95,10 +105,16 @@ Public Class AppFixture
     End Function
 
     ''' <summary>An action running the named event handler of a form, as its control would.</summary>
-    Public Shared Function Handler(oForm As Form, szName As String) As Action
+    Public Shared Function Handler(oForm As Form, szName As String, Optional oArgs As EventArgs = Nothing) As Action
         Dim oMethod As MethodInfo = oForm.GetType().GetMethod(szName, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
-        Return Sub() oMethod.Invoke(oForm, {Nothing, EventArgs.Empty})
+        Return Sub() oMethod.Invoke(oForm, {Nothing, If(oArgs, EventArgs.Empty)})
     End Function
+
+    ''' <summary>Ticks or clears a model in a model list as a click does: selected, then checked.</summary>
+    Public Shared Sub Tick(oList As CheckedListBox, szModel As String, Optional bChecked As Boolean = True)
+        oList.SelectedIndex = oList.Items.IndexOf(szModel)
+        oList.SetItemChecked(oList.SelectedIndex, bChecked)
+    End Sub
 
     ''' <summary>Starts an action that opens a dialog; Finish waits for it to return.</summary>
     Public Shared Function Begin(oAction As Action) As IAsyncResult

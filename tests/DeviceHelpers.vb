@@ -17,6 +17,7 @@ Public Module Dev
 
     ''' <summary>What the password dialog stores: the models ticked and one admin password per series.</summary>
     Public Sub Passwords(szCtm As String, szLs As String)
+        Dim oForm As frmMain = F ' the window starts first: its Load sets the login method and passwords
         For Each oModel As clsModel In g_dicAllModel.Values
             oModel.m_bIsSelected = True
         Next
@@ -106,7 +107,7 @@ Public Module Dev
     ''' <summary>Restarts stand-in phone N with its start-up state (handsets, password, firmware).</summary>
     Public Sub RestartPhone(n As Integer)
         Dim szScript As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../stubs/phone/phones.sh"))
-        Using oProcess = Process.Start(New ProcessStartInfo("bash", "-c 'kill $(cat /tmp/cynorel-phones/ph" & n & ".pid); sleep 1; bash " & szScript & " start'") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Using oProcess = Process.Start(New ProcessStartInfo("bash", "-c 'p=$(cat /tmp/cynorel-phones/ph" & n & ".pid); kill $p; while kill -0 $p 2>/dev/null; do sleep 0.2; done; bash " & szScript & " start'") With {.UseShellExecute = False, .RedirectStandardOutput = True})
             oProcess.StandardOutput.ReadToEnd()
             oProcess.WaitForExit()
         End Using

@@ -7,6 +7,8 @@ Public Class IpRangeTests
     <Fact>
     Public Sub AddedAddressAndRangeAreSavedThenRemoved()
         Dim oForm As frmMain = AppFixture.Form
+        Dim iRows As Integer = AppFixture.OnUi(Function() oForm.dgvShowIpRange.Rows.Count)
+        Dim aszBefore As String() = IpLines()
         AppFixture.OnUi(Sub()
                             oForm.txtAddSingleIp.Text = " 10.1.1.5 "
                             oForm.cmdAddSingleIp.PerformClick()
@@ -15,21 +17,23 @@ Public Class IpRangeTests
                             oForm.txtAddEndIp.Text = "10.1.2.1"
                             oForm.cmdAddRangeIp.PerformClick()
                         End Sub)
-        Assert.Equal({"IPRange_0=10.1.1.5,0", "IPRange_1=10.1.2.1-10.1.2.20,0"}, IpLines())
+        Assert.Equal({"IPRange_" & iRows & "=10.1.1.5,0", "IPRange_" & iRows + 1 & "=10.1.2.1-10.1.2.20,0"}, IpLines().Skip(iRows))
 
         AppFixture.Said()
         AppFixture.OnUi(Sub()
                             ' As a user does: the grid takes focus, and its selection enables Remove.
                             oForm.tabProvisioningControl.SelectedTab = oForm.tabAdminConfig
                             oForm.dgvShowIpRange.Focus()
-                            oForm.dgvShowIpRange.CurrentCell = oForm.dgvShowIpRange(0, 0)
-                            oForm.dgvShowIpRange.SelectAll()
+                            oForm.dgvShowIpRange.CurrentCell = oForm.dgvShowIpRange(0, iRows)
+                            oForm.dgvShowIpRange.ClearSelection()
+                            oForm.dgvShowIpRange.Rows(iRows).Selected = True
+                            oForm.dgvShowIpRange.Rows(iRows + 1).Selected = True
                             oForm.cmdClearIpRange.PerformClick()
                         End Sub)
         Assert.Equal("Remove selected IP(s)?", AppFixture.Said())
-        Assert.Empty(IpLines())
-        Assert.Equal(0, AppFixture.OnUi(Function() oForm.dgvShowIpRange.Rows.Count + oForm.dgvMonitorIpRange.Rows.Count))
-        Assert.EndsWith("[IP-Range]", File.ReadAllText(g_szShpToolFilePath).TrimEnd())
+        Assert.Equal(aszBefore, IpLines())
+        Assert.Equal({iRows, iRows}, AppFixture.OnUi(Function() {oForm.dgvShowIpRange.Rows.Count, oForm.dgvMonitorIpRange.Rows.Count}))
+        Assert.Equal("[IP-Range]", File.ReadAllLines(g_szShpToolFilePath)(File.ReadAllLines(g_szShpToolFilePath).Length - 1 - iRows))
     End Sub
 
     <Fact>

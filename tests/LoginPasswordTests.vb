@@ -1,11 +1,5 @@
 ''' <summary>J13: the models-and-passwords dialog (frmEnterModelsLoginPwd).</summary>
 Public Class LoginPasswordTests
-    ''' <summary>Ticks a model as a click does: the item is selected, then checked.</summary>
-    Private Shared Sub Tick(oList As CheckedListBox, szModel As String, bChecked As Boolean)
-        oList.SelectedIndex = oList.Items.IndexOf(szModel)
-        oList.SetItemChecked(oList.SelectedIndex, bChecked)
-    End Sub
-
     Private Shared Function ApplyEnabledAfterTick(oDialog As frmEnterModelsLoginPwd) As Boolean
         Thread.Sleep(600)
         Return AppFixture.OnUi(Function() oDialog.cmdPhoneLoginPwdApply.Enabled)
@@ -18,7 +12,7 @@ Public Class LoginPasswordTests
         Dim oDialog As frmEnterModelsLoginPwd = AppFixture.Dialog(Of frmEnterModelsLoginPwd)()
         Try
             AppFixture.OnUi(Sub()
-                                Tick(oDialog.chklstAllModels, "LS-Series", True)
+                                AppFixture.Tick(oDialog.chklstAllModels, "LS-Series")
                                 oDialog.txtPhoneLoginLsSeriesPwd.Text = "secret"
                             End Sub)
             Assert.True(ApplyEnabledAfterTick(oDialog))
@@ -45,7 +39,7 @@ Public Class LoginPasswordTests
         Assert.False(ApplyEnabledAfterTick(oDialog))
         ' A ticked model whose series has no password is not enough either.
         AppFixture.OnUi(Sub()
-                            Tick(oDialog.chklstAllModels, "CTM-Series", True)
+                            AppFixture.Tick(oDialog.chklstAllModels, "CTM-Series")
                             oDialog.txtPhoneLoginCtmClSeriesPwd.Text = ""
                         End Sub)
         Assert.False(ApplyEnabledAfterTick(oDialog))

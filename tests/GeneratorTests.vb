@@ -1,0 +1,204 @@
+''' <summary>J15-J18: the file generators on the Tools menu, each fed a small workbook or cfg.</summary>
+Public Class GeneratorTests
+    Private Shared Function Open(Of T As Form)(oItem As ToolStripMenuItem, ByRef oOpen As IAsyncResult) As T
+        oOpen = AppFixture.Begin(Sub() oItem.PerformClick())
+        Return AppFixture.Dialog(Of T)()
+    End Function
+
+    Private Shared Sub Close(oDialog As Form, oOpen As IAsyncResult)
+        AppFixture.OnUi(Sub() oDialog.Close())
+        AppFixture.Finish(oOpen)
+    End Sub
+
+    Private Shared Function DataFile(ParamArray aszParts As String()) As String
+        Return Path.Combine({g_szDataPath}.Concat(aszParts).ToArray())
+    End Function
+
+    <Fact>
+    Public Sub NewMasterFileTakesTheDefaultsOfTheSource()
+        Dim szSource As String = Xlsx.Temp("defaults.xlsx"), szTarget As String = Xlsx.Temp("new-master.xlsx")
+        Xlsx.Write(szSource, "CTM_CL_Series", "||||SIP_account_1/user_name,""""|phone_settings/ring_tone,1")
+        File.Delete(szTarget)
+        Dim oOpen As IAsyncResult = Nothing
+        Dim oDialog As frmMasterFileGenerate = Open(Of frmMasterFileGenerate)(AppFixture.Form.NewMasterFileToolStripMenuItem, oOpen)
+        AppFixture.Said()
+        AppFixture.OnUi(Sub()
+                            oDialog.txtSourceExcelFilePath.Text = szSource
+                            oDialog.txtGenMasterFileTo.Text = szTarget
+                            oDialog.cmdGenMasterGenerate.PerformClick()
+                        End Sub)
+        Assert.True(AppFixture.WaitFor(Function() AppFixture.OnUi(Function() oDialog.cmdGenMasterGenerate.Enabled), 60))
+        Close(oDialog, oOpen)
+        Assert.Equal("", AppFixture.Said())
+        ' The shipped template with a DefaultValues sheet added.
+        Assert.Equal({"CTM_CL_Series", "LS_Series", "DefaultValues"}, Xlsx.Sheets(szTarget))
+        Assert.StartsWith("MacAddress,hotel_user_setting/RoomNumber,SIP_account_1/user_name", Xlsx.Read(szTarget, "CTM_CL_Series"))
+        Assert.EndsWith("|SIP_account_1/user_name,""""|phone_settings/ring_tone,1", Xlsx.Read(szTarget, "DefaultValues"))
+    End Sub
+
+    <Fact>
+    Public Sub Option66FilesAreWrittenPerExtension()
+        Dim szMaster As String = Xlsx.Temp("opt66.xlsx")
+        Xlsx.Write(szMaster, "CTM_CL_Series", "SIP_account_1/user_name,SIP_account_1/display_name,phone_settings/ring_tone_C46_1|201,Room 201,3|202,Room 202,4",
+                   "DefaultValues", "||||SIP_account_1/user_name,|SIP_account_1/display_name,""x""|phone_settings/ring_tone_C46_1,1")
+        Dim oOpen As IAsyncResult = Nothing
+        Dim oDialog As frmConfigGenerate = Open(Of frmConfigGenerate)(AppFixture.Form.ConfigFileGeneratorOption66ToolStripMenuItem, oOpen)
+        AppFixture.Said()
+        AppFixture.OnUi(Sub()
+                            oDialog.txtCfgGenMasterFilePath.Text = szMaster
+                            oDialog.cmdCfgGenConfigFileGenerate.PerformClick()
+                        End Sub)
+        Dim szSaid As String = AppFixture.WaitForMessage("Operation", 60)
+        Close(oDialog, oOpen)
+        Assert.Contains("Operation Finished.", szSaid)
+        Assert.Equal({"201", "202"}, Directory.GetDirectories(DataFile("Opt66_Output")).Select(Function(d) Path.GetFileName(d)).OrderBy(Function(d) d))
+        ' Values whose default is quoted are written quoted; "_C46_" in a field name is a dot.
+        Assert.Equal("user_name=201" & vbLf & "display_name=""Room 201""" & vbLf, File.ReadAllText(DataFile("Opt66_Output", "201", "SIP_account_1.cfg")))
+        Assert.Equal("ring_tone.1=4" & vbLf, File.ReadAllText(DataFile("Opt66_Output", "202", "phone_settings.cfg")))
+        Assert.Equal("", File.ReadAllText(DataFile("Opt66_Output", "202", "tr69_setting.cfg")))
+    End Sub
+
+    <Fact>
+    Public Sub PhoneSettingsWorkbookHasTheChosenColumns()
+        Dim oOpen As IAsyncResult = Nothing
+        Dim oDialog As frmUserSettingGenerator = Open(Of frmUserSettingGenerator)(AppFixture.Form.UserSettingsExcelGeneratorToolStripMenuItem, oOpen)
+        Try
+            AppFixture.Said()
+            AppFixture.OnUi(Sub()
+                                AppFixture.Tick(oDialog.chklstAllModels, "CTM-Series")
+                                oDialog.lstOriginalHeaderList.SelectedItem = "MacAddress"
+                                oDialog.cmdLoadHeader.PerformClick()
+                                oDialog.cmdGenerate.PerformClick()
+                            End Sub)
+            Assert.Contains("Operation Finished.", AppFixture.WaitForMessage("Operation", 60))
+            Close(oDialog, oOpen)
+        Finally
+            g_dicAllModel("CTM-Series").m_bIsSelected = False
+        End Try
+        Dim szOut As String = DataFile("Phone_Setting_Excel_Output", "Phone_Settings_Config.xlsx")
+        ' One sheet per series; the series without a ticked model stays blank.
+        Assert.Equal({"CTM_CL_Series", "LS_Series"}, Xlsx.Sheets(szOut))
+        Assert.Equal("hotel_user_setting/RoomNumber,SIP_account_1/user_id,SIP_account_1/user_name,SIP_account_1/user_password," &
+                     "SIP_account_2/user_id,SIP_account_2/user_name,SIP_account_2/user_password,MacAddress", Xlsx.Read(szOut, "CTM_CL_Series"))
+        Assert.Equal("", Xlsx.Read(szOut, "LS_Series"))
+    End Sub
+
+    ''' <summary>A golden cfg folder and a phone-specific settings workbook for one CTM phone.</summary>
+    Private Shared Function BaseInputs(szExtension As String, ByRef szUser As String) As String
+        Dim szGolden As String = Xlsx.Temp("golden")
+        If Directory.Exists(szGolden) Then Directory.Delete(szGolden, True)
+        Directory.CreateDirectory(szGolden)
+        File.WriteAllText(Path.Combine(szGolden, "phone_settings.cfg"), "ring_tone=1" & vbLf & "ConfigVersion=0" & vbLf & "ConfigPath=none" & vbLf & "FactoryDefaultModeEnable=1" & vbLf)
+        File.WriteAllText(Path.Combine(szGolden, "SIP_account_1.cfg"), "user_name=100" & vbLf & "display_name=""Guest""" & vbLf & "voicemail=*97" & vbLf)
+        File.WriteAllText(Path.Combine(szGolden, "audio_settings_1.cfg"), "ptime=20" & vbLf)
+        szUser = Xlsx.Temp("phone-settings.xlsx")
+        Xlsx.Write(szUser, "CTM_CL_Series", "MacAddress,SIP_account_1/user_name,SIP_account_1/display_name,phone_settings/ring_tone|00AABBCCDD01," & szExtension & ",Room 201,3")
+        Return szGolden
+    End Function
+
+    <Fact>
+    Public Sub BaseConfigurationMakesTheLookupTableAndPerDeviceFiles()
+        Dim szUser As String = Nothing
+        Dim szGolden As String = BaseInputs("201", szUser)
+        Dim oOpen As IAsyncResult = Nothing
+        Dim oDialog As frmConfigExportAndGenerate = Open(Of frmConfigExportAndGenerate)(AppFixture.Form.ConfigFileGeneratorToolStripMenuItem, oOpen)
+        Dim szVersion As String = AppFixture.OnUi(Function() oDialog.txtVersionNum.Text)
+        Try
+            AppFixture.Said()
+            AppFixture.OnUi(Sub()
+                                AppFixture.Tick(oDialog.chklstAllModels, "CTM-Series")
+                                oDialog.txtPhoneConfigFileDirPath.Text = szGolden
+                                oDialog.txtUserSettingExcelPath.Text = szUser
+                            End Sub)
+            ' The designer hides this button's group box (GroupBox4), so its handler is called.
+            AppFixture.OnUi(AppFixture.Handler(oDialog, "cmdMasterConfigFileGenerate_Click"))
+            Assert.Contains("Operation Finished.", AppFixture.WaitForMessage("Operation", 60))
+            AppFixture.OnUi(Sub() oDialog.cmdGenerateCfgFile.PerformClick())
+            Assert.Contains("Operation Finished.", AppFixture.WaitForMessage("Operation", 60))
+        Finally
+            Close(oDialog, oOpen)
+            g_dicAllModel("CTM-Series").m_bIsSelected = False
+        End Try
+
+        ' The lookup table: the phone's row over the golden values; core fields go to their own sheet.
+        Dim szTable As String = DataFile("Master_Excel_Output", "CFG_Master_File.xlsx")
+        Assert.Equal({"CTM_CL_Series", "DefaultValues", "CoreCfgParams"}, Xlsx.Sheets(szTable))
+        Dim oRow As Dictionary(Of String, String) = Xlsx.Row(szTable, "CTM_CL_Series", 2)
+        Assert.Equal({"00AABBCCDD01", "201", "Room 201", "3", "*97"},
+                     {oRow("MacAddress"), oRow("SIP_account_1/user_name"), oRow("SIP_account_1/display_name"), oRow("phone_settings/ring_tone"), oRow("SIP_account_1/voicemail")})
+        Assert.DoesNotContain("phone_settings/ConfigVersion", oRow.Keys)
+        Assert.Contains("|audio_settings_1/ptime,20|", Xlsx.Read(szTable, "CoreCfgParams") & "|")
+        Assert.Contains("|phone_settings/ring_tone,1|", Xlsx.Read(szTable, "DefaultValues") & "|")
+
+        ' The cfg files, under the extension and under the MAC address, stamped with the version.
+        Dim szRun As String = DataFile("Opt66_Output", Now.ToString("yyyy/MM/dd").Replace("/", "") & "_" & szVersion)
+        Assert.Equal({"ConfigPath=201", "ConfigVersion=" & szVersion, "FactoryDefaultModeEnable=0", "ring_tone=3"},
+                     File.ReadAllLines(Path.Combine(szRun, "EXT", "201", "phone_settings.cfg")).OrderBy(Function(l) l))
+        Assert.Equal({"display_name=""Room 201""", "user_name=201", "voicemail=*97"}, File.ReadAllLines(Path.Combine(szRun, "EXT", "201", "SIP_account_1.cfg")).OrderBy(Function(l) l))
+        Assert.Equal("ptime=20" & vbLf, File.ReadAllText(Path.Combine(szRun, "EXT", "201", "audio_settings_1.cfg")))
+        Assert.Contains("ConfigPath=00AABBCCDD01", File.ReadAllLines(Path.Combine(szRun, "MAC", "00AABBCCDD01", "phone_settings.cfg")))
+        Assert.Contains("CfgVerNum=" & (CInt(szVersion) + 1), File.ReadAllLines(g_szShpToolFilePath))
+    End Sub
+
+    <Fact>
+    Public Sub MissingSourceAndRepeatedExtensionsStopTheMasterAndOption66Generators()
+        Dim oOpen As IAsyncResult = Nothing
+        Dim oMaster As frmMasterFileGenerate = Open(Of frmMasterFileGenerate)(AppFixture.Form.NewMasterFileToolStripMenuItem, oOpen)
+        AppFixture.Said()
+        AppFixture.OnUi(Sub()
+                            oMaster.txtSourceExcelFilePath.Text = Xlsx.Temp("none.xlsx")
+                            oMaster.txtGenMasterFileTo.Text = Xlsx.Temp("never.xlsx")
+                            oMaster.cmdGenMasterGenerate.PerformClick()
+                        End Sub)
+        Assert.Contains("The source excel dose not exist.", AppFixture.WaitForMessage("exist", 30))
+        Close(oMaster, oOpen)
+        Assert.False(File.Exists(Xlsx.Temp("never.xlsx")))
+
+        Dim szMaster As String = Xlsx.Temp("opt66-twice.xlsx")
+        Xlsx.Write(szMaster, "CTM_CL_Series", "SIP_account_1/user_name|201|201", "DefaultValues", "||||SIP_account_1/user_name,")
+        Dim oOpt66 As frmConfigGenerate = Open(Of frmConfigGenerate)(AppFixture.Form.ConfigFileGeneratorOption66ToolStripMenuItem, oOpen)
+        AppFixture.OnUi(Sub()
+                            oOpt66.txtCfgGenMasterFilePath.Text = szMaster
+                            oOpt66.cmdCfgGenConfigFileGenerate.PerformClick()
+                        End Sub)
+        Dim szSaid As String = AppFixture.WaitForMessage("Operation Stopped.", 60)
+        Close(oOpt66, oOpen)
+        Assert.Contains("Error: Extension number (201) in the master Excel file is duplicated.", szSaid)
+        Assert.False(Directory.Exists(DataFile("Opt66_Output")))
+    End Sub
+
+    <Fact>
+    Public Sub NoModelOrAFileNameUnsafeExtensionStopsTheSettingsGenerators()
+        Dim oOpen As IAsyncResult = Nothing
+        Dim oSettings As frmUserSettingGenerator = Open(Of frmUserSettingGenerator)(AppFixture.Form.UserSettingsExcelGeneratorToolStripMenuItem, oOpen)
+        AppFixture.Said()
+        AppFixture.OnUi(Sub() oSettings.cmdGenerate.PerformClick())
+        Assert.Equal("Please select target model(s)", AppFixture.Said())
+        Close(oSettings, oOpen)
+
+        Dim szUser As String = Nothing
+        Dim szGolden As String = BaseInputs("20/1", szUser)
+        Dim oBase As frmConfigExportAndGenerate = Open(Of frmConfigExportAndGenerate)(AppFixture.Form.ConfigFileGeneratorToolStripMenuItem, oOpen)
+        Try
+            AppFixture.Said()
+            AppFixture.OnUi(Sub()
+                                AppFixture.Tick(oBase.chklstAllModels, "CTM-Series")
+                                ' The dialog keeps the paths of its last use.
+                                oBase.txtPhoneConfigFileDirPath.Text = ""
+                                oBase.txtUserSettingExcelPath.Text = ""
+                                oBase.cmdGenerateCfgFile.PerformClick()
+                            End Sub)
+            Assert.Equal("Please input the golden configuration folder for CTM and CL series." & vbLf & "Phone cfg generation is terminated.", AppFixture.Said())
+            AppFixture.OnUi(Sub()
+                                oBase.txtPhoneConfigFileDirPath.Text = szGolden
+                                oBase.txtUserSettingExcelPath.Text = szUser
+                                oBase.cmdGenerateCfgFile.PerformClick()
+                            End Sub)
+            Dim szSaid As String = AppFixture.WaitForMessage("terminated", 60)
+            Assert.Contains("The extension ( 20/1 ) will be a file name but it contains special characters.", szSaid)
+        Finally
+            Close(oBase, oOpen)
+            g_dicAllModel("CTM-Series").m_bIsSelected = False
+        End Try
+    End Sub
+End Class
