@@ -664,6 +664,7 @@ Public Class clsSpreadSheetLight
                         End If
                     End If
 
+                    aszCurSipAccount = Nothing
                     eErrorCode = ReadExcelColumn(szFilePath, szSheetName, szTemp, aszCurSipAccount, szErrorMsg)
 
                     If eErrorCode = ErrorCode.Ok Then

@@ -685,9 +685,8 @@ Partial Public Class frmMain
                     End If
                 Next
 
-                ' A part with more digits than an Integer can hold makes CInt throw
-                ' OverflowException instead of returning False.
-                If CInt(aszTemp(0)) > 255 Or CInt(aszTemp(1)) > 255 Or CInt(aszTemp(2)) > 255 Or CInt(aszTemp(3)) > 255 Then
+                ' Val reads a part of any length, so one too long for an Integer is refused too.
+                If Val(aszTemp(0)) > 255 Or Val(aszTemp(1)) > 255 Or Val(aszTemp(2)) > 255 Or Val(aszTemp(3)) > 255 Then
                     bRetStatus = False
                 Else
                     bRetStatus = True

@@ -53,16 +53,15 @@ Public Class AppFixture
         Dim oAnswered As New HashSet(Of Form)
         Do
             Thread.Sleep(100)
-            Dim aoBoxes As Form()
             Try
-                aoBoxes = Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible).ToArray()
-            Catch ex As InvalidOperationException
-                Continue Do
+                Dim aoBoxes As Form() = Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible).ToArray()
+                oAnswered.IntersectWith(aoBoxes)
+                For Each oBox As Form In aoBoxes
+                    If oAnswered.Add(oBox) Then oBox.BeginInvoke(Sub() Click(oBox))
+                Next
+            Catch ex As Exception
+                ' The list changed while it was read, or a box closed meanwhile: look again.
             End Try
-            oAnswered.IntersectWith(aoBoxes)
-            For Each oBox As Form In aoBoxes
-                If oAnswered.Add(oBox) Then oBox.BeginInvoke(Sub() Click(oBox))
-            Next
         Loop
     End Sub
 

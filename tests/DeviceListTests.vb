@@ -45,6 +45,8 @@ Public Class DeviceListTests
             Assert.Equal({"Suite 7", "suite 9", "Lobby", "Bar"}, Rooms())
             Assert.Equal(2, AppFixture.OnUi(Function() oForm.dgvSipPhone.SelectedRows.Count))
 
+            ' Remove and Clear are enabled by a discovery and by selecting in the focused grid,
+            ' neither of which happened here, so their handlers are run.
             AppFixture.Said()
             AppFixture.OnUi(AppFixture.Handler(oForm, "cmdRemoveSelected_Click"))
             Assert.Equal("Remove selected device(s)?", AppFixture.Said())

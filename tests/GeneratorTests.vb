@@ -1,13 +1,17 @@
 ''' <summary>J15-J18: the file generators on the Tools menu, each fed a small workbook or cfg.</summary>
 Public Class GeneratorTests
-    Private Shared Function Open(Of T As Form)(oItem As ToolStripMenuItem, ByRef oOpen As IAsyncResult) As T
-        oOpen = AppFixture.Begin(Sub() oItem.PerformClick())
-        Return AppFixture.Dialog(Of T)()
-    End Function
-
-    Private Shared Sub Close(oDialog As Form, oOpen As IAsyncResult)
-        AppFixture.OnUi(Sub() oDialog.Close())
-        AppFixture.Finish(oOpen)
+    ''' <summary>Opens the dialog from its menu item, runs the steps on it, then closes it.</summary>
+    Private Shared Sub WithDialog(Of T As Form)(oItem As ToolStripMenuItem, oSteps As Action(Of T))
+        Dim oOpen As IAsyncResult = AppFixture.Begin(Sub() oItem.PerformClick())
+        Dim oDialog As T = AppFixture.Dialog(Of T)()
+        Try
+            AppFixture.Said()
+            oSteps(oDialog)
+        Finally
+            AppFixture.OnUi(Sub() oDialog.Close())
+            AppFixture.Finish(oOpen)
+            g_dicAllModel("CTM-Series").m_bIsSelected = False
+        End Try
     End Sub
 
     Private Shared Function DataFile(ParamArray aszParts As String()) As String
@@ -19,17 +23,16 @@ Public Class GeneratorTests
         Dim szSource As String = Xlsx.Temp("defaults.xlsx"), szTarget As String = Xlsx.Temp("new-master.xlsx")
         Xlsx.Write(szSource, "CTM_CL_Series", "||||SIP_account_1/user_name,""""|phone_settings/ring_tone,1")
         File.Delete(szTarget)
-        Dim oOpen As IAsyncResult = Nothing
-        Dim oDialog As frmMasterFileGenerate = Open(Of frmMasterFileGenerate)(AppFixture.Form.NewMasterFileToolStripMenuItem, oOpen)
-        AppFixture.Said()
-        AppFixture.OnUi(Sub()
-                            oDialog.txtSourceExcelFilePath.Text = szSource
-                            oDialog.txtGenMasterFileTo.Text = szTarget
-                            oDialog.cmdGenMasterGenerate.PerformClick()
-                        End Sub)
-        Assert.True(AppFixture.WaitFor(Function() AppFixture.OnUi(Function() oDialog.cmdGenMasterGenerate.Enabled), 60))
-        Close(oDialog, oOpen)
-        Assert.Equal("", AppFixture.Said())
+        WithDialog(Of frmMasterFileGenerate)(AppFixture.Form.NewMasterFileToolStripMenuItem,
+            Sub(oDialog)
+                AppFixture.OnUi(Sub()
+                                    oDialog.txtSourceExcelFilePath.Text = szSource
+                                    oDialog.txtGenMasterFileTo.Text = szTarget
+                                    oDialog.cmdGenMasterGenerate.PerformClick()
+                                End Sub)
+                Assert.True(AppFixture.WaitFor(Function() AppFixture.OnUi(Function() oDialog.cmdGenMasterGenerate.Enabled), 60))
+                Assert.Equal("", AppFixture.Said())
+            End Sub)
         ' The shipped template with a DefaultValues sheet added.
         Assert.Equal({"CTM_CL_Series", "LS_Series", "DefaultValues"}, Xlsx.Sheets(szTarget))
         Assert.StartsWith("MacAddress,hotel_user_setting/RoomNumber,SIP_account_1/user_name", Xlsx.Read(szTarget, "CTM_CL_Series"))
@@ -41,16 +44,14 @@ Public Class GeneratorTests
         Dim szMaster As String = Xlsx.Temp("opt66.xlsx")
         Xlsx.Write(szMaster, "CTM_CL_Series", "SIP_account_1/user_name,SIP_account_1/display_name,phone_settings/ring_tone_C46_1|201,Room 201,3|202,Room 202,4",
                    "DefaultValues", "||||SIP_account_1/user_name,|SIP_account_1/display_name,""x""|phone_settings/ring_tone_C46_1,1")
-        Dim oOpen As IAsyncResult = Nothing
-        Dim oDialog As frmConfigGenerate = Open(Of frmConfigGenerate)(AppFixture.Form.ConfigFileGeneratorOption66ToolStripMenuItem, oOpen)
-        AppFixture.Said()
-        AppFixture.OnUi(Sub()
-                            oDialog.txtCfgGenMasterFilePath.Text = szMaster
-                            oDialog.cmdCfgGenConfigFileGenerate.PerformClick()
-                        End Sub)
-        Dim szSaid As String = AppFixture.WaitForMessage("Operation", 60)
-        Close(oDialog, oOpen)
-        Assert.Contains("Operation Finished.", szSaid)
+        WithDialog(Of frmConfigGenerate)(AppFixture.Form.ConfigFileGeneratorOption66ToolStripMenuItem,
+            Sub(oDialog)
+                AppFixture.OnUi(Sub()
+                                    oDialog.txtCfgGenMasterFilePath.Text = szMaster
+                                    oDialog.cmdCfgGenConfigFileGenerate.PerformClick()
+                                End Sub)
+                Assert.Contains("Operation Finished.", AppFixture.WaitForMessage("Operation", 60))
+            End Sub)
         Assert.Equal({"201", "202"}, Directory.GetDirectories(DataFile("Opt66_Output")).Select(Function(d) Path.GetFileName(d)).OrderBy(Function(d) d))
         ' Values whose default is quoted are written quoted; "_C46_" in a field name is a dot.
         Assert.Equal("user_name=201" & vbLf & "display_name=""Room 201""" & vbLf, File.ReadAllText(DataFile("Opt66_Output", "201", "SIP_account_1.cfg")))
@@ -60,21 +61,16 @@ Public Class GeneratorTests
 
     <Fact>
     Public Sub PhoneSettingsWorkbookHasTheChosenColumns()
-        Dim oOpen As IAsyncResult = Nothing
-        Dim oDialog As frmUserSettingGenerator = Open(Of frmUserSettingGenerator)(AppFixture.Form.UserSettingsExcelGeneratorToolStripMenuItem, oOpen)
-        Try
-            AppFixture.Said()
-            AppFixture.OnUi(Sub()
-                                AppFixture.Tick(oDialog.chklstAllModels, "CTM-Series")
-                                oDialog.lstOriginalHeaderList.SelectedItem = "MacAddress"
-                                oDialog.cmdLoadHeader.PerformClick()
-                                oDialog.cmdGenerate.PerformClick()
-                            End Sub)
-            Assert.Contains("Operation Finished.", AppFixture.WaitForMessage("Operation", 60))
-            Close(oDialog, oOpen)
-        Finally
-            g_dicAllModel("CTM-Series").m_bIsSelected = False
-        End Try
+        WithDialog(Of frmUserSettingGenerator)(AppFixture.Form.UserSettingsExcelGeneratorToolStripMenuItem,
+            Sub(oDialog)
+                AppFixture.OnUi(Sub()
+                                    AppFixture.Tick(oDialog.chklstAllModels, "CTM-Series")
+                                    oDialog.lstOriginalHeaderList.SelectedItem = "MacAddress"
+                                    oDialog.cmdLoadHeader.PerformClick()
+                                    oDialog.cmdGenerate.PerformClick()
+                                End Sub)
+                Assert.Contains("Operation Finished.", AppFixture.WaitForMessage("Operation", 60))
+            End Sub)
         Dim szOut As String = DataFile("Phone_Setting_Excel_Output", "Phone_Settings_Config.xlsx")
         ' One sheet per series; the series without a ticked model stays blank.
         Assert.Equal({"CTM_CL_Series", "LS_Series"}, Xlsx.Sheets(szOut))
@@ -98,27 +94,22 @@ Public Class GeneratorTests
 
     <Fact>
     Public Sub BaseConfigurationMakesTheLookupTableAndPerDeviceFiles()
-        Dim szUser As String = Nothing
+        Dim szUser As String = Nothing, szVersion As String = Nothing
         Dim szGolden As String = BaseInputs("201", szUser)
-        Dim oOpen As IAsyncResult = Nothing
-        Dim oDialog As frmConfigExportAndGenerate = Open(Of frmConfigExportAndGenerate)(AppFixture.Form.ConfigFileGeneratorToolStripMenuItem, oOpen)
-        Dim szVersion As String = AppFixture.OnUi(Function() oDialog.txtVersionNum.Text)
-        Try
-            AppFixture.Said()
-            AppFixture.OnUi(Sub()
-                                AppFixture.Tick(oDialog.chklstAllModels, "CTM-Series")
-                                oDialog.txtPhoneConfigFileDirPath.Text = szGolden
-                                oDialog.txtUserSettingExcelPath.Text = szUser
-                            End Sub)
-            ' The designer hides this button's group box (GroupBox4), so its handler is called.
-            AppFixture.OnUi(AppFixture.Handler(oDialog, "cmdMasterConfigFileGenerate_Click"))
-            Assert.Contains("Operation Finished.", AppFixture.WaitForMessage("Operation", 60))
-            AppFixture.OnUi(Sub() oDialog.cmdGenerateCfgFile.PerformClick())
-            Assert.Contains("Operation Finished.", AppFixture.WaitForMessage("Operation", 60))
-        Finally
-            Close(oDialog, oOpen)
-            g_dicAllModel("CTM-Series").m_bIsSelected = False
-        End Try
+        WithDialog(Of frmConfigExportAndGenerate)(AppFixture.Form.ConfigFileGeneratorToolStripMenuItem,
+            Sub(oDialog)
+                szVersion = AppFixture.OnUi(Function() oDialog.txtVersionNum.Text)
+                AppFixture.OnUi(Sub()
+                                    AppFixture.Tick(oDialog.chklstAllModels, "CTM-Series")
+                                    oDialog.txtPhoneConfigFileDirPath.Text = szGolden
+                                    oDialog.txtUserSettingExcelPath.Text = szUser
+                                End Sub)
+                ' The designer hides this button's group box (GroupBox4), so its handler is called.
+                AppFixture.OnUi(AppFixture.Handler(oDialog, "cmdMasterConfigFileGenerate_Click"))
+                Assert.Contains("Operation Finished.", AppFixture.WaitForMessage("Operation", 60))
+                AppFixture.OnUi(Sub() oDialog.cmdGenerateCfgFile.PerformClick())
+                Assert.Contains("Operation Finished.", AppFixture.WaitForMessage("Operation", 60))
+            End Sub)
 
         ' The lookup table: the phone's row over the golden values; core fields go to their own sheet.
         Dim szTable As String = DataFile("Master_Excel_Output", "CFG_Master_File.xlsx")
@@ -142,63 +133,55 @@ Public Class GeneratorTests
 
     <Fact>
     Public Sub MissingSourceAndRepeatedExtensionsStopTheMasterAndOption66Generators()
-        Dim oOpen As IAsyncResult = Nothing
-        Dim oMaster As frmMasterFileGenerate = Open(Of frmMasterFileGenerate)(AppFixture.Form.NewMasterFileToolStripMenuItem, oOpen)
-        AppFixture.Said()
-        AppFixture.OnUi(Sub()
-                            oMaster.txtSourceExcelFilePath.Text = Xlsx.Temp("none.xlsx")
-                            oMaster.txtGenMasterFileTo.Text = Xlsx.Temp("never.xlsx")
-                            oMaster.cmdGenMasterGenerate.PerformClick()
-                        End Sub)
-        Assert.Contains("The source excel dose not exist.", AppFixture.WaitForMessage("exist", 30))
-        Close(oMaster, oOpen)
+        WithDialog(Of frmMasterFileGenerate)(AppFixture.Form.NewMasterFileToolStripMenuItem,
+            Sub(oDialog)
+                AppFixture.OnUi(Sub()
+                                    oDialog.txtSourceExcelFilePath.Text = Xlsx.Temp("none.xlsx")
+                                    oDialog.txtGenMasterFileTo.Text = Xlsx.Temp("never.xlsx")
+                                    oDialog.cmdGenMasterGenerate.PerformClick()
+                                End Sub)
+                Assert.Contains("The source excel dose not exist.", AppFixture.WaitForMessage("exist", 30))
+            End Sub)
         Assert.False(File.Exists(Xlsx.Temp("never.xlsx")))
 
         Dim szMaster As String = Xlsx.Temp("opt66-twice.xlsx")
         Xlsx.Write(szMaster, "CTM_CL_Series", "SIP_account_1/user_name|201|201", "DefaultValues", "||||SIP_account_1/user_name,")
-        Dim oOpt66 As frmConfigGenerate = Open(Of frmConfigGenerate)(AppFixture.Form.ConfigFileGeneratorOption66ToolStripMenuItem, oOpen)
-        AppFixture.OnUi(Sub()
-                            oOpt66.txtCfgGenMasterFilePath.Text = szMaster
-                            oOpt66.cmdCfgGenConfigFileGenerate.PerformClick()
-                        End Sub)
-        Dim szSaid As String = AppFixture.WaitForMessage("Operation Stopped.", 60)
-        Close(oOpt66, oOpen)
-        Assert.Contains("Error: Extension number (201) in the master Excel file is duplicated.", szSaid)
+        WithDialog(Of frmConfigGenerate)(AppFixture.Form.ConfigFileGeneratorOption66ToolStripMenuItem,
+            Sub(oDialog)
+                AppFixture.OnUi(Sub()
+                                    oDialog.txtCfgGenMasterFilePath.Text = szMaster
+                                    oDialog.cmdCfgGenConfigFileGenerate.PerformClick()
+                                End Sub)
+                Assert.Contains("Error: Extension number (201) in the master Excel file is duplicated.", AppFixture.WaitForMessage("Operation Stopped.", 60))
+            End Sub)
         Assert.False(Directory.Exists(DataFile("Opt66_Output")))
     End Sub
 
     <Fact>
     Public Sub NoModelOrAFileNameUnsafeExtensionStopsTheSettingsGenerators()
-        Dim oOpen As IAsyncResult = Nothing
-        Dim oSettings As frmUserSettingGenerator = Open(Of frmUserSettingGenerator)(AppFixture.Form.UserSettingsExcelGeneratorToolStripMenuItem, oOpen)
-        AppFixture.Said()
-        AppFixture.OnUi(Sub() oSettings.cmdGenerate.PerformClick())
-        Assert.Equal("Please select target model(s)", AppFixture.Said())
-        Close(oSettings, oOpen)
-
+        WithDialog(Of frmUserSettingGenerator)(AppFixture.Form.UserSettingsExcelGeneratorToolStripMenuItem,
+            Sub(oDialog)
+                AppFixture.OnUi(Sub() oDialog.cmdGenerate.PerformClick())
+                Assert.Equal("Please select target model(s)", AppFixture.Said())
+            End Sub)
         Dim szUser As String = Nothing
         Dim szGolden As String = BaseInputs("20/1", szUser)
-        Dim oBase As frmConfigExportAndGenerate = Open(Of frmConfigExportAndGenerate)(AppFixture.Form.ConfigFileGeneratorToolStripMenuItem, oOpen)
-        Try
-            AppFixture.Said()
-            AppFixture.OnUi(Sub()
-                                AppFixture.Tick(oBase.chklstAllModels, "CTM-Series")
-                                ' The dialog keeps the paths of its last use.
-                                oBase.txtPhoneConfigFileDirPath.Text = ""
-                                oBase.txtUserSettingExcelPath.Text = ""
-                                oBase.cmdGenerateCfgFile.PerformClick()
-                            End Sub)
-            Assert.Equal("Please input the golden configuration folder for CTM and CL series." & vbLf & "Phone cfg generation is terminated.", AppFixture.Said())
-            AppFixture.OnUi(Sub()
-                                oBase.txtPhoneConfigFileDirPath.Text = szGolden
-                                oBase.txtUserSettingExcelPath.Text = szUser
-                                oBase.cmdGenerateCfgFile.PerformClick()
-                            End Sub)
-            Dim szSaid As String = AppFixture.WaitForMessage("terminated", 60)
-            Assert.Contains("The extension ( 20/1 ) will be a file name but it contains special characters.", szSaid)
-        Finally
-            Close(oBase, oOpen)
-            g_dicAllModel("CTM-Series").m_bIsSelected = False
-        End Try
+        WithDialog(Of frmConfigExportAndGenerate)(AppFixture.Form.ConfigFileGeneratorToolStripMenuItem,
+            Sub(oDialog)
+                AppFixture.OnUi(Sub()
+                                    AppFixture.Tick(oDialog.chklstAllModels, "CTM-Series")
+                                    ' The dialog keeps the paths of its last use.
+                                    oDialog.txtPhoneConfigFileDirPath.Text = ""
+                                    oDialog.txtUserSettingExcelPath.Text = ""
+                                    oDialog.cmdGenerateCfgFile.PerformClick()
+                                End Sub)
+                Assert.Equal("Please input the golden configuration folder for CTM and CL series." & vbLf & "Phone cfg generation is terminated.", AppFixture.Said())
+                AppFixture.OnUi(Sub()
+                                    oDialog.txtPhoneConfigFileDirPath.Text = szGolden
+                                    oDialog.txtUserSettingExcelPath.Text = szUser
+                                    oDialog.cmdGenerateCfgFile.PerformClick()
+                                End Sub)
+                Assert.Contains("The extension ( 20/1 ) will be a file name but it contains special characters.", AppFixture.WaitForMessage("terminated", 60))
+            End Sub)
     End Sub
 End Class

@@ -56,5 +56,11 @@ Public Class IpRangeTests
         Assert.Equal(Enumerable.Repeat("Please enter a valid IP address.", aszBad.Length).Concat({"Please enter a valid end IP address."}), aszSaid)
         Assert.Equal(iRows, AppFixture.OnUi(Function() oForm.dgvShowIpRange.Rows.Count))
         Assert.Equal(szBefore, File.ReadAllText(g_szShpToolFilePath))
+        ' An octet too long for an Integer is refused the same way.
+        AppFixture.OnUi(Sub()
+                            oForm.txtAddSingleIp.Text = "10.1.1.99999999999"
+                            oForm.cmdAddSingleIp.PerformClick()
+                        End Sub)
+        Assert.Equal("Please enter a valid IP address.", AppFixture.Said())
     End Sub
 End Class
