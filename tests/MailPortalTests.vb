@@ -24,13 +24,13 @@ Public Class MailPortalTests
                             oForm.txtEmailPwd.Text = "secret"
                             oForm.txtEmailRecipientMailAddress.Text = "it@hotel.test" & vbCrLf & "manager@hotel.test"
                             oForm.chkRequireSsl.Checked = False
-                            oForm.cmdScheduleSendTestMail.PerformClick()
+                            AppFixture.Handler(oForm, "cmdScheduleSendTestMail_Click")()
                         End Sub)
         Assert.Contains("The format of SMTP server address is invalid.", AppFixture.Said())
 
         AppFixture.OnUi(Sub()
                             oForm.txtEmailSmptServer.Text = "127.0.0.1"
-                            oForm.cmdScheduleSendTestMail.PerformClick()
+                            AppFixture.Handler(oForm, "cmdScheduleSendTestMail_Click")()
                         End Sub)
         Dim szMail As String = NewMail(aszBefore)
         Assert.Contains("Subject: CynoRel Test Mail", szMail)
@@ -60,7 +60,7 @@ Public Class MailPortalTests
         AppFixture.Said()
         AppFixture.OnUi(Sub()
                             oForm.dgvSipPhone.ClearSelection()
-                            oForm.cmdDeviceOpenWebPortal.PerformClick()
+                            AppFixture.Handler(oForm, "cmdDeviceOpenWebPortal_Click")()
                         End Sub)
         Assert.Contains(ERR_MSG_SELECT_TARGET_DEVICES, AppFixture.Said())
 
@@ -71,7 +71,7 @@ Public Class MailPortalTests
                             oForm.dgvSipPhone.Rows(iRow).Cells(ESipPhoneStatus.IPAddress).Value = "198.18.1.2"
                             oForm.dgvSipPhone.ClearSelection()
                             oForm.dgvSipPhone.Rows(iRow).Selected = True
-                            oForm.cmdDeviceOpenWebPortal.PerformClick()
+                            AppFixture.Handler(oForm, "cmdDeviceOpenWebPortal_Click")()
                         End Sub)
         Dim oBrowser As frmWebBrowser = Nothing
         Assert.True(AppFixture.WaitFor(Function()
