@@ -279,9 +279,9 @@ Partial Public Class frmMain
             For Each r As DataGridViewRow In dgvSipPhone.SelectedRows
                 If r.Cells(4).Value.ToString <> "" Then
                     iCountProperModelIp += 1
-                    ' Column 16 holds the model series. LS_Series rows need the LS admin password;
-                    ' every other row needs the CtmCl password.
-                    If (r.Cells(16).Value.ToString = ModelSeries.LS_Series.ToString) Then
+                    ' LS_Series rows need the LS admin password; every other row needs the CtmCl
+                    ' password.
+                    If (r.Cells(ESipPhoneStatus.ModelSeries).Value.ToString = ModelSeries.LS_Series.ToString) Then
                         bIsRequiresLs70PasswordFromUser = True
                     Else
                         bIsAnyLs70WsModelSelected = True
@@ -352,7 +352,7 @@ Partial Public Class frmMain
             For Each r As DataGridViewRow In dgvSipPhone.SelectedRows
                 If r.Cells(4).Value.ToString <> "" Then
                     iCountProperModelIp += 1
-                    If (r.Cells(16).Value.ToString = ModelSeries.LS_Series.ToString) Then
+                    If (r.Cells(ESipPhoneStatus.ModelSeries).Value.ToString = ModelSeries.LS_Series.ToString) Then
                         bIsRequiresLs70PasswordFromUser = True
                     Else
                         bIsAnyLs70WsModelSelected = True

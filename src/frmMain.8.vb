@@ -55,9 +55,8 @@ Partial Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Waits about iSecond seconds in ten slices, so a stop request is noticed within one slice
-    ''' rather than at the end. The Double result of "/" is rounded to Integer with banker's
-    ''' rounding: 25 gives 2 s slices (20 s total), 15 gives 2 s (20 s), and 5 or less gives 0 s.
+    ''' Waits iSecond seconds in ten slices, so a stop request is noticed within one slice rather
+    ''' than at the end.
     ''' </summary>
     Public Function WaitTimeOutFunc(ByVal iSecond As Integer) As ErrorCode
 
@@ -73,9 +72,9 @@ Partial Public Class frmMain
                 Return ErrorCode.StopRequest
             End If
 
-            iInterval = iSecond / 10
+            iInterval = iSecond * 100
 
-            Thread.Sleep(iInterval * 1000)
+            Thread.Sleep(iInterval)
             Application.DoEvents()
             iLoopCnt = iLoopCnt + 1
         Loop

@@ -1,18 +1,12 @@
-Imports System.Text.RegularExpressions
-Imports SpreadsheetLight
-
 ''' <summary>
-''' Device jobs (J2-J12) started from their buttons against the phone stand-ins. Each test finds its
-''' phones first and leaves them as it found them, so the order of the tests does not matter.
+''' Device jobs (J2-J12) started from their buttons against the phone stand-ins, checked in the
+''' device grid and on the phones. Each test finds its phones first and leaves them usable, so the
+''' order of the tests does not matter.
 ''' </summary>
 Public Class DeviceTests
     Public Sub New()
         Passwords("1234", "admin")
     End Sub
-
-    Private Shared Function History(szIp As String) As String
-        Return Cell(szIp, ESipPhoneStatus.OperationHistory)
-    End Function
 
     <Fact>
     Public Sub DiscoverFindsBothSeriesOverWebAndTelnetThenRefreshes()
@@ -42,7 +36,7 @@ Public Class DeviceTests
                             SelectRows(F.dgvSipPhone, ESipPhoneStatus.IPAddress, {Ctm, Ls})
                             Click(F.cmdRefreshSelected)
                         End Sub)
-        Assert.True(AppFixture.WaitFor(Function() AppFixture.OnUi(Function() F.cmdRefreshSipStatusGrid.Text) = "Discover", 120))
+        WaitDiscovery()
         Assert.Equal({"Refresh device success", "Refresh device success", "Discover device success"}, {History(Ctm), History(Ls), History(Cl)})
     End Sub
 
@@ -67,20 +61,19 @@ Public Class DeviceTests
     End Sub
 
     <Fact>
-    Public Sub PushConfigFromMasterWorkbook()
+    Public Sub PushConfigFromMasterWorkbookCtmOverTelnetLsOverWeb()
         Discover(False, Ctm, Ls)
-        Dim szMaster As String = Path.Combine(Work, "master.xlsx")
+        ' The CTM golden cfg folder and the LS golden cfg; the workbook rows are found by MAC.
         Dim szGolden As String = Path.GetDirectoryName(WriteFile("golden/hotel_user_setting.cfg", "RoomNumber=""101""" & vbLf))
         WriteFile("golden/SIP_account_1.cfg", "user_name=""101""" & vbLf & "display_name=""101""" & vbLf)
         Dim szLsGolden As String = WriteFile("ls_golden.cfg", "sip_account.1.user_id=201" & vbLf & "sip_account.1.display_name=201" & vbLf)
-        ' CTM over Telnet with the golden cfg folder, LS over the web with its golden cfg; rows found by MAC.
-        Dim aaszSheets = {({"CTM_CL_Series", "MacAddress", "SIP_account_1/user_name", "hotel_user_setting/RoomNumber", "001A2B3C0001", "101", "1101"}),
-                          ({"LS_Series", "MacAddress", "sip_account.1.user_id", "sip_account.1.display_name", "001A2B3C0002", "201", "Room201"})}
-        Dim oBook As New SLDocument()
-        For Each aszSheet In aaszSheets
-            If aszSheet(0) = "CTM_CL_Series" Then oBook.RenameWorksheet(SLDocument.DefaultFirstSheetName, aszSheet(0)) Else oBook.AddWorksheet(aszSheet(0))
-            For i = 1 To 6
-                oBook.SetCellValue((i - 1) \ 3 + 1, (i - 1) Mod 3 + 1, aszSheet(i))
+        Dim szMaster As String = Path.Combine(Work, "master.xlsx")
+        Dim oBook As New SpreadsheetLight.SLDocument()
+        For Each aszSheet In {({"CTM_CL_Series", "MacAddress", "SIP_account_1/user_name", "hotel_user_setting/RoomNumber", "001A2B3C0001", "101", "1101"}),
+                              ({"LS_Series", "MacAddress", "sip_account.1.user_id", "sip_account.1.display_name", "001A2B3C0002", "201", "Room201"})}
+            If aszSheet(0) = "LS_Series" Then oBook.AddWorksheet(aszSheet(0)) Else oBook.RenameWorksheet(SpreadsheetLight.SLDocument.DefaultFirstSheetName, aszSheet(0))
+            For i = 0 To 5
+                oBook.SetCellValue(i \ 3 + 1, i Mod 3 + 1, aszSheet(i + 1))
             Next
         Next
         oBook.SaveAs(szMaster)
@@ -142,36 +135,36 @@ Public Class DeviceTests
         Assert.Contains("MOH file moh.wav", PhoneLog(2))
     End Sub
 
-    ''' <summary>Runs a job that reboots the phones, and counts the reboots the phones logged.</summary>
-    Private Shared Sub RunRebootingJob(oButton As Button, iSeconds As Integer, szReason As String, szResult As String)
+    ''' <summary>Runs a job that restarts both phones, and counts the restarts they logged.</summary>
+    Private Shared Sub RunRestartingJob(oButton As Button, szReason As String, szResult As String)
         Discover(False, Ctm, Ls)
-        Dim iBefore = {Regex.Matches(PhoneLog(1), szReason).Count, Regex.Matches(PhoneLog(2), szReason).Count}
-        RunJob(oButton, iSeconds, Ctm, Ls)
+        Dim aiBefore = {Count(PhoneLog(1), szReason), Count(PhoneLog(2), szReason)}
+        RunJob(oButton, 400, Ctm, Ls)
         Assert.Equal({szResult, szResult}, {History(Ctm), History(Ls)})
-        Assert.Equal({iBefore(0) + 1, iBefore(1) + 1}, {Regex.Matches(PhoneLog(1), szReason).Count, Regex.Matches(PhoneLog(2), szReason).Count})
+        Assert.Equal({aiBefore(0) + 1, aiBefore(1) + 1}, {Count(PhoneLog(1), szReason), Count(PhoneLog(2), szReason)})
     End Sub
 
     <Fact>
     Public Sub RebootRestartsBothSeries()
-        RunRebootingJob(F.cmdDeviceReboot, 400, "reboot \(web reboot\)", "Device reboot success")
+        RunRestartingJob(F.cmdDeviceReboot, "reboot \(web reboot\)", "Device reboot success")
     End Sub
 
     <Fact>
     Public Sub HandsetStatusMakesPhonesSearchTheirHandsets()
-        RunRebootingJob(F.cmdHandsetStatus, 400, "reboot \(handsets: (search|check status)\)", "Check the handset status of devices(s) success")
+        RunRestartingJob(F.cmdHandsetStatus, "reboot \(handsets: (search|check status)\)", "Check the handset status of devices(s) success")
     End Sub
 
     <Fact>
     Public Sub DeleteAllHandsetsEmptiesTheLsHandsetList()
         Try
-            RunRebootingJob(F.cmdDeviceDeleteAllHs, 400, "reboot \(handsets: delete", "Device reboot success")
+            RunRestartingJob(F.cmdDeviceDeleteAllHs, "reboot \(handsets: delete", "Device reboot success")
             Assert.DoesNotContain("<td>1:</td>", Page(Ls, "system_handset_status.kl1", "admin", "admin"))
         Finally
             RestartPhone(2)
         End Try
     End Sub
 
-    Private Shared Sub SetPasswords(bCtm As Boolean, szCtmNew As String, bLs As Boolean, szLsOld As String, szLsNew As String)
+    Private Shared Sub SetPasswordFields(bCtm As Boolean, szCtmNew As String, bLs As Boolean, szLsOld As String, szLsNew As String)
         AppFixture.OnUi(Sub()
                             F.chkEnableCtmClPwdChange.Checked = bCtm
                             F.txtFirstPwd.Text = szCtmNew
@@ -188,13 +181,13 @@ Public Class DeviceTests
         Discover(False, Ctm, Ls)
         Try
             ' A wrong old LS password: the phone refuses and keeps its password.
-            SetPasswords(False, "", True, "wrong", "admin2")
+            SetPasswordFields(False, "", True, "wrong", "admin2")
             RunJob(F.cmdStartChangeAllPwd, 120, Ls)
             Assert.Equal("Update password fail", History(Ls))
             Assert.Contains("Account 1:", Page(Ls, "system_status.kl1", "admin", "admin"))
 
             Passwords("1234", "admin")
-            SetPasswords(True, "5678", True, "admin", "admin2")
+            SetPasswordFields(True, "5678", True, "admin", "admin2")
             RunJob(F.cmdStartChangeAllPwd, 120, Ctm, Ls)
             Assert.Equal({"Update password success", "Update password success"}, {History(Ctm), History(Ls)})
             Assert.Contains("FirmwareVersionValue", Page(Ctm, "cgi-bin/config.cgi?action=1", "root", "5678"))
@@ -207,9 +200,10 @@ Public Class DeviceTests
 
     <Fact>
     Public Sub PrintLogSettingsCtmOverTelnetLsOverWeb()
-        ' CTM/CL: print_log_settings.cfg over Telnet (root with the empty password: the CL phone).
+        ' CTM/CL: print_log_settings.cfg over Telnet, as root with the empty password (the CL phone).
         Discover(True, Cl)
-        Dim bCtmOn As Boolean = Not Page(Cl, "cgi-bin/loadHTML.cgi?action=confLoggingDebug", "root", "").Contains(".checked=true")
+        Dim szDebugPage As String = "cgi-bin/loadHTML.cgi?action=confLoggingDebug"
+        Dim bCtmOn As Boolean = Not Page(Cl, szDebugPage, "root", "").Contains(".checked=true")
         AppFixture.OnUi(Sub()
                             F.chkPrintLogEnable.Checked = bCtmOn
                             F.cboPrintLevel.SelectedIndex = 1
@@ -218,9 +212,9 @@ Public Class DeviceTests
                         End Sub)
         RunJob(F.cmdPrintLogUpdate, 120, Cl)
         Assert.Equal("Write config Success", History(Cl))
-        Assert.Contains(".checked=" & bCtmOn.ToString.ToLower & ";", Page(Cl, "cgi-bin/loadHTML.cgi?action=confLoggingDebug", "root", ""))
+        Assert.Contains(".checked=" & bCtmOn.ToString.ToLower & ";", Page(Cl, szDebugPage, "root", ""))
 
-        ' LS: the syslog form over the web; a CTM row is left alone.
+        ' LS: the syslog form over the web; the CTM row is left alone.
         Discover(False, Ctm, Ls)
         Dim bLsOn As Boolean = Not Page(Ls, "servicing_logs.kl1", "admin", "admin").Contains("checked=""checked""")
         AppFixture.OnUi(Sub()
