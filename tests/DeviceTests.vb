@@ -43,7 +43,7 @@ Public Class DeviceTests
     <Fact>
     Public Sub ManualScanShowsPhonesAndWritesReport()
         Dim szReports As String = Path.Combine(g_szDataPath, "Monitoring_Report")
-        Dim iBefore As Integer = If(Directory.Exists(szReports), Directory.GetFiles(szReports).Length, 0)
+        Dim iBefore As Integer = If(Directory.Exists(szReports), Directory.GetFiles(szReports, "VT_Monitor_*.txt").Length, 0)
         AppFixture.OnUi(Sub()
                             AddIps({Ctm, Ls, NoPhone})
                             F.chkMonitorHsDetection.Checked = False

@@ -66,8 +66,9 @@ Public Class MailPortalTests
 
         g_szLoginCtmClSeriesAdminPwd = "1234"
         g_dictSipPhone("198.18.1.2") = New clsSipPhone With {.m_szIp = "198.18.1.2", .m_eModelSeries = ModelSeries.CTM_CL_Series}
+        Dim iRow As Integer
         AppFixture.OnUi(Sub()
-                            Dim iRow As Integer = oForm.dgvSipPhone.Rows.Add()
+                            iRow = oForm.dgvSipPhone.Rows.Add()
                             oForm.dgvSipPhone.Rows(iRow).Cells(ESipPhoneStatus.IPAddress).Value = "198.18.1.2"
                             oForm.dgvSipPhone.ClearSelection()
                             oForm.dgvSipPhone.Rows(iRow).Selected = True
@@ -83,7 +84,7 @@ Public Class MailPortalTests
         Assert.True(AppFixture.OnUi(Function() Not oBrowser.IsDisposed AndAlso oBrowser.Visible))
         AppFixture.OnUi(Sub()
                             oBrowser.Close()
-                            oForm.dgvSipPhone.Rows.Clear()
+                            oForm.dgvSipPhone.Rows.RemoveAt(iRow)
                         End Sub)
         g_dictSipPhone.Remove("198.18.1.2")
     End Sub
