@@ -37,6 +37,8 @@ Public Class AppFixture
         Dim oUi As New Thread(Sub()
                                   oForm = CynoRel.My.MyProject.Forms.frmMain
                                   AddHandler oForm.Shown, Sub() oReady.Set()
+                                  ' Every test needs the main window; if it ever goes, say from where.
+                                  AddHandler oForm.HandleDestroyed, Sub() Console.Error.WriteLine("frmMain handle destroyed at" & vbLf & Environment.StackTrace)
                                   Application.Run(oForm)
                               End Sub)
         oUi.SetApartmentState(ApartmentState.STA)

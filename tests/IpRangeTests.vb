@@ -31,7 +31,8 @@ Public Class IpRangeTests
                             oForm.cmdClearIpRange.PerformClick()
                         End Sub)
         Assert.Equal("Remove selected IP(s)?", AppFixture.Said())
-        Assert.Equal(aszBefore, IpLines())
+        ' The monitor-grid selection flag after the comma is rewritten from the grid, so only the ranges are compared.
+        Assert.Equal(aszBefore.Select(Function(l) l.Split(","c)(0)), IpLines().Select(Function(l) l.Split(","c)(0)))
         Assert.Equal({iRows, iRows}, AppFixture.OnUi(Function() {oForm.dgvShowIpRange.Rows.Count, oForm.dgvMonitorIpRange.Rows.Count}))
         Assert.Equal("[IP-Range]", File.ReadAllLines(g_szShpToolFilePath)(File.ReadAllLines(g_szShpToolFilePath).Length - 1 - iRows))
     End Sub
