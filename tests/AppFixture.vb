@@ -12,12 +12,14 @@ Imports System.Reflection
 Public Class AppFixture
     Private Shared ReadOnly s_oForm As New Lazy(Of frmMain)(AddressOf Start)
     Private Shared ReadOnly s_aszMessages As New List(Of String)
+    Private Shared s_szGone As String
 
     ''' <summary>The button clicked on a message box that has it; otherwise its first button.</summary>
     Public Shared Answer As String = "Yes"
 
     Public Shared ReadOnly Property Form As frmMain
         Get
+            If s_szGone IsNot Nothing Then Throw New InvalidOperationException(s_szGone)
             Return s_oForm.Value
         End Get
     End Property
@@ -38,7 +40,7 @@ Public Class AppFixture
                                   oForm = CynoRel.My.MyProject.Forms.frmMain
                                   AddHandler oForm.Shown, Sub() oReady.Set()
                                   ' Every test needs the main window; if it ever goes, say from where.
-                                  AddHandler oForm.HandleDestroyed, Sub() Console.Error.WriteLine("frmMain handle destroyed at" & vbLf & Environment.StackTrace)
+                                  AddHandler oForm.HandleDestroyed, Sub() s_szGone = "frmMain's window was destroyed at" & vbLf & Environment.StackTrace
                                   Application.Run(oForm)
                               End Sub)
         oUi.SetApartmentState(ApartmentState.STA)

@@ -8,6 +8,11 @@ Public Class DisplaySettingsTests
                             CType(oDialog.Controls.Find("optDeviceScanApproach" & iOption, True)(0), RadioButton).Checked = True
                             oDialog.cmdApply.PerformClick()
                         End Sub)
+        ' With devices in the list, a changed choice asks for the login passwords again.
+        If Not AppFixture.WaitFor(Function() oOpen.IsCompleted, 3) Then
+            Dim oLogin As frmEnterModelsLoginPwd = AppFixture.Dialog(Of frmEnterModelsLoginPwd)()
+            AppFixture.OnUi(Sub() oLogin.cmdCancel.PerformClick())
+        End If
         AppFixture.Finish(oOpen)
     End Sub
 
