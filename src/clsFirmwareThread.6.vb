@@ -819,17 +819,10 @@ Partial Public Class clsFirmwareThread
         Dim bWebRequestSuccess As Boolean
         Dim bIsLsSeries As Boolean
         Do
-            SyncLock m_oIpCountLock
-                m_iIpThreadIndex += 1
-                szIp = GetIpLoadFirmwareFromPool(m_iIpThreadIndex)
-            End SyncLock
+            szIp = NextPoolDevice(oPhoneInfo)
             If szIp = "" Then
                 Exit Do
             End If
-            If Not g_dictSipPhone.ContainsKey(szIp) Then
-                Continue Do
-            End If
-            oPhoneInfo = g_dictSipPhone(szIp)
             bIsLsSeries = (oPhoneInfo.m_eModelSeries = ModelSeries.LS_Series)
             If (bIsLsSeries And Not m_bLsSeriesPwdChange) Or (Not bIsLsSeries And Not m_bCtmClPwdChange) Then
                 oPhoneInfo.m_szOperationHistory = "No need to configure..."
@@ -874,20 +867,7 @@ Partial Public Class clsFirmwareThread
                 End If
             End If
 
-            If eReturn = ErrorCode.Ok Then
-                oPhoneInfo.m_szOperationHistory = "Update password success"
-            ElseIf eReturn = ErrorCode.StopRequest Then
-                oPhoneInfo.m_szOperationHistory = "Stop request"
-            ElseIf eReturn = ErrorCode.DeviceNotFound Then
-                oPhoneInfo.m_szOperationHistory = "Warning: device not found"
-            Else
-                oPhoneInfo.m_szOperationHistory = "Update password fail"
-                oDataLog.OperationLog(szIp, szPhoneBook)
-            End If
-            myCfgThreadForm.EditGridItemFunc(oPhoneInfo)
-            oDataLog.OperationLog(szIp, oPhoneInfo.m_szOperationHistory & ". Result: [" & eReturn.ToString & "]")
-            oDataLog.LogLineFeed(szIp, vbCrLf & vbCrLf)
-            oDataLog.HtmlLogLineFeed(szIp, vbCrLf & vbCrLf)
+            ShowJobResult(szIp, oPhoneInfo, eReturn, "Update password success", "Update password fail", szPhoneBook)
         Loop
     End Sub
 
@@ -923,17 +903,10 @@ Partial Public Class clsFirmwareThread
         Dim szRoomNumber As String = "", szLine1Extension As String = "", szLine2Extension As String = ""
         Dim bRegistered As Boolean, bSyslogEnable As Boolean
         Do
-            SyncLock m_oIpCountLock
-                m_iIpThreadIndex += 1
-                szIp = GetIpLoadFirmwareFromPool(m_iIpThreadIndex)
-            End SyncLock
+            szIp = NextPoolDevice(oPhoneInfo)
             If szIp = "" Then
                 Exit Do
             End If
-            If Not g_dictSipPhone.ContainsKey(szIp) Then
-                Continue Do
-            End If
-            oPhoneInfo = g_dictSipPhone(szIp)
             If oPhoneInfo.m_eModelSeries <> ModelSeries.LS_Series Then
                 oPhoneInfo.m_szOperationHistory = "No need to configure..."
                 myCfgThreadForm.EditGridItemFunc(oPhoneInfo)
@@ -970,21 +943,41 @@ Partial Public Class clsFirmwareThread
                 End If
             End If
 
-            If eReturn = ErrorCode.Ok Then
-                oPhoneInfo.m_szOperationHistory = "Write config Success"
-            ElseIf eReturn = ErrorCode.StopRequest Then
-                oPhoneInfo.m_szOperationHistory = "Stop request"
-            ElseIf eReturn = ErrorCode.DeviceNotFound Then
-                oPhoneInfo.m_szOperationHistory = "Warning: device not found"
-            Else
-                oPhoneInfo.m_szOperationHistory = "Write config fail"
-                oDataLog.OperationLog(szIp, szPhoneBook)
-            End If
-            myCfgThreadForm.EditGridItemFunc(oPhoneInfo)
-            oDataLog.OperationLog(szIp, oPhoneInfo.m_szOperationHistory & ". Result: [" & eReturn.ToString & "]")
-            oDataLog.LogLineFeed(szIp, vbCrLf & vbCrLf)
-            oDataLog.HtmlLogLineFeed(szIp, vbCrLf & vbCrLf)
+            ShowJobResult(szIp, oPhoneInfo, eReturn, "Write config Success", "Write config fail", szPhoneBook)
         Loop
+    End Sub
+
+    ''' <summary>The next pool address that is in the device list, with its device; "" once the pool is used up.</summary>
+    Private Function NextPoolDevice(ByRef oPhoneInfo As clsSipPhone) As String
+        Dim szIp As String
+        Do
+            SyncLock m_oIpCountLock
+                m_iIpThreadIndex += 1
+                szIp = GetIpLoadFirmwareFromPool(m_iIpThreadIndex)
+            End SyncLock
+        Loop Until szIp = "" OrElse g_dictSipPhone.ContainsKey(szIp)
+        If szIp <> "" Then
+            oPhoneInfo = g_dictSipPhone(szIp)
+        End If
+        Return szIp
+    End Function
+
+    ''' <summary>Shows a device's job result in the grid and closes its log entry.</summary>
+    Private Sub ShowJobResult(ByVal szIp As String, ByVal oPhoneInfo As clsSipPhone, ByVal eReturn As ErrorCode, ByVal szSuccess As String, ByVal szFail As String, ByVal szPhoneBook As String)
+        If eReturn = ErrorCode.Ok Then
+            oPhoneInfo.m_szOperationHistory = szSuccess
+        ElseIf eReturn = ErrorCode.StopRequest Then
+            oPhoneInfo.m_szOperationHistory = "Stop request"
+        ElseIf eReturn = ErrorCode.DeviceNotFound Then
+            oPhoneInfo.m_szOperationHistory = "Warning: device not found"
+        Else
+            oPhoneInfo.m_szOperationHistory = szFail
+            oDataLog.OperationLog(szIp, szPhoneBook)
+        End If
+        myCfgThreadForm.EditGridItemFunc(oPhoneInfo)
+        oDataLog.OperationLog(szIp, oPhoneInfo.m_szOperationHistory & ". Result: [" & eReturn.ToString & "]")
+        oDataLog.LogLineFeed(szIp, vbCrLf & vbCrLf)
+        oDataLog.HtmlLogLineFeed(szIp, vbCrLf & vbCrLf)
     End Sub
 
     ''' <summary>
