@@ -2683,8 +2683,9 @@ LabelFinished:
         Dim bIsGen1ModelExisted As Boolean
         Dim bIsGen2ModelExisted As Boolean
 
-        ' Focus() also moves the focus to the list; the body runs only when that succeeds.
-        If chklstAllModels.Focus() = True Then
+        ' Focus() also moves the focus to the list; the body runs only when that succeeds and an
+        ' item is selected, which is not so for the items that Load checks.
+        If chklstAllModels.Focus() = True AndAlso chklstAllModels.SelectedItem IsNot Nothing Then
             szModelNameToCheck = ""
             ' The item is looked up by its display name, so g_dicAllModel must be keyed by each
             ' model's m_szName.

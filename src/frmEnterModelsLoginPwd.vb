@@ -100,9 +100,10 @@ Public Class frmEnterModelsLoginPwd
     Private Sub chklstAllModels_ItemCheck(sender As System.Object, e As System.Windows.Forms.ItemCheckEventArgs) Handles chklstAllModels.ItemCheck
 
         ' ItemCheck also fires for the SetItemChecked calls made while loading. Focus() returns
-        ' False before the form is shown, so those calls are ignored here and only user clicks
-        ' change the lists. As a side effect, this call moves focus to the checklist.
-        If Me.chklstAllModels.Focus() = False Then Exit Sub
+        ' False before the form is shown on Windows, and no item is selected while loading, so
+        ' those calls are ignored here and only user clicks change the lists. As a side effect,
+        ' this call moves focus to the checklist.
+        If Me.chklstAllModels.Focus() = False OrElse Me.chklstAllModels.SelectedItem Is Nothing Then Exit Sub
 
         Dim szSelectedModelName = ""
         szSelectedModelName = CStr(Me.chklstAllModels.SelectedItem)

@@ -887,10 +887,10 @@ FuncErrorEnd:
     ''' <summary>
     ''' ItemCheck fires before the check state changes, so the new state is taken from e.NewValue
     ''' rather than read back from the list. The model flag is written first so that the scan below
-    ''' sees the new state.
+    ''' sees the new state. The items that Load checks are not selected, and are skipped.
     ''' </summary>
     Private Sub chklstAllModels_ItemCheck(sender As Object, e As ItemCheckEventArgs) Handles chklstAllModels.ItemCheck
-        If chklstAllModels.Focus Then
+        If chklstAllModels.Focus AndAlso chklstAllModels.SelectedItem IsNot Nothing Then
             Dim szSelectedModel As String = ""
             Dim bIsGen1Selected As Boolean = False
             Dim bIsGen2Selected As Boolean = False

@@ -41,6 +41,8 @@ Public Class AppFixture
                                   AddHandler oForm.Shown, Sub() oReady.Set()
                                   ' Every test needs the main window; if it ever goes, say from where.
                                   AddHandler oForm.HandleDestroyed, Sub() s_szGone = "frmMain's window was destroyed at" & vbLf & Environment.StackTrace
+                                  ' An exception that a handler leaves is kept as a message, so it fails its own test only.
+                                  AddHandler Application.ThreadException, Sub(s, e) Keep(e.Exception.ToString())
                                   Application.Run(oForm)
                               End Sub)
         oUi.SetApartmentState(ApartmentState.STA)
@@ -71,12 +73,16 @@ Public Class AppFixture
 
     Private Shared Sub Click(oBox As Form)
         Dim eFlags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic
-        SyncLock s_aszMessages
-            s_aszMessages.Add(CStr(oBox.GetType().GetField("msgbox_text", eFlags).GetValue(oBox)))
-        End SyncLock
+        Keep(CStr(oBox.GetType().GetField("msgbox_text", eFlags).GetValue(oBox)))
         Dim aoButtons As Button() = CType(oBox.GetType().GetField("buttons", eFlags).GetValue(oBox), Button()).Where(Function(b) b IsNot Nothing).ToArray()
         Dim oButton As Button = If(aoButtons.FirstOrDefault(Function(b) b.Text.Replace("&", "") = Answer), aoButtons(0))
         oButton.PerformClick()
+    End Sub
+
+    Private Shared Sub Keep(szText As String)
+        SyncLock s_aszMessages
+            s_aszMessages.Add(szText)
+        End SyncLock
     End Sub
 
     ''' <summary>The texts of the message boxes answered since the last call.</summary>

@@ -96,11 +96,13 @@ Public Class GeneratorTests
     Public Sub BaseConfigurationMakesTheLookupTableAndPerDeviceFiles()
         Dim szUser As String = Nothing, szVersion As String = Nothing
         Dim szGolden As String = BaseInputs("201", szUser)
+        ' A model chosen before (here for the admin login) is ticked when the dialog opens.
+        g_dicAllModel("CTM-Series").m_bIsSelected = True
         WithDialog(Of frmConfigExportAndGenerate)(AppFixture.Form.ConfigFileGeneratorToolStripMenuItem,
             Sub(oDialog)
                 szVersion = AppFixture.OnUi(Function() oDialog.txtVersionNum.Text)
+                Assert.Equal("CTM-Series", AppFixture.OnUi(Function() String.Join(",", oDialog.chklstAllModels.CheckedItems.Cast(Of String))))
                 AppFixture.OnUi(Sub()
-                                    AppFixture.Tick(oDialog.chklstAllModels, "CTM-Series")
                                     oDialog.txtPhoneConfigFileDirPath.Text = szGolden
                                     oDialog.txtUserSettingExcelPath.Text = szUser
                                 End Sub)

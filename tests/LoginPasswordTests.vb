@@ -21,6 +21,12 @@ Public Class LoginPasswordTests
             Assert.Equal({"", "secret"}, {g_szLoginCtmClSeriesAdminPwd, g_szLoginLSSeriesAdminPwd})
             Assert.True(g_dicAllModel("LS-Series").m_bIsSelected)
             Assert.Contains("ModelsForAdminLogin=LS-Series", File.ReadAllLines(g_szShpToolFilePath))
+            ' Opened again, the dialog shows the model chosen before, ticked and in its series list.
+            oOpen = AppFixture.Begin(Sub() oForm.cmdChangeAdminPwd.PerformClick())
+            oDialog = AppFixture.Dialog(Of frmEnterModelsLoginPwd)()
+            Assert.Equal({"LS-Series", "LS-Series", ""}, AppFixture.OnUi(Function() {String.Join(",", oDialog.chklstAllModels.CheckedItems.Cast(Of String)), String.Join(",", oDialog.lstPhoneLoginLsSeries.Items.Cast(Of String)), AppFixture.Said()}))
+            AppFixture.OnUi(Sub() oDialog.Close())
+            AppFixture.Finish(oOpen)
         Finally
             g_szLoginLSSeriesAdminPwd = ""
             g_dicAllModel("LS-Series").m_bIsSelected = False
