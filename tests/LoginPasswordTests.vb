@@ -1,5 +1,11 @@
 ''' <summary>J13: the models-and-passwords dialog (frmEnterModelsLoginPwd).</summary>
 Public Class LoginPasswordTests
+    ''' <summary>Opens the dialog from the Login admin button; Finish(oOpen) waits for it to close.</summary>
+    Private Shared Function OpenDialog(ByRef oOpen As IAsyncResult) As frmEnterModelsLoginPwd
+        oOpen = AppFixture.Begin(Sub() AppFixture.Form.cmdChangeAdminPwd.PerformClick())
+        Return AppFixture.Dialog(Of frmEnterModelsLoginPwd)()
+    End Function
+
     Private Shared Function ApplyEnabledAfterTick(oDialog As frmEnterModelsLoginPwd) As Boolean
         Thread.Sleep(600)
         Return AppFixture.OnUi(Function() oDialog.cmdPhoneLoginPwdApply.Enabled)
@@ -7,9 +13,8 @@ Public Class LoginPasswordTests
 
     <Fact>
     Public Sub TickedModelAndPasswordSetTheSeriesPassword()
-        Dim oForm As frmMain = AppFixture.Form
-        Dim oOpen As IAsyncResult = AppFixture.Begin(Sub() oForm.cmdChangeAdminPwd.PerformClick())
-        Dim oDialog As frmEnterModelsLoginPwd = AppFixture.Dialog(Of frmEnterModelsLoginPwd)()
+        Dim oOpen As IAsyncResult = Nothing
+        Dim oDialog As frmEnterModelsLoginPwd = OpenDialog(oOpen)
         Try
             AppFixture.OnUi(Sub()
                                 AppFixture.Tick(oDialog.chklstAllModels, "LS-Series")
@@ -22,8 +27,7 @@ Public Class LoginPasswordTests
             Assert.True(g_dicAllModel("LS-Series").m_bIsSelected)
             Assert.Contains("ModelsForAdminLogin=LS-Series", File.ReadAllLines(g_szShpToolFilePath))
             ' Opened again, the dialog shows the model chosen before, ticked and in its series list.
-            oOpen = AppFixture.Begin(Sub() oForm.cmdChangeAdminPwd.PerformClick())
-            oDialog = AppFixture.Dialog(Of frmEnterModelsLoginPwd)()
+            oDialog = OpenDialog(oOpen)
             Assert.Equal({"LS-Series", "LS-Series", ""}, AppFixture.OnUi(Function() {String.Join(",", oDialog.chklstAllModels.CheckedItems.Cast(Of String)), String.Join(",", oDialog.lstPhoneLoginLsSeries.Items.Cast(Of String)), AppFixture.Said()}))
             AppFixture.OnUi(Sub() oDialog.Close())
             AppFixture.Finish(oOpen)
@@ -35,9 +39,8 @@ Public Class LoginPasswordTests
 
     <Fact>
     Public Sub ApplyStaysDisabledWithoutAModelAndItsPassword()
-        Dim oForm As frmMain = AppFixture.Form
-        Dim oOpen As IAsyncResult = AppFixture.Begin(Sub() oForm.cmdChangeAdminPwd.PerformClick())
-        Dim oDialog As frmEnterModelsLoginPwd = AppFixture.Dialog(Of frmEnterModelsLoginPwd)()
+        Dim oOpen As IAsyncResult = Nothing
+        Dim oDialog As frmEnterModelsLoginPwd = OpenDialog(oOpen)
         AppFixture.OnUi(Sub()
                             oDialog.txtPhoneLoginCtmClSeriesPwd.Text = "pw"
                             oDialog.txtPhoneLoginLsSeriesPwd.Text = "pw"
