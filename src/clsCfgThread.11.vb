@@ -392,7 +392,7 @@ UPDATE_PWD_FINISH:
 
     Private Delegate Sub m_delScheduleScanTimestand(szTimestand As String)
     Private Sub DoScheduleScanTimestand(szTimestand As String)
-        If myForm.lblScheduleScanTimestand.InvokeRequired = True Then
+        If myForm.InvokeRequired = True Then
             myForm.Invoke(New m_delScheduleScanTimestand(AddressOf DoScheduleScanTimestand), szTimestand)
         Else
             myForm.lblScheduleScanTimestand.Visible = True
@@ -402,7 +402,7 @@ UPDATE_PWD_FINISH:
 
     Private Delegate Sub m_delScheduleScanOnlineUnitNum(iNum As Integer)
     Private Sub DoScheduleScanOnlineUnitNum(iNum As Integer)
-        If myForm.lblOnlineUnitNum.InvokeRequired = True Then
+        If myForm.InvokeRequired = True Then
             myForm.Invoke(New m_delScheduleScanOnlineUnitNum(AddressOf DoScheduleScanOnlineUnitNum), iNum)
         Else
             myForm.lblOnlineUnitNum.Visible = True
@@ -412,7 +412,7 @@ UPDATE_PWD_FINISH:
 
     Private Delegate Sub m_delScheduleScanLostUnitNum(iNum As Integer)
     Private Sub DoScheduleScanLostUnitNum(iNum As Integer)
-        If myForm.lblLostUnitNum.InvokeRequired = True Then
+        If myForm.InvokeRequired = True Then
             myForm.Invoke(New m_delScheduleScanLostUnitNum(AddressOf DoScheduleScanLostUnitNum), iNum)
         Else
             ' Zero shows in black and any other count in red.
@@ -431,7 +431,7 @@ UPDATE_PWD_FINISH:
     ''' type because the signature matches.
     ''' </summary>
     Private Sub DoScheduleDiscoveryScanLostUnitNum(iNum As Integer)
-        If myForm.lblLostUnitNum.InvokeRequired = True Then
+        If myForm.InvokeRequired = True Then
             myForm.Invoke(New m_delScheduleScanLostUnitNum(AddressOf DoScheduleDiscoveryScanLostUnitNum), iNum)
         Else
             If iNum = 0 Then

@@ -505,7 +505,7 @@ PostExecute:
         dictNoDirectCopyPathFile.Add("tr69_setting.cfg", "")
 
         For Each myFile In aFiles
-            szFileName = myFile.ToString
+            szFileName = myFile.Name
 
             If dictNoDirectCopyPathFile.ContainsKey(szFileName) = False Then
                 eRet = ReadCfgContent(szFolderPath & "\" & szFileName, szFileName, dictMasterCfgNameToContent)

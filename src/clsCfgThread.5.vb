@@ -60,7 +60,7 @@ Partial Public Class clsCfgThread
             Else
                 'Login here
                 For iWriteCfgTry = 0 To 5
-                    oRet = oSIPSocket.TcpConnect(szIPAddress, g_szCurrentLoginId, g_szCurrentLoginPwd)
+                    oRet = oSIPSocket.TcpConnect(szIPAddress, g_szLoginCtmClSeriesAdminId, g_szLoginCtmClSeriesAdminPwd)
                     If oRet = ErrorCode.Ok Then
                         Exit For
                     End If

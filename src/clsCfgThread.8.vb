@@ -410,8 +410,8 @@ Partial Public Class clsCfgThread
         Else
             oDataLog.OperationLog(szIpAddress, "Find devices thru telnet.")
 
-            ' oLoginInfo here is the fresh LoginInfo created above; no series password lookup is
-            ' made for telnet.
+            ' Telnet serves the CTM and CL series only, so their admin login is used.
+            oLoginInfo = oSIPSocket.GetPasswordFunc(ModelSeries.CTM_CL_Series)
             oSipPhone.m_eErrorCode = oSIPSocket.TcpConnect(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd)
 
             If oSipPhone.m_eErrorCode = ErrorCode.Ok Then

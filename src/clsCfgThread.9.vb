@@ -610,7 +610,7 @@ SCAN_END:
 
         oDataLog.OperationLog(szIpAddress, "Scan devices thru telnet.")
         ' If the connection fails, the function returns before asking for device info.
-        If oTcpConnect.TcpConnect(szIpAddress, g_szCurrentLoginId, g_szCurrentLoginPwd) <> ErrorCode.Ok Then
+        If oTcpConnect.TcpConnect(szIpAddress, g_szLoginCtmClSeriesAdminId, g_szLoginCtmClSeriesAdminPwd) <> ErrorCode.Ok Then
             szHsStatusReport = "Handset report does not found"
             Exit Function
         End If

@@ -64,7 +64,7 @@ Public Class clsEmailAlert
             'seperate user mails from same configured. and also handles the new line character
             Dim aryTemp As String()
 
-            aryTemp = szEmailTo.Trim().Replace(ControlChars.Lf, "").Replace(ControlChars.Cr, ",").Split(","c)
+            aryTemp = szEmailTo.Trim().Replace(ControlChars.Cr, "").Replace(ControlChars.Lf, ",").Split(","c)
 
             For iAry As Integer = 0 To aryTemp.Length - 1
                 ' Skips blanks left by trailing commas, blank lines or spaces. An invalid address

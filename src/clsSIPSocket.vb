@@ -1468,7 +1468,12 @@ End2:
     End Function
 
     Private Sub CallBackWriteFunc(ByVal ar As IAsyncResult)
-        objClient.GetStream.EndWrite(ar)
+        ' A session the phone has closed (it rebooted) fails here; the writer goes on all the same.
+        Try
+            objClient.GetStream.EndWrite(ar)
+        Catch ex As Exception
+
+        End Try
         waitHandle.Set() 'Set process be continued.
     End Sub
 

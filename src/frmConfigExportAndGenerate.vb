@@ -247,7 +247,7 @@ Public Class frmConfigExportAndGenerate
     End Sub
 
     ''' <summary>
-    ''' Creates the folder first so Process.Start always has a folder to open in the shell.
+    ''' Creates the folder first so OpenFolder always has a folder to open in the shell.
     ''' </summary>
     Private Sub cmdViewOption66Folder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdViewOption66Folder.Click
         Dim szFolerPath As String
@@ -262,7 +262,7 @@ Public Class frmConfigExportAndGenerate
         m_iState = OperState.Idle
         EnableGUI(False)
 
-        Process.Start(szFolerPath)
+        OpenFolder(szFolerPath)
 
         EnableGUI(True)
     End Sub
@@ -344,7 +344,7 @@ Public Class frmConfigExportAndGenerate
         m_iState = OperState.Idle
         EnableGUI(False)
 
-        Process.Start(szFolerPath)
+        OpenFolder(szFolerPath)
 
         EnableGUI(True)
     End Sub

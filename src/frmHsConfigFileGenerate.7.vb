@@ -258,12 +258,12 @@ Partial Public Class frmHsConfigFileGenerate
 
     Private Sub cmdHsMenuOutputFolder_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdHsMenuOutputFolder.Click
         ' Dir returns an empty string when the folder does not exist. The folder is created first
-        ' so that Process.Start has a folder to open.
+        ' so that OpenFolder has a folder to open.
         If (Dir(m_szFolderPath, vbDirectory) = "") Then
             MkDir(m_szFolderPath)
         End If
 
-        Process.Start(m_szFolderPath)
+        OpenFolder(m_szFolderPath)
     End Sub
 
     ''' <summary>

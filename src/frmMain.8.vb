@@ -303,7 +303,7 @@ Partial Public Class frmMain
                 MkDir(szReportFolder)
             End If
 
-            Process.Start(szReportFolder)
+            OpenFolder(szReportFolder)
 
         ElseIf cmdOpenReportFolderAndStop.Text = "Stop" Then
             objStripStatusLabel.Text = "Stop request ... please wait"
@@ -474,9 +474,9 @@ Partial Public Class frmMain
                 Return ErrorCode.RecipientEmailAddressError
             End If
 
-            ' LF is removed and CR becomes a comma, so addresses may be entered one per line or
-            ' comma-separated: "a@x" CR LF "b@y" becomes "a@x,b@y". Blank entries are skipped.
-            Dim aryEmails As String() = txtEmailRecipientMailAddress.Text.Replace(Chr(10), "").Replace(Chr(13), ",").Split(",")
+            ' CR is removed and LF becomes a comma, so addresses may be entered one per line or
+            ' comma-separated: "a@x" CR LF "b@y" (or LF alone) becomes "a@x,b@y". Blank entries are skipped.
+            Dim aryEmails As String() = txtEmailRecipientMailAddress.Text.Replace(Chr(13), "").Replace(Chr(10), ",").Split(",")
 
             For x As Integer = 0 To aryEmails.Length - 1
                 If aryEmails(x).Trim <> "" Then

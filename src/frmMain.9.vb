@@ -133,8 +133,8 @@ Partial Public Class frmMain
                 'Save recipient email list
                 Dim szRecipientList As String
                 szRecipientList = txtEmailRecipientMailAddress.Text.Trim
-                szRecipientList = szRecipientList.Replace(ChrW(10), "")
-                szRecipientList = szRecipientList.Replace(ChrW(13), "_#C13#_")
+                szRecipientList = szRecipientList.Replace(ChrW(13), "")
+                szRecipientList = szRecipientList.Replace(ChrW(10), "_#C13#_")
                 SaveFileSetting(g_szShpToolFilePath, "RecipientEmailAddress", szRecipientList)
                 g_szEmailTo = txtEmailRecipientMailAddress.Text
 

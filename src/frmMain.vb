@@ -159,11 +159,13 @@ Partial Public Class frmMain
 
         g_oEmailAlert = New clsEmailAlert(Me, g_oCfgThread)
 
-        LoadAllModelListFile()
-        BuildQuickModelListText()
         GetButtonStartupPosition()
 
+        ' FormInit reads ModelsForAdminLogin, which LoadAllModelListFile uses to tick the models.
         FormInit()
+
+        LoadAllModelListFile()
+        BuildQuickModelListText()
 
         ' A file version of "0.0.0" marks a test build in the title bar.
         If FileVersionInfo.GetVersionInfo(Assembly.GetExecutingAssembly.Location).FileVersion = "0.0.0" Then

@@ -208,10 +208,10 @@ Public Class frmUserSettingGenerator
         lstNewHeaderList.Sorted = False
         If lstNewHeaderList.SelectedIndex > 0 Then
             iNewIndex = lstNewHeaderList.SelectedIndex - 1
-            ' The copy is inserted one row above, the original is removed, and the selection moves
-            ' to the copy. For example, with index 3 selected, the item ends up at index 2.
+            ' The copy is inserted one row above, the original (now two rows below it) is removed,
+            ' and the selection moves to the copy. For example, with index 3 selected, the item ends up at index 2.
             lstNewHeaderList.Items.Insert(iNewIndex, lstNewHeaderList.SelectedItem)
-            lstNewHeaderList.Items.RemoveAt(lstNewHeaderList.SelectedIndex)
+            lstNewHeaderList.Items.RemoveAt(iNewIndex + 2)
             lstNewHeaderList.SelectedIndex = iNewIndex
         End If
 
@@ -234,12 +234,12 @@ Public Class frmUserSettingGenerator
     Private Sub cmdViewUserSettingOutputFolder_Click(sender As Object, e As EventArgs) Handles cmdViewUserSettingOutputFolder.Click
         Dim szUserExcelOutputDirectory As String = g_szDataPath & "\Phone_Setting_Excel_Output"
         ' Dir returns an empty string when the folder does not exist. The folder is created so
-        ' that Process.Start opens an existing folder in Explorer.
+        ' that OpenFolder opens an existing folder.
         If Dir(szUserExcelOutputDirectory, FileAttribute.Directory) = "" Then
             MkDir(szUserExcelOutputDirectory)
         End If
         EnableGui(False)
-        Process.Start(szUserExcelOutputDirectory)
+        OpenFolder(szUserExcelOutputDirectory)
         EnableGui(True)
     End Sub
     Private Sub cmdGenerate_Click(sender As Object, e As EventArgs) Handles cmdGenerate.Click

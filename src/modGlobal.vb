@@ -1218,6 +1218,18 @@ ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Int
 
 
     ''' <summary>
+    ''' Shows the folder in a file manager window: Explorer on Windows, xdg-open elsewhere (Mono
+    ''' cannot shell-open a folder), with the backslashes of the data paths made slashes.
+    ''' </summary>
+    Public Sub OpenFolder(ByVal szFolderPath As String)
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            Process.Start("xdg-open", """" & szFolderPath.Replace("\", "/") & """")
+        Else
+            Process.Start(szFolderPath)
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Returns True whenever the file cannot be opened for read and write, whatever the reason, not
     ''' only when another process holds it. A missing file is created empty and reported as False.
     ''' </summary>

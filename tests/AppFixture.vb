@@ -1,7 +1,21 @@
 Imports System.Reflection
 
-' One main window is shared by every test, so the tests run one at a time.
+' One main window is shared by every test, so the tests run one at a time, each from the state that the start left.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+<Assembly: EachTest>
+
+''' <summary>Before each test the program is up and idle; after it, back in the state that its start left.</summary>
+Public Class EachTestAttribute
+    Inherits Sdk.BeforeAfterTestAttribute
+
+    Public Overrides Sub Before(oTest As MethodInfo)
+        AppFixture.Reset(False)
+    End Sub
+
+    Public Overrides Sub After(oTest As MethodInfo)
+        AppFixture.Reset(True)
+    End Sub
+End Class
 
 ''' <summary>
 ''' Starts the program as My.Application does: frmMain runs its message loop on its own thread,
@@ -13,6 +27,8 @@ Public Class AppFixture
     Private Shared ReadOnly s_oForm As New Lazy(Of frmMain)(AddressOf Start)
     Private Shared ReadOnly s_aszMessages As New List(Of String)
     Private Shared s_szGone As String
+    Private Shared s_aszTickedAtStart As String(), s_aszLoginAtStart As String()
+    Private Shared s_oUi As Thread
 
     ''' <summary>The button clicked on a message box that has it; otherwise its first button.</summary>
     Public Shared Answer As String = "Yes"
@@ -33,6 +49,19 @@ Public Class AppFixture
         For Each szFile As String In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data"))
             File.Copy(szFile, Path.Combine(szDataPath, Path.GetFileName(szFile)))
         Next
+        ' One setting kept from an earlier run: the model chosen for the admin login.
+        Dim szSettings As String = Nothing
+        GetEmbeddedText("CynoRel", "SHPTool.txt", szSettings)
+        File.WriteAllText(Path.Combine(szDataPath, "SHPTool.txt"), szSettings.Replace("[General]", "[General]" & vbCrLf & "ModelsForAdminLogin=CL-Series"))
+        ' At the end the window closes on its own thread before the finalizers run, as when the program ends.
+        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub()
+                                                           If s_oUi IsNot Nothing AndAlso s_szGone Is Nothing Then
+                                                               s_oForm.Value.BeginInvoke(Sub() Application.ExitThread())
+                                                               s_oUi.Join(10000)
+                                                           End If
+                                                           GC.Collect()
+                                                           GC.WaitForPendingFinalizers()
+                                                       End Sub
         Dim oForm As frmMain = Nothing
         Dim oReady As New ManualResetEvent(False)
         ' The main window is the default instance, as in the program: other forms reach it by name.
@@ -49,10 +78,48 @@ Public Class AppFixture
         oUi.IsBackground = True
         oUi.Start()
         If Not oReady.WaitOne(120000) Then Throw New TimeoutException("frmMain did not start")
+        s_oUi = oUi
         Dim oWatcher As New Thread(AddressOf AnswerMessageBoxes) With {.IsBackground = True}
         oWatcher.Start()
+        ' StartTests reads the models that the start ticked; the tests then begin with none, as on a first start.
+        s_aszTickedAtStart = g_dicAllModel.Where(Function(m) m.Value.m_bIsSelected).Select(Function(m) m.Key).ToArray()
+        SaveFileSetting(g_szShpToolFilePath, "ModelsForAdminLogin", "")
+        s_aszLoginAtStart = {"", g_szLoginCtmClSeriesAdminPwd, g_szLoginLSSeriesAdminPwd}
         Return oForm
     End Function
+
+    Public Shared ReadOnly Property TickedAtStart As String()
+        Get
+            Return s_aszTickedAtStart
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Waits for the running job and the open message boxes, closes the dialogs left open, then
+    ''' puts back the answer and the messages, and with bChoices no model chosen and the passwords
+    ''' of the start (a test class's constructor may have chosen them).
+    ''' </summary>
+    Public Shared Sub Reset(bChoices As Boolean)
+        Dim oForm As frmMain = Form
+        Answer = "Yes"
+        WaitFor(Function() g_iToolRunTimeStatus = RunTimeMode.Idle, 300)
+        WaitFor(Function() OnUi(Function()
+                                    Dim aoOpen = Application.OpenForms.Cast(Of Form)().Where(Function(f) f IsNot oForm AndAlso f.Visible).ToArray()
+                                    For Each oDialog In aoOpen.Where(Function(f) f.GetType().Name <> "MessageBoxForm")
+                                        oDialog.BeginInvoke(Sub() oDialog.Close())
+                                    Next
+                                    Return aoOpen.Length = 0 AndAlso oForm.Enabled
+                                End Function), 60)
+        Thread.Sleep(300)
+        Said()
+        If Not bChoices Then Return
+        For Each oModel In g_dicAllModel.Values
+            oModel.m_bIsSelected = False
+        Next
+        g_szModelsForAdminLogin = s_aszLoginAtStart(0)
+        g_szLoginCtmClSeriesAdminPwd = s_aszLoginAtStart(1)
+        g_szLoginLSSeriesAdminPwd = s_aszLoginAtStart(2)
+    End Sub
 
     ''' <summary>Mono's message box is a form; each one is answered once, on its own thread.</summary>
     Private Shared Sub AnswerMessageBoxes()

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Drives the main window against the phone stand-ins (stubs/phone/phones.sh): 198.18.1.2 CTM/CL
-''' root/1234 over HTTP, 198.18.2.2 LS admin/admin over HTTPS, 198.18.3.2 CL root with an empty
-''' password (Telnet); 198.18.9.2 has no phone.
+''' root/1234 over HTTP, 198.18.2.2 LS admin/admin over HTTPS, 198.18.3.2 CL root/1234 (Telnet
+''' and HTTPS); 198.18.9.2 has no phone.
 ''' </summary>
 Public Module DeviceHelpers
     Public Const Ctm As String = "198.18.1.2", Ls As String = "198.18.2.2", Cl As String = "198.18.3.2", NoPhone As String = "198.18.9.2"

@@ -25,7 +25,7 @@ Public Class DeviceTests
 
     <Fact>
     Public Sub DiscoverFindsBothSeriesOverWebAndTelnetThenRefreshes()
-        ' Web: CTM over HTTP, LS over HTTPS; the CL phone has another password, one address no phone.
+        ' Web: CTM over HTTP, LS and CL over HTTPS, one address no phone.
         AppFixture.OnUi(Sub() F.dgvSipPhone.Rows.Clear())
         g_dictSipPhone.Clear()
         Discover(False, Ctm, Ls, Cl, NoPhone)
@@ -37,11 +37,11 @@ Public Class DeviceTests
                      {aszLs(ESipPhoneStatus.MacAddress), aszLs(ESipPhoneStatus.OperationHistory), aszLs(ESipPhoneStatus.ModelSeries), aszLs(ESipPhoneStatus.HttpHttps), aszLs(ESipPhoneStatus.Line1Extension), aszLs(ESipPhoneStatus.Line2Extension)})
         Assert.Contains("<td>" & aszLs(ESipPhoneStatus.CurrentFirmware) & "</td>", Page(Ls, "system_status.kl1", "admin", "admin"))
         Assert.NotEqual("", aszLs(ESipPhoneStatus.Hs1Ver))
-        ' Not logged in: no row, or a row with nothing read.
-        Assert.True(aszCl Is Nothing OrElse (aszCl(ESipPhoneStatus.Status) = "Unknown" And aszCl(ESipPhoneStatus.MacAddress) = ""), String.Join("|", aszCl))
+        ' One CTM/CL password reaches the CL phone too.
+        Assert.Equal({"001A2B3C0003", "Discover device success", "HTTPS"}, {aszCl(ESipPhoneStatus.MacAddress), aszCl(ESipPhoneStatus.OperationHistory), aszCl(ESipPhoneStatus.HttpHttps)})
         Assert.Null(Row(NoPhone))
 
-        ' Telnet login method: the CL phone's empty root password.
+        ' Telnet login method: both lines of the CL phone.
         Discover(True, Cl)
         Assert.Equal({"001A2B3C0003", "301", "302", "Discover device success"},
                      {Cell(Cl, ESipPhoneStatus.MacAddress), Cell(Cl, ESipPhoneStatus.Line1Extension), Cell(Cl, ESipPhoneStatus.Line2Extension), History(Cl)})
@@ -59,17 +59,23 @@ Public Class DeviceTests
     Public Sub ManualScanShowsPhonesAndWritesReport()
         Dim szReports As String = Path.Combine(g_szDataPath, "Monitoring_Report")
         Dim iBefore As Integer = If(Directory.Exists(szReports), Directory.GetFiles(szReports, "VT_Monitor_*.txt").Length, 0)
-        AppFixture.OnUi(Sub()
-                            AddIps({Ctm, Ls, NoPhone})
-                            F.chkMonitorHsDetection.Checked = False
-                            F.chkScanMasterConfigFileNeed.Checked = False
-                            SelectRows(F.dgvMonitorIpRange, 0, {Ctm, Ls, NoPhone})
-                            Click(F.cmdManualScanNow)
-                        End Sub)
-        Assert.True(AppFixture.WaitFor(Function() g_iToolRunTimeStatus = RunTimeMode.Idle, 300), "scan did not end")
+        ' Twice, on the Monitor tab as a user does: the second scan shows its end time too.
+        For i = 1 To 2
+            AppFixture.OnUi(Sub()
+                                F.tabProvisioningControl.SelectedTab = F.tabMonitor
+                                AddIps({Ctm, Ls, NoPhone})
+                                F.chkMonitorHsDetection.Checked = False
+                                F.chkScanMasterConfigFileNeed.Checked = False
+                                SelectRows(F.dgvMonitorIpRange, 0, {Ctm, Ls, NoPhone})
+                                Click(F.cmdManualScanNow)
+                            End Sub)
+            Assert.True(AppFixture.WaitFor(Function() g_iToolRunTimeStatus = RunTimeMode.Idle, 300), "scan did not end")
+            Assert.Equal("Last scan end time: " & g_szReportEndTime.Substring(11, 5), AppFixture.OnUi(Function() F.lblScheduleScanTimestand.Text))
+        Next
         Assert.Equal({"Manual scan device success", "Manual scan device success"}, {History(Ctm), History(Ls)})
         Dim aszFiles = Directory.GetFiles(szReports, "VT_Monitor_*.txt").OrderBy(Function(f) File.GetLastWriteTime(f)).ToArray()
-        Assert.Equal(iBefore + 1, aszFiles.Length)
+        ' Scans that start in the same minute write the same report.
+        Assert.InRange(aszFiles.Length, iBefore + 1, iBefore + 2)
         Dim szReport As String = File.ReadAllText(aszFiles.Last())
         Assert.Matches("198\.18\.1\.2 +001A2B3C0001 +Y +SIP_", szReport)
         Assert.Matches("198\.18\.2\.2 +001A2B3C0002 +Y +SIP_", szReport)
@@ -81,6 +87,8 @@ Public Class DeviceTests
         ' The CTM golden cfg folder and the LS golden cfg; the workbook rows are found by MAC.
         Dim szGolden As String = Path.GetDirectoryName(WriteFile("golden/hotel_user_setting.cfg", "RoomNumber=""101""" & vbLf))
         WriteFile("golden/SIP_account_1.cfg", "user_name=""101""" & vbLf & "display_name=""101""" & vbLf)
+        WriteFile("golden/audio_settings_1.cfg", "ptime=20" & vbLf)
+        Dim iAudioBefore As Integer = Count(PhoneLog(1), "telnet wrote \S*/audio_settings_1\.cfg")
         Dim szLsGolden As String = WriteFile("ls_golden.cfg", "sip_account.1.user_id=201" & vbLf & "sip_account.1.display_name=201" & vbLf)
         Dim szMaster As String = Path.Combine(Work, "master.xlsx")
         Dim oBook As New SpreadsheetLight.SLDocument()
@@ -107,6 +115,22 @@ Public Class DeviceTests
         Assert.Equal({"Push config success", "Push config success"}, {History(Ctm), History(Ls)})
         Assert.Contains("""1101""", Page(Ctm, "cgi-bin/loadHTML.cgi?action=confHotelInfoPage", "root", "1234"))
         Assert.Contains("configuration imported, 001A2B3C0002.cfg", PhoneLog(2))
+        ' A golden file that no workbook column names is pushed too.
+        Assert.Equal(iAudioBefore + 1, Count(PhoneLog(1), "telnet wrote \S*/audio_settings_1\.cfg"))
+    End Sub
+
+    <Fact>
+    Public Sub WritesAfterThePhoneEndedTheTelnetSessionComeBack()
+        ' As when a phone reboots during a push: it closes the session, and the writes that follow fail quietly.
+        Dim oSocket As New clsSIPSocket()
+        Assert.Equal(ErrorCode.Ok, oSocket.TcpConnect(Ctm, "root", "1234"))
+        oSocket.TcpWriteString(Ctm, "exit")
+        For i = 1 To 3
+            Thread.Sleep(1000)
+            Dim oWrite = Tasks.Task.Run(Function() oSocket.TcpCatWriteString(Ctm, "x=1"))
+            Assert.True(oWrite.Wait(10000), "a write after the session ended did not come back")
+        Next
+        oSocket.TcpClose()
     End Sub
 
     <Fact>
@@ -215,10 +239,10 @@ Public Class DeviceTests
 
     <Fact>
     Public Sub PrintLogSettingsCtmOverTelnetLsOverWeb()
-        ' CTM/CL: print_log_settings.cfg over Telnet, as root with the empty password (the CL phone).
+        ' CTM/CL: print_log_settings.cfg over Telnet, as root (the CL phone).
         Discover(True, Cl)
         Dim szDebugPage As String = "cgi-bin/loadHTML.cgi?action=confLoggingDebug"
-        Dim bCtmOn As Boolean = Not Page(Cl, szDebugPage, "root", "").Contains(".checked=true")
+        Dim bCtmOn As Boolean = Not Page(Cl, szDebugPage, "root", "1234").Contains(".checked=true")
         AppFixture.OnUi(Sub()
                             F.chkPrintLogEnable.Checked = bCtmOn
                             F.cboPrintLevel.SelectedIndex = 1
@@ -227,7 +251,7 @@ Public Class DeviceTests
                         End Sub)
         RunJob(F.cmdPrintLogUpdate, 120, Cl)
         Assert.Equal("Write config Success", History(Cl))
-        Assert.Contains(".checked=" & bCtmOn.ToString.ToLower & ";", Page(Cl, szDebugPage, "root", ""))
+        Assert.Contains(".checked=" & bCtmOn.ToString.ToLower & ";", Page(Cl, szDebugPage, "root", "1234"))
 
         ' LS: the syslog form over the web; the CTM row is left alone.
         Discover(False, Ctm, Ls)

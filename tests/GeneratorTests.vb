@@ -67,15 +67,25 @@ Public Class GeneratorTests
                                     AppFixture.Tick(oDialog.chklstAllModels, "CTM-Series")
                                     oDialog.lstOriginalHeaderList.SelectedItem = "MacAddress"
                                     oDialog.cmdLoadHeader.PerformClick()
+                                    ' Up moves the chosen column one place left.
+                                    oDialog.lstNewHeaderList.SelectedItem = "MacAddress"
+                                    oDialog.cmdMoveUp.PerformClick()
                                     oDialog.cmdGenerate.PerformClick()
                                 End Sub)
                 Assert.Contains("Operation Finished.", AppFixture.WaitForMessage("Operation", 60))
+                ' The output folder opens in a file manager window, and the program stays up.
+                AppFixture.OnUi(Sub() oDialog.cmdViewUserSettingOutputFolder.PerformClick())
+                Assert.True(AppFixture.WaitFor(Function() Process.GetProcessesByName("pcmanfm").Any(), 30), "no folder window")
+                For Each oProcess In Process.GetProcessesByName("pcmanfm")
+                    oProcess.Kill()
+                Next
+                Assert.Equal("", AppFixture.Said())
             End Sub)
         Dim szOut As String = DataFile("Phone_Setting_Excel_Output", "Phone_Settings_Config.xlsx")
         ' One sheet per series; the series without a ticked model stays blank.
         Assert.Equal({"CTM_CL_Series", "LS_Series"}, Xlsx.Sheets(szOut))
         Assert.Equal("hotel_user_setting/RoomNumber,SIP_account_1/user_id,SIP_account_1/user_name,SIP_account_1/user_password," &
-                     "SIP_account_2/user_id,SIP_account_2/user_name,SIP_account_2/user_password,MacAddress", Xlsx.Read(szOut, "CTM_CL_Series"))
+                     "SIP_account_2/user_id,SIP_account_2/user_name,MacAddress,SIP_account_2/user_password", Xlsx.Read(szOut, "CTM_CL_Series"))
         Assert.Equal("", Xlsx.Read(szOut, "LS_Series"))
     End Sub
 

@@ -22,7 +22,7 @@ Public Class MailPortalTests
                             oForm.txtEmailUserName.Text = "Front Desk"
                             oForm.txtEmailUserMailAddress.Text = "desk@hotel.test"
                             oForm.txtEmailPwd.Text = "secret"
-                            oForm.txtEmailRecipientMailAddress.Text = "it@hotel.test" & vbCrLf & "manager@hotel.test"
+                            oForm.txtEmailRecipientMailAddress.Text = "it@hotel.test" & vbLf & "manager@hotel.test"
                             oForm.chkRequireSsl.Checked = False
                             AppFixture.Handler(oForm, "cmdScheduleSendTestMail_Click")()
                         End Sub)

@@ -10,5 +10,7 @@ Public Class StartTests
         Assert.NotNull(g_frmEnterModelsLoginPwd)
         Assert.NotNull(g_oFirmwareThread)
         Assert.True(g_dicAllModel.Count > 0)
+        ' The model kept in SHPTool.txt for the admin login is ticked at the start.
+        Assert.Equal({"CL-Series"}, AppFixture.TickedAtStart)
     End Sub
 End Class

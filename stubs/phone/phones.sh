@@ -32,7 +32,7 @@ EXE=$HERE/bin/Phone.exe
 PHONES=(
   "1 ctm 00:1A:2B:3C:00:01 CTM-S2 SIP_1.0.0 101 101 1234 --http 1 --telnet 1"
   "2 ls 00:1A:2B:3C:00:02 LS-100 SIP_3.1.0.7 201,202 201 admin --https 1 --http 1 --handsets 2"
-  "3 ctm 00:1A:2B:3C:00:03 CL-S1 SIP_2.0.14 301,302 301 '' --https 1 --http 1 --telnet 1 --syslog 1 --cgi 0 --confirm 0"
+  "3 ctm 00:1A:2B:3C:00:03 CL-S1 SIP_2.0.14 301,302 301 1234 --https 1 --http 1 --telnet 1 --syslog 1 --cgi 0 --confirm 0"
 )
 
 build() {
