@@ -85,6 +85,7 @@ Public Class AppFixture
         s_aszTickedAtStart = g_dicAllModel.Where(Function(m) m.Value.m_bIsSelected).Select(Function(m) m.Key).ToArray()
         SaveFileSetting(g_szShpToolFilePath, "ModelsForAdminLogin", "")
         s_aszLoginAtStart = {"", g_szLoginCtmClSeriesAdminPwd, g_szLoginLSSeriesAdminPwd}
+        ChooseAsAtStart()
         Return oForm
     End Function
 
@@ -112,7 +113,10 @@ Public Class AppFixture
                                 End Function), 60)
         Thread.Sleep(300)
         Said()
-        If Not bChoices Then Return
+        If bChoices Then ChooseAsAtStart()
+    End Sub
+
+    Private Shared Sub ChooseAsAtStart()
         For Each oModel In g_dicAllModel.Values
             oModel.m_bIsSelected = False
         Next
