@@ -84,7 +84,7 @@ Public Class AppFixture
         ' StartTests reads the models that the start ticked; the tests then begin with none, as on a first start.
         s_aszTickedAtStart = g_dicAllModel.Where(Function(m) m.Value.m_bIsSelected).Select(Function(m) m.Key).ToArray()
         SaveFileSetting(g_szShpToolFilePath, "ModelsForAdminLogin", "")
-        s_aszLoginAtStart = {"", g_szLoginCtmClSeriesAdminPwd, g_szLoginLSSeriesAdminPwd}
+        s_aszLoginAtStart = {g_szLoginCtmClSeriesAdminPwd, g_szLoginLSSeriesAdminPwd}
         ChooseAsAtStart()
         Return oForm
     End Function
@@ -120,9 +120,9 @@ Public Class AppFixture
         For Each oModel In g_dicAllModel.Values
             oModel.m_bIsSelected = False
         Next
-        g_szModelsForAdminLogin = s_aszLoginAtStart(0)
-        g_szLoginCtmClSeriesAdminPwd = s_aszLoginAtStart(1)
-        g_szLoginLSSeriesAdminPwd = s_aszLoginAtStart(2)
+        g_szModelsForAdminLogin = ""
+        g_szLoginCtmClSeriesAdminPwd = s_aszLoginAtStart(0)
+        g_szLoginLSSeriesAdminPwd = s_aszLoginAtStart(1)
     End Sub
 
     ''' <summary>Mono's message box is a form; each one is answered once, on its own thread.</summary>

@@ -4,23 +4,9 @@
 ''' order of the tests does not matter.
 ''' </summary>
 Public Class DeviceTests
-    Implements IDisposable
-    Private ReadOnly m_aszPasswords As String(), m_aoSelected As clsModel()
-
-    ''' <summary>Each test chooses every model and the phones' passwords; Dispose puts back the choice before it.</summary>
+    ''' <summary>Each test chooses every model and the phones' passwords; AppFixture.Reset puts back the start's choice after it.</summary>
     Public Sub New()
-        Dim oForm As frmMain = F
-        m_aszPasswords = {g_szLoginCtmClSeriesAdminPwd, g_szLoginLSSeriesAdminPwd}
-        m_aoSelected = g_dicAllModel.Values.Where(Function(m) m.m_bIsSelected).ToArray()
         Passwords("1234", "admin")
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        For Each oModel As clsModel In g_dicAllModel.Values
-            oModel.m_bIsSelected = m_aoSelected.Contains(oModel)
-        Next
-        g_szLoginCtmClSeriesAdminPwd = m_aszPasswords(0)
-        g_szLoginLSSeriesAdminPwd = m_aszPasswords(1)
     End Sub
 
     <Fact>

@@ -10,7 +10,6 @@ Public Class GeneratorTests
         Finally
             AppFixture.OnUi(Sub() oDialog.Close())
             AppFixture.Finish(oOpen)
-            g_dicAllModel("CTM-Series").m_bIsSelected = False
         End Try
     End Sub
 

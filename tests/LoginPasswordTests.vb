@@ -15,26 +15,21 @@ Public Class LoginPasswordTests
     Public Sub TickedModelAndPasswordSetTheSeriesPassword()
         Dim oOpen As IAsyncResult = Nothing
         Dim oDialog As frmEnterModelsLoginPwd = OpenDialog(oOpen)
-        Try
-            AppFixture.OnUi(Sub()
-                                AppFixture.Tick(oDialog.chklstAllModels, "LS-Series")
-                                oDialog.txtPhoneLoginLsSeriesPwd.Text = "secret"
-                            End Sub)
-            Assert.True(ApplyEnabledAfterTick(oDialog))
-            AppFixture.OnUi(Sub() oDialog.cmdPhoneLoginPwdApply.PerformClick())
-            AppFixture.Finish(oOpen)
-            Assert.Equal({"", "secret"}, {g_szLoginCtmClSeriesAdminPwd, g_szLoginLSSeriesAdminPwd})
-            Assert.True(g_dicAllModel("LS-Series").m_bIsSelected)
-            Assert.Contains("ModelsForAdminLogin=LS-Series", File.ReadAllLines(g_szShpToolFilePath))
-            ' Opened again, the dialog shows the model chosen before, ticked and in its series list.
-            oDialog = OpenDialog(oOpen)
-            Assert.Equal({"LS-Series", "LS-Series", ""}, AppFixture.OnUi(Function() {String.Join(",", oDialog.chklstAllModels.CheckedItems.Cast(Of String)), String.Join(",", oDialog.lstPhoneLoginLsSeries.Items.Cast(Of String)), AppFixture.Said()}))
-            AppFixture.OnUi(Sub() oDialog.Close())
-            AppFixture.Finish(oOpen)
-        Finally
-            g_szLoginLSSeriesAdminPwd = ""
-            g_dicAllModel("LS-Series").m_bIsSelected = False
-        End Try
+        AppFixture.OnUi(Sub()
+                            AppFixture.Tick(oDialog.chklstAllModels, "LS-Series")
+                            oDialog.txtPhoneLoginLsSeriesPwd.Text = "secret"
+                        End Sub)
+        Assert.True(ApplyEnabledAfterTick(oDialog))
+        AppFixture.OnUi(Sub() oDialog.cmdPhoneLoginPwdApply.PerformClick())
+        AppFixture.Finish(oOpen)
+        Assert.Equal({"", "secret"}, {g_szLoginCtmClSeriesAdminPwd, g_szLoginLSSeriesAdminPwd})
+        Assert.True(g_dicAllModel("LS-Series").m_bIsSelected)
+        Assert.Contains("ModelsForAdminLogin=LS-Series", File.ReadAllLines(g_szShpToolFilePath))
+        ' Opened again, the dialog shows the model chosen before, ticked and in its series list.
+        oDialog = OpenDialog(oOpen)
+        Assert.Equal({"LS-Series", "LS-Series", ""}, AppFixture.OnUi(Function() {String.Join(",", oDialog.chklstAllModels.CheckedItems.Cast(Of String)), String.Join(",", oDialog.lstPhoneLoginLsSeries.Items.Cast(Of String)), AppFixture.Said()}))
+        AppFixture.OnUi(Sub() oDialog.Close())
+        AppFixture.Finish(oOpen)
     End Sub
 
     <Fact>
