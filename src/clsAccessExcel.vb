@@ -393,7 +393,7 @@ Public Class clsAccessExcel
 
         ' This connection uses Excel 12.0 with HDR=YES and sets no IMEX, unlike the other readers.
         Using connection As New OleDbConnection( _
-                    String.Format("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & szMasterFilePath & ";Extended Properties=""Excel 12.0;HDR=YES""", g_szSpreadsheetName))
+                    "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & szMasterFilePath & ";Extended Properties=""Excel 12.0;HDR=YES""")
             Try
                 connection.Open()
                 Using command As New OleDbCommand( _
@@ -627,7 +627,7 @@ Public Class clsAccessExcel
                     ' "abc". Inner quotes are kept.
                     If szParameterValue = "" Then
                         szParameterValue = ""
-                    ElseIf szParameterValue.Substring(0, 1) = Chr(34) And _
+                    ElseIf szParameterValue.Length > 1 AndAlso szParameterValue.Substring(0, 1) = Chr(34) AndAlso _
                         szParameterValue.Substring(szParameterValue.Length - 1, 1) = Chr(34) Then
                         szParameterValue = szParameterValue.Substring(1, szParameterValue.Length - 2)
                     End If
@@ -691,6 +691,7 @@ Public Class clsAccessExcel
             oleAdapter = New OleDbDataAdapter(szSqlCommand, OleDbConn)
             oleAdapter.Fill(myDataSet, "TemplateTable")
         Catch ex As Exception
+            OleDbConn.Close()
             Return ErrorCode.ReadExcelFail
         End Try
 
@@ -700,6 +701,8 @@ Public Class clsAccessExcel
                 ' the last pair found decides where reading starts.
                 If IsDBNull(myDataSet.Tables("TemplateTable").Rows(iRow).Item(iColumn)) = False AndAlso _
                     Trim(myDataSet.Tables("TemplateTable").Rows(iRow).Item(iColumn)).ToString() = "Parameter" AndAlso _
+                    iColumn + 1 < myDataSet.Tables("TemplateTable").Columns.Count AndAlso _
+                    IsDBNull(myDataSet.Tables("TemplateTable").Rows(iRow).Item(iColumn + 1)) = False AndAlso _
                     Trim(myDataSet.Tables("TemplateTable").Rows(iRow).Item(iColumn + 1)).ToString() = "Default value" Then
                     ' Parameters start on the row below the labels. Values come from the column
                     ' right of the names.
@@ -779,11 +782,13 @@ Public Class clsAccessExcel
                 oleCommand.ExecuteNonQuery()
             Next
             OleDbConn.Close()
+            Return ErrorCode.Ok
         Catch ex As Exception
             MsgBox(ex.ToString)
             If OleDbConn.State <> ConnectionState.Closed Then
                 OleDbConn.Close()
             End If
+            Return ErrorCode.WriteFileFail
         End Try
     End Function
 
