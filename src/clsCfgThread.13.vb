@@ -145,17 +145,6 @@ Partial Public Class clsCfgThread
                         Catch ex As Exception
                         End Try
 
-                        ' The label shows selected and total counts, for example 2 selected of 10
-                        ' rows gives "2/10 unit(s)". It is refreshed only when a row is added, not
-                        ' when a row is updated.
-                        If myForm.dgvSipPhone.SelectedRows.Count > 0 Then
-                            myForm.lblScannedDeviceCount.Text = CStr(myForm.dgvSipPhone.SelectedRows.Count) & "/" & CStr(myForm.dgvSipPhone.Rows.Count) & " unit(s)"
-
-                        Else
-                            myForm.lblScannedDeviceCount.Text = CStr(myForm.dgvSipPhone.Rows.Count) & " unit(s)"
-
-                        End If
-
                         If myForm.dgvSipPhone.Rows.Count > 0 Then
                             ' Scrolls the grid to the newest phone so discovery progress stays in
                             ' view.
@@ -166,6 +155,17 @@ Partial Public Class clsCfgThread
                                 ' the selected total.
                                 myForm.dgvSipPhone.Rows.Item(myForm.dgvSipPhone.Rows.Count - 1).Selected = False
                             End If
+
+                        End If
+
+                        ' The label shows selected and total counts, for example 2 selected of 10
+                        ' rows gives "2/10 unit(s)". It is refreshed only when a row is added, not
+                        ' when a row is updated.
+                        If myForm.dgvSipPhone.SelectedRows.Count > 0 Then
+                            myForm.lblScannedDeviceCount.Text = CStr(myForm.dgvSipPhone.SelectedRows.Count) & "/" & CStr(myForm.dgvSipPhone.Rows.Count) & " unit(s)"
+
+                        Else
+                            myForm.lblScannedDeviceCount.Text = CStr(myForm.dgvSipPhone.Rows.Count) & " unit(s)"
 
                         End If
 
