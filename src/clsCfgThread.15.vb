@@ -184,7 +184,7 @@ Partial Public Class clsCfgThread
         Dim bResult As Boolean = False
         For i = 0 To aszCfgNameInDevice.Length - 1
             'device return lower case "static_o1.cfg" vs source "Static_O1.cfg"
-            If InStr(aszCfgNameInDevice(i).ToLower, szCfgName.ToLower) > 0 Then
+            If aszCfgNameInDevice(i).Trim.ToLower = szCfgName.ToLower Then
                 bResult = True
                 Exit For
             End If
@@ -223,10 +223,9 @@ Partial Public Class clsCfgThread
             ' Source entries are "cfgname/field", and only the part before the first "/" is used.
             aszSourceTemp = aszSourceName(i).Split("/")
 
-            ' The history is a comma-joined string searched by substring, so a name is skipped
-            ' when its ".cfg" form already appears inside the history text. First-seen order is
-            ' kept.
-            If InStr(szHistorystring, aszSourceTemp(0) & ".cfg") Then
+            ' The history is a comma-joined string, and a name is skipped when its ".cfg" form
+            ' already stands in it between commas. First-seen order is kept.
+            If InStr(szHistorystring & ",", "," & aszSourceTemp(0) & ".cfg,") Then
                 'Already append, do nothing.
             Else
                 ReDim Preserve szUniqueCfgName(iAppendIndex)
@@ -269,7 +268,7 @@ Partial Public Class clsCfgThread
                         ' output are skipped and never parsed as fields.
                         For cfg_index = 1 To aszCfgCatCommand.Length - 2
                             If InStr(aszCfgCatCommand(cfg_index), "=") > 0 Then
-                                aszTempCfg = Split(aszCfgCatCommand(cfg_index), "=")
+                                aszTempCfg = Split(aszCfgCatCommand(cfg_index), "=", 2)
                                 'Avoid duplicated field name.
                                 If Not dictDeviceFieldNameToParams.ContainsKey(aszTempCfg(0)) Then
                                     dictDeviceFieldNameToParams.Add(aszTempCfg(0), aszTempCfg(1))
@@ -385,10 +384,10 @@ TASK_OK_EDIT_PAGE:
         ' Serialises access to the global default-value arrays across worker threads.
         SyncLock g_oReturnCfgDefaultLineContent
             For i = 0 To g_aszExcelDefaultCfgToFieldName.Length - 1
-                ' Entries are "cfgname/fieldname", matched by substring on the cfg name without
-                ' ".cfg". The output arrays grow by one for each match. When nothing matches, they
+                ' Entries are "cfgname/fieldname", matched on the cfg name without ".cfg" before
+                ' the slash. The output arrays grow by one for each match. When nothing matches, they
                 ' stay as the caller passed them, and callers treat Nothing as a failure.
-                If InStr(g_aszExcelDefaultCfgToFieldName(i), szDeviceCfgFileNameWithoutCFG) > 0 Then
+                If g_aszExcelDefaultCfgToFieldName(i).StartsWith(szDeviceCfgFileNameWithoutCFG & "/") Then
                     aszTemp = g_aszExcelDefaultCfgToFieldName(i).Split("/")
                     ReDim Preserve szFieldName(iCount)
                     ReDim Preserve szParams(iCount)
