@@ -154,6 +154,7 @@ Partial Public Class clsCfgThread
 				Next
 			Else
 				oDataLog.OperationLog(szCurrentThreadPhoneKey, "search handset thru telnet.")
+				oLoginInfo = oSIPSocket.GetPasswordFunc(oCurrentPhone.m_eModelSeries)
 				' Up to 6 telnet attempts, 500 ms apart. The socket is closed after each failure,
 				' so the next attempt connects from scratch.
 				For iCounter = 0 To 5
