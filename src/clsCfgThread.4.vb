@@ -521,7 +521,8 @@ PostExecute:
     Private Function ReadCfgContent(ByVal szFilePath As String, ByVal szCfgName As String, ByRef dictCfgNameToContent As Dictionary(Of String, Dictionary(Of Integer, String))) As ErrorCode
         ' Loads one file into a map of line index to line text and adds it under szCfgName. The
         ' text is split on LF only, so lines from CRLF files keep their trailing CR. Any error,
-        ' including a name already in the dictionary, is shown in a message box and not rethrown.
+        ' including a name already in the dictionary, is shown in a message box and returned as
+        ' FileCannotAccess.
         Dim eRet As ErrorCode
         Dim myReader As StreamReader
         Dim aszContents As String() = Nothing
@@ -539,8 +540,10 @@ PostExecute:
                 dictCount2ContentSingleCfg.Add(i, aszContents(i))
             Next
             dictCfgNameToContent.Add(szCfgName, dictCount2ContentSingleCfg)
+            eRet = ErrorCode.Ok
         Catch ex As Exception
             DoShowMsgBox(ex.Message, MessageBoxButtons.OK)
+            eRet = ErrorCode.FileCannotAccess
         End Try
 
         Return eRet
@@ -624,10 +627,9 @@ PostExecute:
             If aszCfgContent(i).IndexOf("/*") >= 0 Then
                 Continue For
             End If
-            If aszCfgContent(i).IndexOf(szMasterCfgCfgName) > -1 Then
+            If aszCfgContent(i).StartsWith(szMasterCfgCfgName & ".", StringComparison.Ordinal) Then
                 aszSplits = aszCfgContent(i).Split(aszSplitDot, StringSplitOptions.None)
-                ' Trim also removes the CR left by splitting CRLF text on LF. A matching line
-                ' without ".cfg." has no second element and throws here.
+                ' Trim also removes the CR left by splitting CRLF text on LF.
                 dictCountWithFieldParams.Add(iCount, aszSplits(1).Trim)
                 iCount = iCount + 1
             End If
