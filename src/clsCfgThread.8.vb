@@ -287,6 +287,7 @@ Partial Public Class clsCfgThread
                 ' firmware read.
                 For j = 0 To g_iWebRequestReTry
                     If g_bStopRequest Then
+                        oSipPhone.m_eErrorCode = ErrorCode.StopRequest
                         GoTo SetResult
                     End If
                     If j > 0 Then
@@ -511,6 +512,7 @@ SetResult:
 
         Do
             tmStart = Now
+            oSipPhone = Nothing
 
             SyncLock g_oPingLock
                 ' The index is raised before the lookup, under g_oPingLock, so each thread gets a
