@@ -11,6 +11,8 @@ Imports System.Net.Sockets
 ''' </summary>
 Public Class clsDataLog
 
+    Private Shared ReadOnly m_oWriteSystemLogLock As New Object
+
 #Region "Write Log"
 
     ''****************************************************************
@@ -260,31 +262,33 @@ Public Class clsDataLog
         Dim sFullName As String
         Dim swLogWriter As StreamWriter
 
-        ' One file per day in the system log folder. Unlike the other writers, this one takes no
-        ' lock.
+        ' One file per day in the system log folder. This one uses its own lock, separate from
+        ' the other writers.
         sFullName = g_szSystemLogFolderPath + "\" + Now.ToString("yyyyMMdd") + ".txt"
-        Try
-            If Dir(g_szSystemLogFolderPath, FileAttribute.Directory) = "" Then
-                MkDir(g_szSystemLogFolderPath)
-            End If
+        SyncLock (m_oWriteSystemLogLock)
+            Try
+                If Dir(g_szSystemLogFolderPath, FileAttribute.Directory) = "" Then
+                    MkDir(g_szSystemLogFolderPath)
+                End If
 
-            swLogWriter = New StreamWriter(sFullName, True)
-            ' If szLogName is Nothing, ToString throws here, and the catch turns that into
-            ' SystemLogError.
-            swLogWriter.WriteLine("Log Name: " + szLogName.ToString)
-            swLogWriter.WriteLine("Log Time: " + Format(Now, "HH:mm:ss"))
-            swLogWriter.WriteLine("Details:")
-            swLogWriter.WriteLine(szTextLog)
-            ' Two blank lines separate each entry from the next.
-            swLogWriter.WriteLine("")
-            swLogWriter.WriteLine("")
+                swLogWriter = New StreamWriter(sFullName, True)
+                ' If szLogName is Nothing, ToString throws here, and the catch turns that into
+                ' SystemLogError.
+                swLogWriter.WriteLine("Log Name: " + szLogName.ToString)
+                swLogWriter.WriteLine("Log Time: " + Format(Now, "HH:mm:ss"))
+                swLogWriter.WriteLine("Details:")
+                swLogWriter.WriteLine(szTextLog)
+                ' Two blank lines separate each entry from the next.
+                swLogWriter.WriteLine("")
+                swLogWriter.WriteLine("")
 
-            swLogWriter.Close()
+                swLogWriter.Close()
 
-            Return ErrorCode.Ok
-        Catch oException As Exception
-            Return ErrorCode.SystemLogError
-        End Try
+                Return ErrorCode.Ok
+            Catch oException As Exception
+                Return ErrorCode.SystemLogError
+            End Try
+        End SyncLock
     End Function
 
 #End Region
