@@ -53,8 +53,10 @@ Public Class clsEmailAlert
         ' Catch lets control reach the end of the function.
         g_bSendEmailThreadEnd = False
 
+        Dim mail As New MailMessage()
+        Dim SMTPserver As SmtpClient = Nothing
+
         Try
-            Dim mail As New MailMessage()
             ' szEmailUserName is used only as the display name here, while the SMTP login uses
             ' szEmailFrom. A malformed sender address throws and is reported as a failure.
             Dim EmailFrom As New MailAddress(szEmailFrom, szEmailUserName)
@@ -76,7 +78,7 @@ Public Class clsEmailAlert
             Next
 
             mail.Subject = szEmailSubject
-            mail.Body = "Monitoring report"
+            mail.Body = szEmailBody
             mail.Priority = MailPriority.High
 
             ' An empty name sends the mail without an attachment. The test mail always passes "".
@@ -87,7 +89,7 @@ Public Class clsEmailAlert
                 mail.Attachments.Add(oAttachFile)
             End If
 
-            Dim SMTPserver As New SmtpClient(szEmailSmtpServer, iEmailSmtpPort)
+            SMTPserver = New SmtpClient(szEmailSmtpServer, iEmailSmtpPort)
 
             ' The sender address doubles as the SMTP login name, so the account must accept its
             ' full address as the user name.
@@ -97,8 +99,6 @@ Public Class clsEmailAlert
             ' implicit-TLS mode. When this is True, the port given must accept STARTTLS.
             SMTPserver.EnableSsl = bRequireSSL
             SMTPserver.Send(mail)
-            ' Disposing the message also disposes its attachments, which releases the report file.
-            mail.Dispose()
             EmailFrom = Nothing
 
             ' Assigning to the function name sets the return value without leaving, so the flag
@@ -110,6 +110,12 @@ Public Class clsEmailAlert
             ' this text to the system log.
             szErrorMsg = ms.ToString()
             SendEmail = ErrorCode.SendEmailAlertFail
+        Finally
+            ' Disposing the message also disposes its attachments, which releases the report file.
+            mail.Dispose()
+            If (SMTPserver IsNot Nothing) Then
+                SMTPserver.Dispose()
+            End If
         End Try
 
         g_bSendEmailThreadEnd = True
@@ -452,6 +458,16 @@ Public Class clsEmailAlert
             myForm.Invoke(New m_delTestMailButtonEnable(AddressOf DoTestMailButtonEnable))
         Else
             myForm.txtLoadCfgFilePath.ReadOnly = False
+        End If
+        If (myForm.txtLoadCfgFolderPath.InvokeRequired = True) Then
+            myForm.Invoke(New m_delTestMailButtonEnable(AddressOf DoTestMailButtonEnable))
+        Else
+            myForm.txtLoadCfgFolderPath.ReadOnly = False
+        End If
+        If (myForm.txtLoadSingleCfgFilePath.InvokeRequired = True) Then
+            myForm.Invoke(New m_delTestMailButtonEnable(AddressOf DoTestMailButtonEnable))
+        Else
+            myForm.txtLoadSingleCfgFilePath.ReadOnly = False
         End If
         If (myForm.txtUpdateCfgName.InvokeRequired = True) Then
             myForm.Invoke(New m_delTestMailButtonEnable(AddressOf DoTestMailButtonEnable))
