@@ -78,7 +78,7 @@ Partial Public Class clsFirmwareThread
                 szHsRoomNumber = szHsRoomNumber.Replace(Chr(&HD), "")
                 szHsRoomNumber = szHsRoomNumber.Replace("<td>", "")
                 szHsRoomNumber = szHsRoomNumber.Replace("</td>", "")
-                szHssStatus = szResult(i + 7)
+                szHssStatus = szResult(i + 7).Replace(Chr(&HD), "").Replace("<td>", "").Replace("</td>", "").Trim()
                 ' The match is exact and case-sensitive. Any other state adds the room to neither
                 ' list, and both lists are appended to without being cleared, so the caller owns
                 ' their contents.
@@ -108,7 +108,7 @@ Partial Public Class clsFirmwareThread
                 szHsRoomNumber = szHsRoomNumber.Replace(Chr(&HD), "")
                 szHsRoomNumber = szHsRoomNumber.Replace("<td>", "")
                 szHsRoomNumber = szHsRoomNumber.Replace("</td>", "")
-                szHssStatus = szResult(i + 7)
+                szHssStatus = szResult(i + 7).Replace(Chr(&HD), "").Replace("<td>", "").Replace("</td>", "").Trim()
                 If (szHssStatus = "Synchronized") Then
                     alInRangeHsList.Add(szHsRoomNumber.Trim)
                 ElseIf (szHssStatus = "Out Of Range") Then
@@ -135,7 +135,7 @@ Partial Public Class clsFirmwareThread
                 szHsRoomNumber = szHsRoomNumber.Replace(Chr(&HD), "")
                 szHsRoomNumber = szHsRoomNumber.Replace("<td>", "")
                 szHsRoomNumber = szHsRoomNumber.Replace("</td>", "")
-                szHssStatus = szResult(i + 7)
+                szHssStatus = szResult(i + 7).Replace(Chr(&HD), "").Replace("<td>", "").Replace("</td>", "").Trim()
                 If (szHssStatus = "Synchronized") Then
                     alInRangeHsList.Add(szHsRoomNumber.Trim)
                 ElseIf (szHssStatus = "Out Of Range") Then
@@ -162,7 +162,7 @@ Partial Public Class clsFirmwareThread
                 szHsRoomNumber = szHsRoomNumber.Replace(Chr(&HD), "")
                 szHsRoomNumber = szHsRoomNumber.Replace("<td>", "")
                 szHsRoomNumber = szHsRoomNumber.Replace("</td>", "")
-                szHssStatus = szResult(i + 7)
+                szHssStatus = szResult(i + 7).Replace(Chr(&HD), "").Replace("<td>", "").Replace("</td>", "").Trim()
                 If (szHssStatus = "Synchronized") Then
                     alInRangeHsList.Add(szHsRoomNumber.Trim)
                 ElseIf (szHssStatus = "Out Of Range") Then
