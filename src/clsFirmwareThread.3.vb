@@ -402,7 +402,10 @@ Partial Public Class clsFirmwareThread
                         End If
                     Next
 
-                    szRegisterInfo = szResponseResult.Substring(InStr(szResponseResult, "function initSIPAccount2()"), InStr(szResponseResult, "function CheckSIPAccount2Eraseable()") - 1)
+                    Dim iAccount2Start As Integer = InStr(szResponseResult, "function initSIPAccount2()")
+                    Dim iAccount2End As Integer = InStr(szResponseResult, "function CheckSIPAccount2Eraseable()") - 1
+                    If iAccount2End < iAccount2Start Then iAccount2End = szResponseResult.Length
+                    szRegisterInfo = szResponseResult.Substring(iAccount2Start, iAccount2End - iAccount2Start)
                     szTempArray2 = szRegisterInfo.Split(Chr(59))
                     For index = 0 To szTempArray2.Length - 1
                         If (InStr(szTempArray2(index), "document.getElementById") > 0 And
