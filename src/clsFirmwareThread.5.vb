@@ -31,6 +31,7 @@ Partial Public Class clsFirmwareThread
         Dim oDataStream As Stream = Nothing
         Dim oReturnDataStream As Stream = Nothing
         Dim szUrl As String = ""
+        Dim oFileStream As FileStream = Nothing
         Dim lStartDataBinary() As Byte = Nothing
         Dim lClosingDataBinary() As Byte = Nothing
         Dim lData(1024) As Byte
@@ -58,7 +59,7 @@ Partial Public Class clsFirmwareThread
             oRequest.Headers.Add(HttpRequestHeader.AcceptLanguage, "en-us")
             oRequest.ContentType = "multipart/form-data; boundary=" & szBoundary
             oRequest.Headers.Add("UA-CPU", "x86")
-            oRequest.Headers.Add(HttpRequestHeader.AcceptEncoding, "gzip, deflate")
+            oRequest.AutomaticDecompression = DecompressionMethods.GZip Or DecompressionMethods.Deflate
             oRequest.UserAgent = "Mozilla/4.0 (compatible; MSIE 7.0; Windows NT 5.1; GTB7.3; Mozilla/4.0 (compatible; MSIE 6.0; Windows NT 5.1; SV1) ; .NET CLR 1.1.4322; .NET CLR 2.0.50727; .NET CLR 3.0.04506.648; .NET CLR 3.5.21022; .NET CLR 3.0.4506.2152; .NET CLR 3.5.30729)"
             oRequest.KeepAlive = True
             oRequest.Timeout = modGlobal.g_iWebFileUploadMillisecondsTimeout
@@ -72,7 +73,7 @@ Partial Public Class clsFirmwareThread
             ' Send data-start
             oStringBuilder.AppendFormat("--" & szBoundary, "")
             oStringBuilder.AppendFormat(vbCrLf, "")
-            oStringBuilder.AppendFormat("Content-Disposition: form-data; name=""FirmwareFile""; filename=""" & szFilePath & """", "")
+            oStringBuilder.Append("Content-Disposition: form-data; name=""FirmwareFile""; filename=""" & szFilePath & """")
             oStringBuilder.AppendFormat(vbCrLf, "")
             oStringBuilder.AppendFormat("Content-Type: application/octet-stream", "")
             oStringBuilder.AppendFormat(vbCrLf, "")
@@ -80,7 +81,7 @@ Partial Public Class clsFirmwareThread
             lStartDataBinary = Encoding.ASCII.GetBytes(oStringBuilder.ToString)
 
             ' Send data.
-            Dim oFileStream As New FileStream(szFilePath, FileMode.Open, FileAccess.Read)
+            oFileStream = New FileStream(szFilePath, FileMode.Open, FileAccess.Read)
 
             ' Send data-end
             oClosingStringBuilder.AppendFormat(vbCrLf, "")
@@ -151,6 +152,17 @@ Partial Public Class clsFirmwareThread
                 nResultCode = ErrorCode.WebStateUnInitialized
             End If
             oDataLog.HtmlLog(szIpAddress, "ErrorMsg: " & szErrorString)
+            If (TypeOf ex Is WebException AndAlso Not CType(ex, WebException).Response Is Nothing) Then CType(ex, WebException).Response.Close()
+        Finally
+            If (Not oFileStream Is Nothing) Then
+                oFileStream.Close()
+            End If
+            If (Not oResponse Is Nothing) Then
+                oResponse.Close()
+            End If
+            If (Not oRequest Is Nothing) Then
+                oRequest.Abort()
+            End If
         End Try
 
         Return nResultCode
@@ -172,6 +184,7 @@ Partial Public Class clsFirmwareThread
         Dim oClosingStringBuilder As StringBuilder
         Dim oDataStream As Stream = Nothing
         Dim oReturnDataStream As Stream = Nothing
+        Dim oFileStream As FileStream = Nothing
         Dim lStartDataBinary() As Byte = Nothing
         Dim lClosingDataBinary() As Byte = Nothing
         Dim lData(1024) As Byte
@@ -192,7 +205,7 @@ Partial Public Class clsFirmwareThread
             oRequest.Referer = szProtocol & szIpAddress & "/servicing_firmware_manual.kl1"
             oRequest.Headers.Add(HttpRequestHeader.AcceptLanguage, "en-US,en;q=0.9")
             oRequest.ContentType = "multipart/form-data; boundary=" & szBoundary
-            oRequest.Headers.Add(HttpRequestHeader.AcceptEncoding, "gzip, deflate")
+            oRequest.AutomaticDecompression = DecompressionMethods.GZip Or DecompressionMethods.Deflate
             oRequest.UserAgent = "Mozilla/5.0 (Windows NT 6.3; Win64; x64) AppleWebKit/537.36 (KHTML, like Gecko) Chrome/66.0.3359.181 Safari/537.36"
             oRequest.KeepAlive = True
             oRequest.Timeout = modGlobal.g_iWebFileUploadMillisecondsTimeout
@@ -205,7 +218,7 @@ Partial Public Class clsFirmwareThread
             ' Send data-start
             oStringBuilder.AppendFormat("--" & szBoundary, "")
             oStringBuilder.AppendFormat(vbCrLf, "")
-            oStringBuilder.AppendFormat("Content-Disposition: form-data; name=""" & szContentDispositionName & """; filename=""" & szFileName & """", "")
+            oStringBuilder.Append("Content-Disposition: form-data; name=""" & szContentDispositionName & """; filename=""" & szFileName & """")
             oStringBuilder.AppendFormat(vbCrLf, "")
             oStringBuilder.AppendFormat("Content-Type: application/octet-stream", "")
             oStringBuilder.AppendFormat(vbCrLf, "")
@@ -213,7 +226,7 @@ Partial Public Class clsFirmwareThread
             lStartDataBinary = Encoding.ASCII.GetBytes(oStringBuilder.ToString)
 
             ' Send data.
-            Dim oFileStream As New FileStream(szFilePath, FileMode.Open, FileAccess.Read)
+            oFileStream = New FileStream(szFilePath, FileMode.Open, FileAccess.Read)
 
             ' Send data-end
             oClosingStringBuilder.AppendFormat(vbCrLf, "")
@@ -284,6 +297,17 @@ Partial Public Class clsFirmwareThread
                 nResultCode = ErrorCode.WebStateUnInitialized
             End If
             oDataLog.HtmlLog(szIpAddress, "ErrorMsg: " & szErrorString)
+            If (TypeOf ex Is WebException AndAlso Not CType(ex, WebException).Response Is Nothing) Then CType(ex, WebException).Response.Close()
+        Finally
+            If (Not oFileStream Is Nothing) Then
+                oFileStream.Close()
+            End If
+            If (Not oResponse Is Nothing) Then
+                oResponse.Close()
+            End If
+            If (Not oRequest Is Nothing) Then
+                oRequest.Abort()
+            End If
         End Try
 
         Return nResultCode
@@ -306,6 +330,7 @@ Partial Public Class clsFirmwareThread
         Dim oClosingStringBuilder As StringBuilder
         Dim oDataStream As Stream = Nothing
         Dim oReturnDataStream As Stream = Nothing
+        Dim oFileStream As FileStream = Nothing
         Dim lStartDataBinary() As Byte = Nothing
         Dim lClosingDataBinary() As Byte = Nothing
         Dim lData(1024) As Byte
@@ -323,7 +348,7 @@ Partial Public Class clsFirmwareThread
             oRequest.Referer = szProtocol & szIpAddress & "/servicing_provisioning.kl1"
             oRequest.Headers.Add(HttpRequestHeader.AcceptLanguage, "en-US,en;q=0.9")
             oRequest.ContentType = "multipart/form-data; boundary=" & szBoundary
-            oRequest.Headers.Add(HttpRequestHeader.AcceptEncoding, "gzip, deflate")
+            oRequest.AutomaticDecompression = DecompressionMethods.GZip Or DecompressionMethods.Deflate
             oRequest.UserAgent = "Mozilla/5.0 (Windows NT 6.3; Win64; x64) AppleWebKit/537.36 (KHTML, like Gecko) Chrome/67.0.3396.99 Safari/537.36"
             oRequest.KeepAlive = True
             oRequest.Timeout = modGlobal.g_iWebFileUploadMillisecondsTimeout
@@ -342,7 +367,7 @@ Partial Public Class clsFirmwareThread
             ' Send data-start
             oStringBuilder.AppendFormat("--" & szBoundary, "")
             oStringBuilder.AppendFormat(vbCrLf, "")
-            oStringBuilder.AppendFormat("Content-Disposition: form-data; name=""userfile""; filename=""" & szFileName & """", "")
+            oStringBuilder.Append("Content-Disposition: form-data; name=""userfile""; filename=""" & szFileName & """")
             oStringBuilder.AppendFormat(vbCrLf, "")
             oStringBuilder.AppendFormat("Content-Type: application/octet-stream", "")
             oStringBuilder.AppendFormat(vbCrLf, "")
@@ -350,7 +375,7 @@ Partial Public Class clsFirmwareThread
             lStartDataBinary = Encoding.ASCII.GetBytes(oStringBuilder.ToString)
 
             ' Send data.
-            Dim oFileStream As New FileStream(szFilePath, FileMode.Open, FileAccess.Read)
+            oFileStream = New FileStream(szFilePath, FileMode.Open, FileAccess.Read)
 
             ' Send data-end
             oClosingStringBuilder.AppendFormat(vbCrLf, "")
@@ -434,6 +459,14 @@ Partial Public Class clsFirmwareThread
                 nResultCode = ErrorCode.WebStateUnInitialized
             End If
             oDataLog.HtmlLog(szIpAddress, "ErrorMsg: " & szErrorString)
+        Finally
+            If (Not oFileStream Is Nothing) Then
+                oFileStream.Close()
+            End If
+            If (Not oResponse Is Nothing) Then
+                oDataStream.Close()
+                oResponse.Close()
+            End If
         End Try
 
         Return nResultCode
