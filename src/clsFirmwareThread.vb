@@ -680,15 +680,18 @@ Partial Public Class clsFirmwareThread
                     oDataLog.OperationLog(szSendName, "The device has the same base firmware version (" & szCurrentFirmwareVersion & "), no need to upgrade base firmware.")
 
                     ' And binds tighter than Or, so this reads as an LS device with handset update
-                    ' checked, or an LS device with remote MOH checked. Those go on to the stage
-                    ' where the extra uploads happen, and anything else ends this device here.
-                    If oPhoneInfo.m_eModelSeries = ModelSeries.LS_Series And myForm.chkEnableLsSeriesHsFirmwareUpdate.Checked Or oPhoneInfo.m_eModelSeries = ModelSeries.LS_Series And myForm.chkEnableLsSeriesRemoteMOH.Checked Then
+                    ' checked, an LS device with deskset update checked, or an LS device with remote
+                    ' MOH checked. Those go on to the stage where the extra uploads happen, and
+                    ' anything else ends this device here.
+                    If oPhoneInfo.m_eModelSeries = ModelSeries.LS_Series And myForm.chkEnableLsSeriesHsFirmwareUpdate.Checked Or oPhoneInfo.m_eModelSeries = ModelSeries.LS_Series And myForm.chkEnableLsSeriesDskFirmwareUpdate.Checked Or oPhoneInfo.m_eModelSeries = ModelSeries.LS_Series And myForm.chkEnableLsSeriesRemoteMOH.Checked Then
                         'Must to do web request
                         GoTo Phone_Firmware_Version_Already_Update
                     Else
-                        ' This jumps past Exit_ThreadProc. The grid keeps the "already" text,
-                        ' UpdateSipInfo is not called, and no blank lines are written to the logs
-                        ' for this device.
+                        ' This clears the scanning address, closes the Telnet session and jumps
+                        ' past Exit_ThreadProc. The grid keeps the "already" text, UpdateSipInfo is
+                        ' not called, and no blank lines are written to the logs for this device.
+                        myCfgThreadForm.ShowScanningIpClear(szSendName)
+                        oSipSocket.TcpClose()
                         GoTo NextDevice
                     End If
                 End If
