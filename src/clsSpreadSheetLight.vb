@@ -278,6 +278,7 @@ Public Class clsSpreadSheetLight
         Catch ex As Exception
             If ex.HResult = &H80070020 Then
                 szErrorMsg = "File is opened by other process"
+                Return ErrorCode.FileOpenByOtherProcess
             Else
                 szErrorMsg = ex.Message
                 Return ErrorCode.ReadExcelFail
@@ -295,10 +296,11 @@ Public Class clsSpreadSheetLight
     ''' <param name="szErrorMsg"></param>
     ''' <returns></returns>
     Public Function ReadExcelCfgParams(ByVal szMasterFilePath As String, ByVal szSpreadsheetName As String, aszExcelHeader() As String, ByVal szFieldNameKey As String, ByVal szKey As String, ByRef aszFieldParams() As String, ByRef szErrorMsg As String) As ErrorCode
-        ' Finds the first row, header row included, with any cell equal to szKey ignoring case. It
-        ' then returns that row's values for the columns named in aszExcelHeader. Result positions
-        ' match aszExcelHeader: a header missing from the sheet leaves its index unset, and
-        ' missing trailing headers make the array shorter.
+        ' Finds the first row, header row included, with any cell equal to szKey ignoring case, or
+        ' returns ReadExcelFail when no row has it. It then returns that row's values for the
+        ' columns named in aszExcelHeader. Result positions match aszExcelHeader: a header missing
+        ' from the sheet leaves its index unset, and missing trailing headers make the array
+        ' shorter.
         Dim iColIdx As Integer
         Dim iRowIdx As Integer
         Dim iStartRowIndex As Integer
@@ -327,6 +329,11 @@ Public Class clsSpreadSheetLight
                     Next
                     If iExtRowIdx > 0 Then Exit For
                 Next
+                If iExtRowIdx = 0 Then
+                    szErrorMsg = "Error: key '" & szKey & "' not exist."
+                    oMasterWorkBook.CloseWithoutSaving()
+                    Return ErrorCode.ReadExcelFail
+                End If
 
                 'webfield  value of extension row
                 For iColIdx = 1 To iEndColumnIndex
@@ -692,6 +699,7 @@ Public Class clsSpreadSheetLight
                 szErrorMsg = "File is opened by other process"
                 eErrorCode = ErrorCode.FileOpenByOtherProcess
             Else
+                szErrorMsg = ex.Message
                 eErrorCode = ErrorCode.ReadExcelFail
             End If
 
