@@ -37,6 +37,7 @@ Public Class frmConfigExportAndGenerate
     ''' finishes the run.
     ''' </summary>
     Private m_iGenerateThreadIndexCount As Integer
+    Private m_bCfgGenItemFailed As Boolean = False
     Private m_iCfgVersionNum As Integer
     Private m_bHaveMacColumn As Boolean
     Private m_bGenFilesInSingleFolder As Boolean = False
@@ -280,9 +281,7 @@ Public Class frmConfigExportAndGenerate
 
             ' The run folder name is the date as yyyyMMdd, an underscore and the version, e.g.
             ' "<yyyyMMdd>_7" for version 7.
-            Dim time As String = Date.Now.ToString("yyyy/MM/dd")
-            time = time.Replace(" ", "")
-            time = time.Replace("/", "")
+            Dim time As String = Date.Now.ToString("yyyyMMdd")
             m_szCfgGenerateFolderName = szFullCfgFolderPath & "\" & time & "_" & txtVersionNum.Text
 
             m_bCfgGenStopRequest = False
@@ -290,13 +289,18 @@ Public Class frmConfigExportAndGenerate
             ' Must be empty before ExcelUserSettingHeaderToParamByExtension adds keys from 0
             ' again.
             m_dictLinkListByExtension.Clear()
+            m_dictLinkListByMac.Clear()
             ' Both claim counters start at -1, so the first worker gets index 0.
             m_iSipAccount1UserNameIndex = -1
             m_iMacIndex = -1
             m_iGenerateThreadIndexCount = 0
+            m_bCfgGenItemFailed = False
             ' The version is fixed for the run. DoIncrementCfgVersionNum stores the next one only
             ' after a successful run.
-            m_iCfgVersionNum = CInt(txtVersionNum.Text)
+            If Not Integer.TryParse(txtVersionNum.Text, m_iCfgVersionNum) Then
+                MsgBox("Error: The version number is invalid.", MsgBoxStyle.Exclamation, g_szMsgBoxTitle)
+                Exit Sub
+            End If
             ' Captured here because chkExportToSingleFolder stays enabled during a run; workers
             ' read this copy, not the check box.
             m_bGenFilesInSingleFolder = chkExportToSingleFolder.Checked
@@ -528,6 +532,10 @@ LabelErrorProc:
         End If
 
         ''Read cfg file content
+        If szFullCfgFolderPath = "" Then
+            Call DoShowMsgBox("Please input the golden configuration folder for CTM and CL series.")
+            GoTo LabelGenerateMasterExcelError
+        End If
         Dim oCfgFileFullPath As IO.DirectoryInfo = New IO.DirectoryInfo(szFullCfgFolderPath)
         ' Only *.cfg files directly in the golden folder are read, not subfolders.
         aoCfgFileInfo = oCfgFileFullPath.GetFiles("*.cfg")
@@ -617,6 +625,7 @@ LabelGenerateMasterExcelError:
         Dim aszTempCfgFieldParam() As String = Nothing
         Dim aszFieldParams() As String = Nothing
         Dim i As Integer
+        Dim iCount As Integer = 0
 
         bRetrieveSucess = False
         ' These two files never go into the workbook: bRetrieveSucess stays False, so the caller
@@ -654,7 +663,7 @@ LabelGenerateMasterExcelError:
                 ' "#" lines add nothing.
                 If Not aszTempCfgFieldParam(i).StartsWith("#") Then
                     If (aszTempCfgFieldParam(i).IndexOf("=") > 0) Then
-                        aszFieldParams = aszTempCfgFieldParam(i).Split("=")
+                        aszFieldParams = aszTempCfgFieldParam(i).Split(New Char() {"="c}, 2)
 
                         ' Dots in the key become "_C46_". For example, "codec.4=x" in
                         ' audio_settings_1.cfg gives "audio_settings_1/codec_C46_4", a name in the
@@ -662,14 +671,16 @@ LabelGenerateMasterExcelError:
                         szTempCfgName = szDeviceCfgName.Replace(".cfg", "") & "/" & aszFieldParams(0).Replace(".", "_C46_")
                         szTempParams = aszFieldParams(1)
 
-                        ReDim Preserve aszDeviceCfgNameToFieldName(i)
-                        ReDim Preserve aszDeviceParams(i)
+                        ReDim Preserve aszDeviceCfgNameToFieldName(iCount)
+                        ReDim Preserve aszDeviceParams(iCount)
 
-                        aszDeviceCfgNameToFieldName(i) = szTempCfgName
-                        aszDeviceParams(i) = szTempParams
+                        aszDeviceCfgNameToFieldName(iCount) = szTempCfgName
+                        aszDeviceParams(iCount) = szTempParams
+                        iCount += 1
                     End If
                 End If
             Next
+            If iCount = 0 Then bRetrieveSucess = False
         End If
 LabelOk:
         Return Nothing
@@ -959,7 +970,9 @@ LabelOk:
         If m_icboOutputOption = 0 Then
             ' Combined mode builds both the extension and the MAC lists before any worker starts.
             eRet = ExcelUserSettingHeaderToParamByExtension(szFileName, dictAllPagesData, szErrorString)
-            eRet = ExcelUserSettingHeaderToParamByMac(szFileName, dictAllPagesData, szErrorString)
+            If eRet = ErrorCode.Ok Then
+                eRet = ExcelUserSettingHeaderToParamByMac(szFileName, dictAllPagesData, szErrorString)
+            End If
         ElseIf m_icboOutputOption = 2 Then 'extension
             eRet = ExcelUserSettingHeaderToParamByExtension(szFileName, dictAllPagesData, szErrorString)
         ElseIf m_icboOutputOption = 1 Then 'mac
@@ -1050,6 +1063,7 @@ LabelGenerateCfgError:
         ' wait on each other.
         SyncLock m_oExtensionNumLock
             m_iGenerateThreadIndexCount += 1
+            If bGenerateResult = False Then m_bCfgGenItemFailed = True
             If iTotalIndex = m_iGenerateThreadIndexCount Then
                 ' The per-key lists are emptied once every item has run.
                 m_dictLinkListByExtension.Clear()
@@ -1057,7 +1071,7 @@ LabelGenerateCfgError:
                 ' Success raises the version for the next run. A stop request or a failed result
                 ' deletes the dated run folder so partial output is not left behind; a failed
                 ' delete only shows a message.
-                If bGenerateResult = True And m_bCfgGenStopRequest = False Then
+                If m_bCfgGenItemFailed = False And m_bCfgGenStopRequest = False Then
                     ' A run stamped with version 7 leaves 8 in the text box and in the settings
                     ' file.
                     DoIncrementCfgVersionNum()
@@ -1158,7 +1172,7 @@ LabelGenerateCfgError:
                     ReDim Preserve aszExcelFieldName(iAryCount)
                     ReDim Preserve aszExcelFieldPrams(iAryCount)
 
-                    aszGolden1StrToArray = oLinkedListItem.Value.ToString.Split("=")
+                    aszGolden1StrToArray = oLinkedListItem.Value.ToString.Split(New Char() {"="c}, 2)
                     szUpdatedAccountNameInGoldenCfgFile = aszGolden1StrToArray(0)
                     szUpdatedParamsInGoldenCfgFile = aszGolden1StrToArray(1)
                     aszFoundedExcelParamsByGenerateMac = szUpdatedAccountNameInGoldenCfgFile.Split("/")
@@ -1206,7 +1220,7 @@ LabelGenerateCfgError:
         Else ''Ls series (aszSeries = ModelSeries.LS_Series.ToString)
             Dim dicExcelParamToData As Dictionary(Of String, String) = New Dictionary(Of String, String)
             While oLinkedListItem IsNot Nothing
-                aszGolden1StrToArray = oLinkedListItem.Value.ToString.Split("=")
+                aszGolden1StrToArray = oLinkedListItem.Value.ToString.Split(New Char() {"="c}, 2)
                 szUpdatedAccountNameInGoldenCfgFile = aszGolden1StrToArray(0)
                 szUpdatedParamsInGoldenCfgFile = aszGolden1StrToArray(1)
 
@@ -1329,7 +1343,7 @@ LabelRountinFinished:
 
                     ' Each item splits into sheet name, field name and value. For example,
                     ' "phone_settings/ring_tone=3" gives "phone_settings", "ring_tone" and "3".
-                    aszGolden1StrToArray = oLinkedListItem.Value.ToString.Split("=")
+                    aszGolden1StrToArray = oLinkedListItem.Value.ToString.Split(New Char() {"="c}, 2)
                     szUpdatedAccountNameInGoldenCfgFile = aszGolden1StrToArray(0)
                     szUpdatedParamsInGoldenCfgFile = aszGolden1StrToArray(1)
                     aszFoundedExcelParamsByGenerateExt = szUpdatedAccountNameInGoldenCfgFile.Split("/")
@@ -1390,7 +1404,7 @@ LabelRountinFinished:
         Else ''Ls series (aszSeries = ModelSeries.LS_Series.ToString)
             Dim dicExcelParamToData As Dictionary(Of String, String) = New Dictionary(Of String, String)
             While oLinkedListItem IsNot Nothing
-                aszGolden1StrToArray = oLinkedListItem.Value.ToString.Split("=")
+                aszGolden1StrToArray = oLinkedListItem.Value.ToString.Split(New Char() {"="c}, 2)
                 szUpdatedAccountNameInGoldenCfgFile = aszGolden1StrToArray(0)
                 szUpdatedParamsInGoldenCfgFile = aszGolden1StrToArray(1)
 
@@ -1488,7 +1502,7 @@ LabelRountinFinished:
                         oStreamWriter.Write(aszSourceFileCfgFieldParams(i) & vbLf)
                     End If
                 Else
-                    Dim aszSourceLine() As String = aszSourceFileCfgFieldParams(i).Split("=")
+                    Dim aszSourceLine() As String = aszSourceFileCfgFieldParams(i).Split(New Char() {"="c}, 2)
                     szCfgName = aszSourceLine(0).Trim
                     szNewFieldParams = aszSourceLine(1).Trim
 
@@ -1497,6 +1511,8 @@ LabelRountinFinished:
                         ' example, template x="old" with sheet value new gives x="new".
                         If szNewFieldParams.Substring(0, 1) = """" And szNewFieldParams.Substring(szNewFieldParams.Length - 1, 1) = """" Then
                             szNewFieldParams = """" & dictNewGoldenCfgFieldAndParams(szCfgName) & """"
+                        Else
+                            szNewFieldParams = dictNewGoldenCfgFieldAndParams(szCfgName)
                         End If
                         If Not i = aszSourceFileCfgFieldParams.Length - 1 Then
                             oStreamWriter.Write(szCfgName & "=" & szNewFieldParams & vbLf)
@@ -1515,6 +1531,7 @@ LabelRountinFinished:
                 ' A stop request ends the copy and returns StopRequest.
                 If m_bCfgGenStopRequest = True Then
                     eRet = ErrorCode.StopRequest
+                    oStreamWriter.Close()
                     GoTo LabelNoNeedToSave
                 End If
             Next
@@ -1523,6 +1540,7 @@ LabelRountinFinished:
             eRet = ErrorCode.Ok
         Catch ex As Exception
             Call DoShowMsgBox(ex.Message)
+            If oStreamWriter IsNot Nothing Then oStreamWriter.Close()
 
             eRet = ErrorCode.FileCannotAccess
         End Try
@@ -1624,13 +1642,14 @@ LabelGenerateFinished:
 
         Try
             oStreamWriter = New IO.StreamWriter(szFilePath)
-            ' The last element after the split is not copied back, so the file is expected to end
-            ' with a line feed. EditPhoneCfgTextFile always writes one; single-file output keeps
+            ' An empty last element after the split is not copied back, and a last line without a
+            ' line feed gets one. EditPhoneCfgTextFile always writes one; single-file output keeps
             ' the ending of its golden file.
-            For i = 0 To aszPhoneCfg.Length - 2
+            For i = 0 To aszPhoneCfg.Length - 1
+                If i = aszPhoneCfg.Length - 1 And aszPhoneCfg(i) = "" Then Exit For
                 ' The pattern may appear anywhere in the line, not only at its start.
                 If InStr(aszPhoneCfg(i), szCfgField) > 0 Then
-                    aszLinePhoneCfg = aszPhoneCfg(i).Split("=")
+                    aszLinePhoneCfg = aszPhoneCfg(i).Split(New Char() {"="c}, 2)
                     If Not Trim(aszLinePhoneCfg(1)) = "" Then
                         ' A quoted old value keeps its quotes, e.g. x = "old" becomes x = "new".
                         If aszLinePhoneCfg(1).Trim.Substring(0, 1) = """" And aszLinePhoneCfg(1).Trim.Substring(aszLinePhoneCfg(1).Trim.Length - 1, 1) = """" Then
@@ -1719,8 +1738,10 @@ LabelFinished:
                     ' IndexOf above zero needs a non-empty key before "="; lines starting with "#"
                     ' are comments.
                     If (aszPhoneCfg(i).IndexOf("=") > 0) And Not aszPhoneCfg(i).StartsWith("#") Then
-                        aszLinePhoneCfgFieldAndParam = aszPhoneCfg(i).Split("=")
-                        dictCurrentCfgTxtFieldAndParams.Add(aszLinePhoneCfgFieldAndParam(0).Trim, aszLinePhoneCfgFieldAndParam(1).Trim)
+                        aszLinePhoneCfgFieldAndParam = aszPhoneCfg(i).Split(New Char() {"="c}, 2)
+                        If Not dictCurrentCfgTxtFieldAndParams.ContainsKey(aszLinePhoneCfgFieldAndParam(0).Trim) Then
+                            dictCurrentCfgTxtFieldAndParams.Add(aszLinePhoneCfgFieldAndParam(0).Trim, aszLinePhoneCfgFieldAndParam(1).Trim)
+                        End If
                     End If
                 End If
             Next
@@ -2028,7 +2049,7 @@ LabelFinished:
         objReader = My.Computer.FileSystem.OpenTextFileReader(szFilePath)
         Do
             sLine = objReader.ReadLine()
-            If (sLine <> "") AndAlso (sLine.IndexOf("/*") = -1 Or sLine.IndexOf("//") = -1 Or sLine.IndexOf("'") = -1) Then
+            If (sLine <> "") AndAlso Not (sLine.TrimStart.StartsWith("/*") Or sLine.TrimStart.StartsWith("//") Or sLine.TrimStart.StartsWith("'")) Then
                 ' The key text may appear anywhere in the line.
                 If sLine.IndexOf("appl_version_log.cfg.ModelNumber=") > -1 Then
                     bModelNumberFound = True
@@ -2068,7 +2089,7 @@ LabelFinished:
         objReader = My.Computer.FileSystem.OpenTextFileReader(szFilePath)
         Do
             sLine = objReader.ReadLine()
-            If (sLine <> "") AndAlso (sLine.IndexOf("/*") = -1 Or sLine.IndexOf("//") = -1 Or sLine.IndexOf("'") = -1) Then
+            If (sLine <> "") AndAlso Not (sLine.TrimStart.StartsWith("/*") Or sLine.TrimStart.StartsWith("//") Or sLine.TrimStart.StartsWith("'")) Then
                 If sLine.IndexOf("sip_account.1.label") > -1 Then
                     bLabelFound = True
                 ElseIf sLine.IndexOf("sip_account.1.dial_plan") > -1 Then
