@@ -381,7 +381,7 @@ Error_CfgProcess:
                 ReDim Preserve szExcelfieldName(iLinkListItemCnt)
                 ReDim Preserve szExcelFieldParams(iLinkListItemCnt)
                 ' szFieldName receives the "cfg/field" part and szCfgName receives the value.
-                szDictItem = ItemOperation.Value.ToString().Split("="c)
+                szDictItem = ItemOperation.Value.ToString().Split(New Char() {"="c}, 2)
                 szFieldName = szDictItem(0)
                 szCfgName = szDictItem(1)
                 szFieldNameAndParams = szFieldName.Split("/"c)
@@ -393,7 +393,7 @@ Error_CfgProcess:
             End While
             If Not m_bCfgGenStopRequest Then
                 g_oCfgThread.UnifyExcelCfgName(szExcelCfgName, aszGenUniqueExcelCfgName)
-                If szSipAccount1UserName <> "" Or (m_bCfgGenStopRequest = False) Then
+                If szSipAccount1UserName <> "" And (m_bCfgGenStopRequest = False) Then
                     If Not m_bCfgGenStopRequest Then
                         iErrorCode = CreateConfigFile(szMasterFilePath, szOutputDirectory, szExcelCfgName, szExcelfieldName, _
                                                       szExcelFieldParams, aszGenUniqueExcelCfgName, szSipAccount1UserName)
@@ -476,7 +476,11 @@ Error_CfgProcess:
                     ' The DefaultValues entry for the same "cfg/field" decides quoting. If that
                     ' entry starts with a double quote, the value is written in quotes, so 201
                     ' becomes "201". Every field in the master sheet needs a DefaultValues entry
-                    ' under this key, and there is no fallback when it is absent.
+                    ' under this key. An absent entry ends this file with ReadExcelFail.
+                    If Not m_dictDefaultCfgNameAndParams.ContainsKey(aszExcelCfgName(iHeaderCount) & "/" & aszExcelFieldName(iHeaderCount)) Then
+                        swCfgFile.Close()
+                        Return ErrorCode.ReadExcelFail
+                    End If
                     If (InStr(m_dictDefaultCfgNameAndParams(aszExcelCfgName(iHeaderCount) & "/" & aszExcelFieldName(iHeaderCount)), """") = 1) Then
                         szExcelFieldParams = """" & aszExcelFieldParams(iHeaderCount) & """"
                     Else
