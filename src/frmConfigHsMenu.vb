@@ -326,7 +326,7 @@ Public Class frmConfigHsMenu
 
             ' The values here are single node texts, not comma lists, so reloaded nodes are never
             ' bolded.
-            For iIndex1 = 1 To dictHsMenuConfig.Count - 1
+            For iIndex1 = 1 To dictHsMenuConfig.Count
                 If dictHsMenuConfig.ContainsKey("hs_menu" & iIndex1) Then
 
                     oMainSubNode = New TreeNode(dictHsMenuConfig("hs_menu" & iIndex1))
@@ -603,13 +603,13 @@ Public Class frmConfigHsMenu
     End Function
 
     Private Sub cmdLoadHsMenuFile_Click(sender As Object, e As EventArgs) Handles cmdLoadHsMenuFile.Click
-        objOpenHsMenuFileDialog.InitialDirectory = m_bHsMenuFile
+        objOpenHsMenuFileDialog.InitialDirectory = If(m_bHsMenuFile, Path.GetDirectoryName(objOpenHsMenuFileDialog.FileName), "")
         objOpenHsMenuFileDialog.Title = "Select a HS menu file"
         objOpenHsMenuFileDialog.Filter = "Text Documents (*.txt)|*.txt"
         objOpenHsMenuFileDialog.RestoreDirectory = True
         If objOpenHsMenuFileDialog.ShowDialog() = DialogResult.OK Then
             txtLoadHsMenuFilePath.Text = objOpenHsMenuFileDialog.FileName
-            m_bHsMenuFile = objOpenHsMenuFileDialog.RestoreDirectory
+            m_bHsMenuFile = True
         End If
     End Sub
 
@@ -695,12 +695,12 @@ Public Class frmConfigHsMenu
 
             ' Append file name for check item, and save the setting value.
             szSavedFileName = Now.ToString("yyyyMMddHHmmss", oCIintl) & ".txt"
-            If Not UpdateLinkupTable(szHsMenuSpecificName, szSavedFileName) Then
-                MsgBox("Update linked table fail.", MsgBoxStyle.OkOnly, g_szMsgBoxTitle)
-                Exit Sub
-            End If
             If Not SaveHsMenuSpecificSettingsFile(g_szHsCustomMenuConfigFolderPath & "\" & szSavedFileName, m_dictHsMenuConfigAllTagToName, m_dictHsMenuConfigCheckedSettings) Then
                 MsgBox("Save specific HS menu fail.", MsgBoxStyle.OkOnly, g_szMsgBoxTitle)
+                Exit Sub
+            End If
+            If Not UpdateLinkupTable(szHsMenuSpecificName, szSavedFileName) Then
+                MsgBox("Update linked table fail.", MsgBoxStyle.OkOnly, g_szMsgBoxTitle)
                 Exit Sub
             End If
 
@@ -749,7 +749,7 @@ Public Class frmConfigHsMenu
 
         Try
             ' Append mode, but the timestamped name is normally new, so the file starts empty.
-            Dim oWriter As New StreamWriter(szFilePath, True)
+            Using oWriter As New StreamWriter(szFilePath, True)
             Dim oKey As Object
             Dim szKey As String
             Dim dictLevel1_MenuValueToMenuIndex As Dictionary(Of String, Integer)
@@ -829,6 +829,7 @@ Public Class frmConfigHsMenu
 
             oWriter.Close()
             SaveHsMenuSpecificSettingsFile = True
+            End Using
         Catch ex As Exception
 
         End Try
@@ -886,6 +887,7 @@ Public Class frmConfigHsMenu
                     File.Delete(szTargetHsCustomMenuFilePath)
                 Catch ex As Exception
                     MsgBox("The HS menu config file cannot be accessed.", MsgBoxStyle.OkOnly, g_szMsgBoxTitle)
+                    Exit Sub
                 End Try
             End If
 
