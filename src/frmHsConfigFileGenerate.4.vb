@@ -73,6 +73,7 @@ Partial Public Class frmHsConfigFileGenerate
 
         m_dictHsMenuCustomTextPool.Clear()
         For i = 0 To dictSetting.Count - 1
+            ReDim szTextAry(6)
             For j = 1 To 6
                 If dictSetting.ContainsKey("text_" & i & ".lang_" & j) Then
                     If Not m_dictHsMenuCustomTextPool.ContainsKey(m_iTextPPoolIndexBase + i - 1) Then
@@ -217,7 +218,7 @@ Partial Public Class frmHsConfigFileGenerate
         ' The default call menu choices are tree tags, not menu names.
         enumKey = m_dictTreeTagToMenuName.Keys
         For Each szKey As String In enumKey
-            If szKey <> "Main Menu" Then
+            If szKey <> "menutree" Then
                 cboHsMenuDefaultCallMenu.Items.Add(szKey)
             End If
         Next
