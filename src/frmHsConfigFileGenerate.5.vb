@@ -247,7 +247,7 @@ Partial Public Class frmHsConfigFileGenerate
             cboConfigWallpaperIDCall.Items.Add(szId.ToString)
         Next
 
-        cboConfigWallpaperIDCall.SelectedIndex = cboConfigWallpaperIDNormal.Items.Count - 1
+        cboConfigWallpaperIDCall.SelectedIndex = cboConfigWallpaperIDCall.Items.Count - 1
 
         For iImagePoolIndex = 0 To dgvHsImageInfo.Rows.Count - 1
             cboConfigWallpaperIDCall.Items.Add(dgvHsImageInfo.Rows(iImagePoolIndex).Cells(1).Value)
