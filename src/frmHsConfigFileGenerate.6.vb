@@ -123,6 +123,10 @@ Partial Public Class frmHsConfigFileGenerate
             MsgBox("Please select a menu from the menu list.", , g_szMsgBoxTitle)
             Exit Sub
         End If
+        If TreeViewControl.SelectedNode.Parent Is Nothing Then
+            MsgBox("The root menu can't be removed.", , g_szMsgBoxTitle)
+            Exit Sub
+        End If
         ' The name is read before Remove because all later lookups go by name, not by node.
         szSelectedMenuName = TreeViewControl.SelectedNode.Text
         TreeViewControl.SelectedNode.Remove()
@@ -155,6 +159,9 @@ Partial Public Class frmHsConfigFileGenerate
             ' dropped.
             m_dictTreeTagToMenuName(aListKey(i)) = ""
             m_dictHsMenuNameToMenuInfo.Remove(aListValue(i))
+            If aListValue(i) <> "" AndAlso cboHsMenuDefaultCallMenu.SelectedItem = aListValue(i) Then
+                cboHsMenuDefaultCallMenu.SelectedIndex = 0
+            End If
         Next
 
         TreeViewControl.SelectedNode = TreeViewControl.Nodes(0)
