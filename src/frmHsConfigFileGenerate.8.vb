@@ -457,8 +457,10 @@ Partial Public Class frmHsConfigFileGenerate
                 ' ID takes 2 bytes, so 20 children fill the area, and a 21st makes CopyTo throw.
                 For Each iMenuChildHexID As Integer In Me.m_dictMenuHexIDToTreeTag.Keys
                     Dim szTreeTagNumberOnly As String = m_dictMenuHexIDToTreeTag(iMenuChildHexID)
-                    szTreeTagNumberOnly = szTreeTagNumberOnly.Replace(Me.m_dictMenuHexIDToTreeTag(iMenuHexID) & "_", "")
-                    If szTreeTagNumberOnly.IndexOf("_") < 0 And IsNumeric(szTreeTagNumberOnly) Then
+                    Dim szParentPrefix As String = Me.m_dictMenuHexIDToTreeTag(iMenuHexID) & "_"
+                    Dim bIsUnderParent As Boolean = szTreeTagNumberOnly.StartsWith(szParentPrefix, StringComparison.Ordinal)
+                    If bIsUnderParent Then szTreeTagNumberOnly = szTreeTagNumberOnly.Substring(szParentPrefix.Length)
+                    If bIsUnderParent And szTreeTagNumberOnly.IndexOf("_") < 0 And IsNumeric(szTreeTagNumberOnly) Then
                         System.BitConverter.GetBytes(Convert.ToUInt16(iMenuChildHexID)).CopyTo(MenuMapping, iPalcePoint1)
                         iPalcePoint1 = iPalcePoint1 + 2
                     End If
