@@ -54,9 +54,10 @@ Partial Public Class frmHsConfigFileGenerate
         ' single arguments.
         si.Arguments = "e """ + m_szFolderPath + "\config.raw"" """ + m_szFolderPath + "\config.zip"" -d12"
 
-        Process.Start(si) ' Starts the process and put output file into the code folder.
+        Dim oProc As Process = Process.Start(si) ' Starts the process and put output file into the code folder.
+        oProc.WaitForExit()
 
-        If File.Exists(m_szFolderPath + "\config.raw") Then
+        If oProc.ExitCode = 0 AndAlso File.Exists(m_szFolderPath + "\config.zip") Then
             Return True
         Else
             Return False
