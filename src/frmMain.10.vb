@@ -13,9 +13,9 @@ Partial Public Class frmMain
         ' turns the click into a stop request.
         If cmdStartChangeAllPwd_temp.Text = "Apply" Then
             If dgvShowIpRange.RowCount > 0 Then
-                ' Only the current row's selection is tested here, while the list below is built
-                ' from every selected row.
-                If dgvShowIpRange.CurrentRow.Selected = True Then
+                ' Any selected row lets the run go on, and the list below is built from every
+                ' selected row.
+                If dgvShowIpRange.SelectedRows.Count > 0 Then
                     If txtFirstPwd.Text = "" Or txtSecondPwd.Text = "" Then
                         MsgBox("New password cannot be blank.", MsgBoxStyle.Exclamation, g_szMsgBoxTitle)
                     ElseIf Not txtFirstPwd.Text = txtSecondPwd.Text Then
@@ -446,12 +446,14 @@ Partial Public Class frmMain
                 ' digits.
                 If txtPrintModulesMask.Text.Length = 4 Then
                     If Not txtSyslogServerIP.Text = "" Then
-                        ' Spaces are removed for the format check only; the text stored and sent
-                        ' below is txtSyslogServerIP.Text as typed.
+                        ' Spaces are removed before the format check, and a valid address is
+                        ' written back so the text stored and sent below has no spaces.
                         szPrintSyslogServerIP = txtSyslogServerIP.Text.Replace(" ", "")
                         If IpFormatCheck(szPrintSyslogServerIP) = False Then
                             bPrintLogParamVailed = False
                             MsgBox("Please enter the valid server IP.", MsgBoxStyle.OkOnly, g_szMsgBoxTitle)
+                        Else
+                            txtSyslogServerIP.Text = szPrintSyslogServerIP
                         End If
                     Else
                         bPrintLogParamVailed = False
