@@ -636,7 +636,7 @@ Partial Public Class frmMain
                 If cell.Visible = True Then
                     ' A case-insensitive substring match. Exit For adds each row only once, even
                     ' if several of its cells match.
-                    If cell.Value.ToString.ToLower().IndexOf(szKeyword.ToLower()) >= 0 Then
+                    If Convert.ToString(cell.Value).ToLower().IndexOf(szKeyword.ToLower()) >= 0 Then
                         arList.Add(cell.RowIndex)
                         Exit For
                     End If
