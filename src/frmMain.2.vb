@@ -8,7 +8,7 @@ Partial Public Class frmMain
         Dim szIPRangeConfigString() As String = Nothing
         Dim iTotalRowIndex As Integer = 0
         Dim oReadIpRangeConfig As StreamReader
-        Dim oWriteIpRangeConfig As StreamWriter
+        Dim oWriteIpRangeConfig As StreamWriter = Nothing
         Dim bIsSelected As Boolean
         Dim i As Integer
         Dim j As Integer
@@ -92,6 +92,9 @@ Partial Public Class frmMain
             oWriteIpRangeConfig.Close()
 
         Catch ex As Exception
+            If oWriteIpRangeConfig IsNot Nothing Then
+                oWriteIpRangeConfig.Close()
+            End If
             MsgBox("Error: Save IP range config fail!", MsgBoxStyle.Exclamation, g_szMsgBoxTitle)
             Return False
         End Try
@@ -127,7 +130,7 @@ Partial Public Class frmMain
             bCheckRange = False
 
             'if line is commented with ';' then ignore
-            If szString.StartsWith(";") = False And InStr(szString, "IPRange_") > 0 Then
+            If szString.StartsWith(";") = False And InStr(szString, "IPRange_") > 0 And InStr(szString, "=") > 0 Then
                 'remove all spaces
                 szString = szString.Replace(" ", "")
                 'split config value
