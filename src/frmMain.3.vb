@@ -548,7 +548,7 @@ Partial Public Class frmMain
         Dim oProcess As Process
         Try
             ' A missing executable gives the install message. Any exception raised while starting
-            ' it is swallowed with no message.
+            ' it is shown in a message box.
             If File.Exists(szExeName) Then
                 oProcess = New Process()
                 oProcess.StartInfo.FileName = szExeName
@@ -557,6 +557,7 @@ Partial Public Class frmMain
                 MsgBox("Please install CynoRel Syslog Server.", , g_szMsgBoxTitle)
             End If
         Catch ex As Exception
+            MsgBox("Unable to start CynoRel Syslog Server." & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, g_szMsgBoxTitle)
         End Try
     End Sub
 
