@@ -727,10 +727,10 @@ Partial Public Class frmMain
             ' the end address converts below the start, the loop runs zero times and aszIpElement
             ' comes back Nothing.
             For lLoopCount = 0 To CInt(lEndIpInLong - lStartIpInLong)
-                ReDim Preserve aszIpRangeElement(iCount)
                 szIp = ConvertLongToIp(lStartIpInLong + lLoopCount)
                 ' Addresses whose last part is "0" are left out; ones ending in "255" are kept.
                 If (szIp.Split("."))(3) <> "0" Then
+                    ReDim Preserve aszIpRangeElement(iCount)
                     aszIpRangeElement(iCount) = szIp ' (1st loop) Start IP assign first, after that all sequence IP assign accordingly
                     iCount = iCount + 1 '(Current ReDim Array Element index variable)
                 End If
