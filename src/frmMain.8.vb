@@ -41,12 +41,14 @@ Partial Public Class frmMain
 
     Public Sub UpdateSipFirmware(ByVal szKey As String, ByVal szStatus As String, ByVal szNewFirmware As String)
 
-        Dim objSyncTelnetPhone As clsSipPhone = g_dictSipPhone.Item(szKey)
-        g_dictSipPhone.Remove(szKey)
+        SyncLock g_oSipPhoneDictionaryLock
+            Dim objSyncTelnetPhone As clsSipPhone = g_dictSipPhone.Item(szKey)
+            g_dictSipPhone.Remove(szKey)
 
-        objSyncTelnetPhone.m_szStatus = szStatus
-        objSyncTelnetPhone.m_szFirmwareVersion = szNewFirmware
-        g_dictSipPhone.Add(szKey, objSyncTelnetPhone)
+            objSyncTelnetPhone.m_szStatus = szStatus
+            objSyncTelnetPhone.m_szFirmwareVersion = szNewFirmware
+            g_dictSipPhone.Add(szKey, objSyncTelnetPhone)
+        End SyncLock
 
     End Sub
 
@@ -108,7 +110,7 @@ Partial Public Class frmMain
                 Dim oDirObj As New DirectoryInfo(szFolderPath)
 
                 If oDirObj.Exists Then
-                    If Directory.GetFiles(g_szGoldenCtmClSeriesCfgFolderPath, "*.cfg").Length > 0 Then
+                    If Directory.GetFiles(szFolderPath, "*.cfg").Length > 0 Then
                         Return True
                     Else
                         szErrorMsg = "The folder for CTM and CL series does not contain any cfg files."
@@ -218,7 +220,7 @@ Partial Public Class frmMain
                     ' Matches szTarget as a substring, and the first such line wins. The value is
                     ' the untrimmed text between the first and second "=": "Key= Val" gives "
                     ' Val".
-                    If InStr(szLine, szTarget) > 0 Then
+                    If InStr(szLine, szTarget) > 0 AndAlso InStr(szLine, "=") > 0 Then
                         Dim aryParts As String() = szLine.Split("=")
                         szRet = aryParts(1)
                         Exit Do
@@ -321,8 +323,8 @@ Partial Public Class frmMain
 
     ''' <summary>
     ''' The run status is set to ManualScan up front. Both paths that start a scan leave through
-    ''' Exit Sub and keep it; every validation failure falls through to the reset to Idle at the
-    ''' end.
+    ''' Exit Sub and keep it; a cancelled login resets it to Idle before its Exit Sub, and every
+    ''' validation failure falls through to the reset to Idle at the end.
     ''' </summary>
     Private Sub cmdManualScanNow_Click(sender As Object, e As EventArgs) Handles cmdManualScanNow.Click
 
@@ -334,6 +336,7 @@ Partial Public Class frmMain
                 ' The login dialog appears only when neither series has an admin password yet.
                 If g_szLoginCtmClSeriesAdminPwd = "" And g_szLoginLSSeriesAdminPwd = "" Then
                     If g_frmEnterModelsLoginPwd.ShowDialog() = Windows.Forms.DialogResult.Cancel Then
+                        g_iToolRunTimeStatus = RunTimeMode.Idle
                         Exit Sub
                     End If
                 End If
