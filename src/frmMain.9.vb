@@ -147,17 +147,18 @@ Partial Public Class frmMain
                     g_bRequireSSL = False
                 End If
 
-                'If timeslot=0, it means no repeat scheduled scan required in later scheduled scan time. 
-                If txtTimeSlot.Text = "" Then
-                    'Remove the file inside the reg
-                    RemoveAutoRunAtStartup()
-                Else
-                    'Add the tool into Windows autoRun registry when starting next time
-                    'Then ,check the schedule scan clock
-                    CreateAutoRunAtStartup()
-                End If
-
             End If
+
+            'If timeslot=0, it means no repeat scheduled scan required in later scheduled scan time. 
+            If txtTimeSlot.Text = "" Then
+                'Remove the file inside the reg
+                RemoveAutoRunAtStartup()
+            Else
+                'Add the tool into Windows autoRun registry when starting next time
+                'Then ,check the schedule scan clock
+                CreateAutoRunAtStartup()
+            End If
+
             Return ErrorCode.Ok
         Else
             Return ErrorCode.FileNotExisted
@@ -174,8 +175,8 @@ Partial Public Class frmMain
             Dim oReg As RegistryKey
 
             oReg = Registry.CurrentUser.CreateSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run")
-            oReg.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run", True)
             oReg.SetValue(szReg, (g_szDataPath + "\" + szReg))
+            oReg.Close()
 
 
             Return True
@@ -196,8 +197,8 @@ Partial Public Class frmMain
             Dim oReg As RegistryKey
 
             oReg = Registry.CurrentUser.CreateSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run")
-            oReg.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run", True)
             oReg.DeleteValue(szReg, False)
+            oReg.Close()
 
 
             Return True
@@ -545,7 +546,7 @@ Partial Public Class frmMain
     End Function
 
     Public Function UIThreadMsgBox(szMsg As String, oButtons As MessageBoxButtons, szTitle As String) As DialogResult
-        MessageBox.Show(Me, szMsg, Me.Text, oButtons, MessageBoxIcon.Information)
+        Return MessageBox.Show(Me, szMsg, szTitle, oButtons, MessageBoxIcon.Information)
     End Function
 
     Public Sub UIThreadBalloonTip(iTimeout As Integer, szTitle As String, szText As String, oIcon As ToolTipIcon)
