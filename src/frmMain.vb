@@ -71,7 +71,7 @@ Partial Public Class frmMain
         Else
             If WindowState = FormWindowState.Minimized Then
                 ' Restore the form from minimized state.
-                WindowState = FormWindowState.Maximized
+                WindowState = g_oFormState
                 Me.Visible = True
                 objNotifyIcon.Visible = False
             Else
@@ -507,6 +507,9 @@ Partial Public Class frmMain
             If ConvertIpToLong(szStartIP) > ConvertIpToLong(szEndIP) Then
                 txtAddStartIp.Text = szEndIP
                 txtAddEndIp.Text = szStartIP
+            Else
+                txtAddStartIp.Text = szStartIP
+                txtAddEndIp.Text = szEndIP
             End If
 
             szStartIP = txtAddStartIp.Text
