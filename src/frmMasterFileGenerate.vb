@@ -33,8 +33,9 @@ Public Class frmMasterFileGenerate
         objOpenSourceFileDialog.InitialDirectory = "C:\"
         objOpenSourceFileDialog.Title = "Select a Source Excel File"
         objOpenSourceFileDialog.Filter = "All(*.*)|*.*"
-        objOpenSourceFileDialog.ShowDialog()
-        txtSourceExcelFilePath.Text = objOpenSourceFileDialog.FileName
+        If objOpenSourceFileDialog.ShowDialog() = DialogResult.OK Then
+            txtSourceExcelFilePath.Text = objOpenSourceFileDialog.FileName
+        End If
 
     End Sub
 
@@ -104,17 +105,6 @@ Public Class frmMasterFileGenerate
             GoTo EnableButtons
         End If
 
-        'Copy master file template to target folder. And update text 'DefaultValues$' data to target excel
-        Try
-            ' Overwrites any existing target before the source is read. If the read or write below
-            ' fails, the target is left holding the bare template.
-            File.Copy(g_szDataPath + "\SIP_Config_Parameter.xls", szTarget, True)
-        Catch ex As Exception
-            ' Every copy failure, whatever its cause, is reported with this in-use message.
-            MsgBox("Error: The process cannot access the file" + ControlChars.NewLine + "'" + szTarget + "' because it is being used by another process.")
-            GoTo EnableButtons
-        End Try
-
         ' The lock is a per-instance field, so it only keeps runs started from this form instance
         ' from overlapping. Other instances have their own lock.
         SyncLock oAccessExcelLock
@@ -124,6 +114,17 @@ Public Class frmMasterFileGenerate
                 MsgBox(String.Concat("Error: [", RetCode.ToString, "] Create master file fail."), MsgBoxStyle.OkOnly, g_szMsgBoxTitle)
                 GoTo EnableButtons
             End If
+
+            'Copy master file template to target folder. And update text 'DefaultValues$' data to target excel
+            Try
+                ' Overwrites any existing target only after the source has been read. If the write
+                ' below fails, the target is left holding the bare template.
+                File.Copy(g_szDataPath + "\SIP_Config_Parameter.xls", szTarget, True)
+            Catch ex As Exception
+                ' Every copy failure is reported with its own message.
+                MsgBox("Error: " + ex.Message)
+                GoTo EnableButtons
+            End Try
 
             ' Fills the target's "DefaultValues" sheet with the values and items just read from
             ' the source.
@@ -137,7 +138,11 @@ Public Class frmMasterFileGenerate
 EnableButtons:
         ' Skipped once the form is closing, so the worker does not invoke onto a closed form.
         If m_bFormClosed = False Then
-            DoMasterFileGenEnableButtonGUI()
+            Try
+                DoMasterFileGenEnableButtonGUI()
+            Catch ex As ObjectDisposedException
+            Catch ex As InvalidOperationException
+            End Try
         End If
     End Sub
 
