@@ -175,20 +175,20 @@ Public Class frmUserSettingGenerator
     Private Sub cmdRemoveHeader_Click(sender As Object, e As EventArgs) Handles cmdRemoveHeader.Click
         Dim iIndex As Integer
         ' line1_extension is kept as the main column of the sheet and cannot be sent back.
-        If lstNewHeaderList.SelectedItem = "line1_extension" Then 'Main column
-            MsgBox("Warning: '" & lstNewHeaderList.SelectedItem & "' is a main column of excel.", , g_szMsgBoxTitle)
+        If lstNewHeaderList.SelectedItems.Contains("line1_extension") Then 'Main column
+            MsgBox("Warning: 'line1_extension' is a main column of excel.", , g_szMsgBoxTitle)
             Return
         End If
         Dim aszSeletedItem(lstNewHeaderList.SelectedItems.Count - 1) As String
         For iIndex = 0 To lstNewHeaderList.SelectedItems.Count - 1
             aszSeletedItem(iIndex) = CStr(lstNewHeaderList.SelectedItems.Item(iIndex))
-            ' A header found as a value in the CTM/CL map goes back to the CTM/CL list, then the
-            ' LS map is tried, and anything else returns to the general list. Each target list is
-            ' re-sorted after the add.
-            If m_dictCtmClSettings.ContainsValue(aszSeletedItem(iIndex)) Then
+            ' A header found in the CTM/CL init map goes back to the CTM/CL list, then the LS
+            ' init map is tried, and anything else returns to the general list. Each target list
+            ' is re-sorted after the add.
+            If m_dictInitCtmClSettings.ContainsValue(aszSeletedItem(iIndex)) Then
                 lstCtmClHeaderList.Items.Add(aszSeletedItem(iIndex))
                 lstCtmClHeaderList.Sorted = True
-            ElseIf m_dictLsSettings.ContainsValue(aszSeletedItem(iIndex)) Then
+            ElseIf m_dictIntLsSettings.ContainsValue(aszSeletedItem(iIndex)) Then
                 lstLsHeaderList.Items.Add(aszSeletedItem(iIndex))
                 lstLsHeaderList.Sorted = True
             Else
@@ -308,6 +308,14 @@ FuncErrorEnd:
 
     Private Sub cmdClose_Click(sender As Object, e As EventArgs) Handles cmdClose.Click
         Me.Close()
+    End Sub
+
+    Private Sub frmUserSettingGenerator_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
+        ' As with the disabled Close button, the user cannot close the form while the worker
+        ' thread is still generating.
+        If e.CloseReason = CloseReason.UserClosing AndAlso m_tStartGenerateExcel IsNot Nothing AndAlso m_tStartGenerateExcel.IsAlive Then
+            e.Cancel = True
+        End If
     End Sub
     ''' <summary>
     ''' This toggles every command button and series option together, while a generation or
@@ -816,7 +824,8 @@ FuncErrorEnd:
     ''' <summary>
     ''' This resets the Excel column list to the seven default columns. It also returns to each
     ''' source list every initial item it no longer holds, so headers the user had added go back
-    ''' where they came from. Membership is tested by value, so each item is restored once.
+    ''' where they came from. Membership is tested by value, so each item is restored once. A
+    ''' default column that a removal put in the general list is taken out of it.
     ''' </summary>
     Private Sub ReloadListbox()
         ' Keyed by position only so it can be filled quickly. Lookups go through ContainsValue.
@@ -833,6 +842,9 @@ FuncErrorEnd:
         lstNewHeaderList.Items.Add("line2_extension")
         lstNewHeaderList.Items.Add("line2_authentication_password")
         '*load original list box
+        For iIndex = 0 To lstNewHeaderList.Items.Count - 1
+            lstOriginalHeaderList.Items.Remove(lstNewHeaderList.Items.Item(iIndex))
+        Next
         For iIndex = 0 To lstOriginalHeaderList.Items.Count - 1
             dictAlreadyAddedItem.Add(iIndex, CStr(lstOriginalHeaderList.Items.Item(iIndex)))
         Next
