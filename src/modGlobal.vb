@@ -1248,7 +1248,7 @@ ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Int
     ''' file does not exist.
     ''' </summary>
     Public Function SaveFileSetting(szFilePath As String, szTarget As String, szValue As String) As Boolean
-        Dim szContects() As String = Nothing
+        Dim szContects() As String = New String() {}
         Dim i As Integer = 0
         Dim aszParam() As String
         Dim j As Integer
@@ -1319,6 +1319,7 @@ ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Int
                         If InStr(szContects(j), "[General]") > 0 Then
                             stWriteFile.WriteLine(szContects(j))
                             stWriteFile.WriteLine(szTarget & "=" & szValue)
+                            bTargetfound = True
                         Else
                             stWriteFile.WriteLine(szContects(j))
                         End If
@@ -1326,7 +1327,6 @@ ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Int
                         stWriteFile.WriteLine(szContects(j))
                     End If
                 Next j
-                bTargetfound = True
                 stWriteFile.Close()
 
             End If
