@@ -253,7 +253,7 @@ Partial Public Class clsFirmwareThread
 			_request.Referer = szRefer
 			_request.Headers.Add(HttpRequestHeader.AcceptLanguage, "en-US,en;q=0.9")
 			_request.ContentType = "application/x-www-form-urlencoded; charset=UTF-8"
-			_request.Headers.Add(HttpRequestHeader.AcceptEncoding, "gzip, deflate, br")
+			_request.AutomaticDecompression = DecompressionMethods.GZip Or DecompressionMethods.Deflate
 			_request.UserAgent = "Mozilla/5.0 (Windows NT 6.3; Win64; x64) AppleWebKit/537.36 (KHTML, like Gecko) Chrome/66.0.3359.181 Safari/537.36"
 			_request.KeepAlive = True
 			_request.Timeout = g_iWebRequestMillisecondsTimeout
@@ -447,7 +447,7 @@ Partial Public Class clsFirmwareThread
 			oWebRequest.Accept = "application/xaml+xml, */*"
 			oWebRequest.Referer = szReferer
 			oWebRequest.Headers.Add(HttpRequestHeader.AcceptLanguage, "en-us")
-			oWebRequest.Headers.Add(HttpRequestHeader.AcceptEncoding, "gzip, deflate")
+			oWebRequest.AutomaticDecompression = DecompressionMethods.GZip Or DecompressionMethods.Deflate
 			oWebRequest.Headers.Add("UA-CPU", "x86")
 			oWebRequest.IfModifiedSince = szIfModifiedSince
 			oWebRequest.UserAgent = "Mozilla/4.0 (compatible; MSIE 7.0; Windows NT 5.1; GTB7.3; Mozilla/4.0 (compatible; MSIE 6.0; Windows NT 5.1; SV1) ; .NET CLR 1.1.4322; .NET CLR 2.0.50727; .NET CLR 3.0.04506.648; .NET CLR 3.5.21022; .NET CLR 3.0.4506.2152; .NET CLR 3.5.30729)"
@@ -528,7 +528,7 @@ Partial Public Class clsFirmwareThread
 			oWebRequest.Headers.Add(HttpRequestHeader.AcceptLanguage, "en-us")
 			oWebRequest.ContentType = "multipart/form-data; boundary=" & szBoundary
 			oWebRequest.Headers.Add("UA-CPU", "x86")
-			oWebRequest.Headers.Add(HttpRequestHeader.AcceptEncoding, "gzip, deflate")
+			oWebRequest.AutomaticDecompression = DecompressionMethods.GZip Or DecompressionMethods.Deflate
 			oWebRequest.UserAgent = "Mozilla/4.0 (compatible; MSIE 7.0; Windows NT 5.1; GTB7.3; Mozilla/4.0 (compatible; MSIE 6.0; Windows NT 5.1; SV1) ; .NET CLR 1.1.4322; .NET CLR 2.0.50727; .NET CLR 3.0.04506.648; .NET CLR 3.5.21022; .NET CLR 3.0.4506.2152; .NET CLR 3.5.30729)"
 			oWebRequest.KeepAlive = True
 			oWebRequest.Timeout = g_iWebRequestMillisecondsTimeout
