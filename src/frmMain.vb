@@ -358,7 +358,7 @@ Partial Public Class frmMain
             g_iToolRunTimeStatus = 1
 
             If dgvShowIpRange.Rows.Count > 0 Then
-                If dgvShowIpRange.CurrentRow.Selected = True Then
+                If dgvShowIpRange.SelectedRows.Count > 0 Then
                     ThreadPool.SetMaxThreads(g_iConcurrentThread, g_iConcurrentThread)
                     PrepareIpElementScan(1)
                 Else
@@ -526,7 +526,7 @@ Partial Public Class frmMain
 
     Private Sub cmdClearIpRange_Click(sender As Object, e As EventArgs) Handles cmdClearIpRange.Click
         If dgvShowIpRange.Rows.Count > 0 Then
-            If dgvShowIpRange.CurrentRow.Selected Then
+            If dgvShowIpRange.SelectedRows.Count > 0 Then
                 If MsgBox("Remove selected IP(s)?", MsgBoxStyle.YesNo, g_szMsgBoxTitle) = MsgBoxResult.Yes Then
                     Dim szStartIP As String
                     Dim szEndIP As String
