@@ -258,8 +258,8 @@ Partial Public Class frmMain
                 ' sent with a "0x" prefix, so "00FF" becomes "0x00FF".
                 If txtPrintModulesMask.Text.Length = 4 Then
                     If txtSyslogServerIP.Text <> "" Then
-                        ' The stripped copy is used only for the format check. The textbox text is
-                        ' what gets saved and sent.
+                        ' Spaces are removed before the format check, and a valid address is
+                        ' written back so the text saved and sent below has no spaces.
                         szPrintSyslogServer = txtSyslogServerIP.Text.Replace(" ", "") 'remove empty space
 
                         If IpFormatCheck(szPrintSyslogServer) = False Then
@@ -268,6 +268,7 @@ Partial Public Class frmMain
                             Exit Sub
                             '--------------
                         End If
+                        txtSyslogServerIP.Text = szPrintSyslogServer
                     Else
                         '---Show Msg---
                         MsgBox("Please enter the server IP in CTM and CL series.", MsgBoxStyle.OkOnly, g_szMsgBoxTitle)
@@ -298,6 +299,7 @@ Partial Public Class frmMain
                     Exit Sub
                     '--------------
                 End If
+                txtLsSeriesSyslogServerIP.Text = szLsSeriesPrintSyslogServer
             Else
                 '---Show Msg---
                 MsgBox("Please enter a server IP in CTM(Gen2) and LS series.", MsgBoxStyle.OkOnly, g_szMsgBoxTitle)
