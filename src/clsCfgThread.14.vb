@@ -303,6 +303,18 @@ Partial Public Class clsCfgThread
             myForm.txtLoadCfgFilePath.ReadOnly = False
         End If
 
+        If myForm.txtLoadCfgFolderPath.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.txtLoadCfgFolderPath.ReadOnly = False
+        End If
+
+        If myForm.txtLoadSingleCfgFilePath.InvokeRequired Then
+            myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
+        Else
+            myForm.txtLoadSingleCfgFilePath.ReadOnly = False
+        End If
+
         If myForm.txtUpdateCfgName.InvokeRequired Then
             myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
         Else
