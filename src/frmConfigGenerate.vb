@@ -69,8 +69,9 @@ Public Class frmConfigGenerate
             .InitialDirectory = "C:\"
             .Title = "Select a Master File"
             .Filter = "Excel (*.xlsx)|*.xlsx"
-            .ShowDialog()
-            txtCfgGenMasterFilePath.Text = .FileName
+            If .ShowDialog() = DialogResult.OK Then
+                txtCfgGenMasterFilePath.Text = .FileName
+            End If
         End With
     End Sub
 
@@ -335,7 +336,11 @@ Error_CfgProcess:
         Call RemoveOutputFolder(szOutputDirectory)
         MsgBox("Operation Stopped.", , g_szMsgBoxTitle)
         If Not m_bFormClosed Then
-            DoCfgGenEnableButtonGUI()
+            Try
+                DoCfgGenEnableButtonGUI()
+            Catch ex As ObjectDisposedException
+            Catch ex As InvalidOperationException
+            End Try
         End If
         g_iToolRunTimeStatus = 0
     End Sub
@@ -429,7 +434,11 @@ Error_CfgProcess:
                     MsgBox("Operation Stopped.", , g_szMsgBoxTitle)
                 End If
                 If Not m_bFormClosed Then
-                    DoCfgGenEnableButtonGUI()
+                    Try
+                        DoCfgGenEnableButtonGUI()
+                    Catch ex As ObjectDisposedException
+                    Catch ex As InvalidOperationException
+                    End Try
                 End If
                 g_iToolRunTimeStatus = 0
             End If
