@@ -276,6 +276,7 @@ Partial Public Class frmHsConfigFileGenerate
         Dim szErrorMsg As String = ""
         Dim szZipFilePath As String = m_szFolderPath & "\config.zip"
         Dim iWaitCount As Integer
+        Dim bPacked As Boolean = False
 
         ButtonControl(GeneratorState.GenerateFile)
 
@@ -307,13 +308,14 @@ Partial Public Class frmHsConfigFileGenerate
             GoTo EnableButtons
         End If
 
-        ' lzma.exe is not waited for, so an old config.zip is removed first and the new one is
-        ' awaited for about 5 seconds.
+        ' An old config.zip is removed first, so only a zip that lzma.exe wrote in this run, and
+        ' ended without an error, counts.
         Try
             If IO.File.Exists(szZipFilePath) Then
                 IO.File.Delete(szZipFilePath)
             End If
-            If PackFileIntoZip() Then
+            bPacked = PackFileIntoZip()
+            If bPacked Then
                 For iWaitCount = 0 To 10
                     If IO.File.Exists(szZipFilePath) Then
                         Exit For
@@ -325,7 +327,7 @@ Partial Public Class frmHsConfigFileGenerate
             szErrorMsg = vbNewLine & ex.Message
         End Try
 
-        If IO.File.Exists(szZipFilePath) Then
+        If bPacked AndAlso IO.File.Exists(szZipFilePath) Then
             MsgBox("Operation Finished." & vbNewLine & "File: [" & szZipFilePath & "] is created.", MsgBoxStyle.OkOnly, g_szMsgBoxTitle)
         Else
             MsgBox("Error: [" & ErrorCode.FileNotExisted.ToString & "] Pack config file fail." & szErrorMsg, MsgBoxStyle.OkOnly, g_szMsgBoxTitle)
