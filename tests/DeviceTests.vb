@@ -177,6 +177,18 @@ Public Class DeviceTests
     <Fact>
     Public Sub HandsetStatusMakesPhonesSearchTheirHandsets()
         RunRestartingJob(F.cmdHandsetStatus, "reboot \(handsets: (search|check status)\)", "Check the handset status of devices(s) success")
+        ' With the Telnet login method the CTM phone is restarted from its shell.
+        Discover(True, Ctm)
+        Dim iBefore As Integer = Count(PhoneLog(1), "reboot \(telnet\)")
+        Dim bWeb As Boolean = g_bIsWebLogin
+        g_bIsWebLogin = False
+        Try
+            RunJob(F.cmdHandsetStatus, 400, Ctm)
+        Finally
+            g_bIsWebLogin = bWeb
+        End Try
+        Assert.Equal("Check the handset status of devices(s) success", History(Ctm))
+        Assert.Equal(iBefore + 1, Count(PhoneLog(1), "reboot \(telnet\)"))
     End Sub
 
     <Fact>

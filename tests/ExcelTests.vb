@@ -72,6 +72,8 @@ Public Class ExcelTests
         aszValues = Nothing
         Assert.Equal(ErrorCode.Ok, g_SL.ReadExcelCfgParams(szPath, "CTM_CL_Series", {"hotel_user_setting/RoomNumber", "MacAddress"}, "SIP_account_1/user_name", "201", aszValues, szError))
         Assert.Equal({"Room 201", "00AABBCC0001"}, aszValues)
+        Assert.Equal(ErrorCode.ReadExcelFail, g_SL.ReadExcelCfgParams(szPath, "CTM_CL_Series", {"MacAddress"}, "SIP_account_1/user_name", "999", aszValues, szError))
+        Assert.Equal("Error: key '999' not exist.", szError)
         aszValues = Nothing
         ' The monitor's lookup of a key over every sheet; DefaultValues is no table and is skipped.
         Assert.Equal(ErrorCode.Ok, g_SL.ReadExcelParamsInAllSheet(szPath, "extension;roomnumber", aszValues, szError))

@@ -64,6 +64,25 @@ Public Class GeneratorTests
             Sub(oDialog)
                 AppFixture.OnUi(Sub()
                                     AppFixture.Tick(oDialog.chklstAllModels, "CTM-Series")
+                                    ' A removed default column is offered once again after a series switch.
+                                    oDialog.lstNewHeaderList.SelectedItem = "room_number"
+                                    oDialog.cmdRemoveHeader.PerformClick()
+                                    oDialog.optAllUserSettings.Checked = True
+                                    oDialog.optCtmClUserSettings.Checked = True
+                                End Sub)
+                Assert.DoesNotContain("room_number", AppFixture.OnUi(Function() oDialog.lstOriginalHeaderList.Items.Cast(Of String)().ToArray()))
+                Assert.Single(AppFixture.OnUi(Function() oDialog.lstNewHeaderList.Items.Cast(Of String)().Where(Function(h) h = "room_number").ToArray()))
+                ' A general column goes back to the general list.
+                AppFixture.OnUi(Sub()
+                                    oDialog.lstOriginalHeaderList.ClearSelected()
+                                    oDialog.lstOriginalHeaderList.SelectedItem = "MacAddress"
+                                    oDialog.cmdLoadHeader.PerformClick()
+                                    oDialog.lstNewHeaderList.SelectedItem = "MacAddress"
+                                    oDialog.cmdRemoveHeader.PerformClick()
+                                End Sub)
+                Assert.Equal({True, False}, AppFixture.OnUi(Function() {oDialog.lstOriginalHeaderList.Items.Contains("MacAddress"), oDialog.lstCtmClHeaderList.Items.Contains("MacAddress")}))
+                AppFixture.OnUi(Sub()
+                                    oDialog.lstOriginalHeaderList.ClearSelected()
                                     oDialog.lstOriginalHeaderList.SelectedItem = "MacAddress"
                                     oDialog.cmdLoadHeader.PerformClick()
                                     ' Up moves the chosen column one place left.
@@ -94,10 +113,10 @@ Public Class GeneratorTests
         If Directory.Exists(szGolden) Then Directory.Delete(szGolden, True)
         Directory.CreateDirectory(szGolden)
         File.WriteAllText(Path.Combine(szGolden, "phone_settings.cfg"), "ring_tone=1" & vbLf & "ConfigVersion=0" & vbLf & "ConfigPath=none" & vbLf & "FactoryDefaultModeEnable=1" & vbLf)
-        File.WriteAllText(Path.Combine(szGolden, "SIP_account_1.cfg"), "user_name=100" & vbLf & "display_name=""Guest""" & vbLf & "voicemail=*97" & vbLf)
+        File.WriteAllText(Path.Combine(szGolden, "SIP_account_1.cfg"), "user_name=100" & vbLf & "display_name=""Guest""" & vbLf & "voicemail=*97" & vbLf & "url=http://h/?x=1" & vbLf)
         File.WriteAllText(Path.Combine(szGolden, "audio_settings_1.cfg"), "ptime=20" & vbLf)
         szUser = Xlsx.Temp("phone-settings.xlsx")
-        Xlsx.Write(szUser, "CTM_CL_Series", "MacAddress,SIP_account_1/user_name,SIP_account_1/display_name,phone_settings/ring_tone|00AABBCCDD01," & szExtension & ",Room 201,3")
+        Xlsx.Write(szUser, "CTM_CL_Series", "MacAddress,SIP_account_1/user_name,SIP_account_1/display_name,phone_settings/ring_tone,SIP_account_1/url|00AABBCCDD01," & szExtension & ",Room 201,3,http://h/?a=b")
         Return szGolden
     End Function
 
@@ -126,8 +145,9 @@ Public Class GeneratorTests
         Dim szTable As String = DataFile("Master_Excel_Output", "CFG_Master_File.xlsx")
         Assert.Equal({"CTM_CL_Series", "DefaultValues", "CoreCfgParams"}, Xlsx.Sheets(szTable))
         Dim oRow As Dictionary(Of String, String) = Xlsx.Row(szTable, "CTM_CL_Series", 2)
-        Assert.Equal({"00AABBCCDD01", "201", "Room 201", "3", "*97"},
-                     {oRow("MacAddress"), oRow("SIP_account_1/user_name"), oRow("SIP_account_1/display_name"), oRow("phone_settings/ring_tone"), oRow("SIP_account_1/voicemail")})
+        ' A value may hold "=".
+        Assert.Equal({"00AABBCCDD01", "201", "Room 201", "3", "*97", "http://h/?a=b"},
+                     {oRow("MacAddress"), oRow("SIP_account_1/user_name"), oRow("SIP_account_1/display_name"), oRow("phone_settings/ring_tone"), oRow("SIP_account_1/voicemail"), oRow("SIP_account_1/url")})
         Assert.DoesNotContain("phone_settings/ConfigVersion", oRow.Keys)
         Assert.Contains("|audio_settings_1/ptime,20|", Xlsx.Read(szTable, "CoreCfgParams") & "|")
         Assert.Contains("|phone_settings/ring_tone,1|", Xlsx.Read(szTable, "DefaultValues") & "|")
@@ -136,9 +156,10 @@ Public Class GeneratorTests
         Dim szRun As String = DataFile("Opt66_Output", Now.ToString("yyyy/MM/dd").Replace("/", "") & "_" & szVersion)
         Assert.Equal({"ConfigPath=201", "ConfigVersion=" & szVersion, "FactoryDefaultModeEnable=0", "ring_tone=3"},
                      File.ReadAllLines(Path.Combine(szRun, "EXT", "201", "phone_settings.cfg")).OrderBy(Function(l) l))
-        Assert.Equal({"display_name=""Room 201""", "user_name=201", "voicemail=*97"}, File.ReadAllLines(Path.Combine(szRun, "EXT", "201", "SIP_account_1.cfg")).OrderBy(Function(l) l))
+        Assert.Equal({"display_name=""Room 201""", "url=http://h/?a=b", "user_name=201", "voicemail=*97"}, File.ReadAllLines(Path.Combine(szRun, "EXT", "201", "SIP_account_1.cfg")).OrderBy(Function(l) l))
         Assert.Equal("ptime=20" & vbLf, File.ReadAllText(Path.Combine(szRun, "EXT", "201", "audio_settings_1.cfg")))
         Assert.Contains("ConfigPath=00AABBCCDD01", File.ReadAllLines(Path.Combine(szRun, "MAC", "00AABBCCDD01", "phone_settings.cfg")))
+        Assert.Contains("url=http://h/?a=b", File.ReadAllLines(Path.Combine(szRun, "MAC", "00AABBCCDD01", "SIP_account_1.cfg")))
         Assert.Contains("CfgVerNum=" & (CInt(szVersion) + 1), File.ReadAllLines(g_szShpToolFilePath))
     End Sub
 
@@ -187,6 +208,13 @@ Public Class GeneratorTests
                                     oDialog.cmdGenerateCfgFile.PerformClick()
                                 End Sub)
                 Assert.Equal("Please input the golden configuration folder for CTM and CL series." & vbLf & "Phone cfg generation is terminated.", AppFixture.Said())
+                Dim szVersion As String = AppFixture.OnUi(Function() oDialog.txtVersionNum.Text)
+                AppFixture.OnUi(Sub()
+                                    oDialog.txtVersionNum.Text = ""
+                                    oDialog.cmdGenerateCfgFile.PerformClick()
+                                    oDialog.txtVersionNum.Text = szVersion
+                                End Sub)
+                Assert.Equal("Error: The version number is invalid.", AppFixture.Said())
                 AppFixture.OnUi(Sub()
                                     oDialog.txtPhoneConfigFileDirPath.Text = szGolden
                                     oDialog.txtUserSettingExcelPath.Text = szUser

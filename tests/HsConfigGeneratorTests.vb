@@ -66,9 +66,8 @@ Public Class HsConfigGeneratorTests
         Assert.Equal(3 * 84 + 8, CInt(BitConverter.ToUInt32(abRaw, iMenus)))
         Assert.Equal(3, CInt(BitConverter.ToUInt16(abRaw, iMenus + 4)))
 
-        ' config.zip is lzma_alone's packing of exactly those bytes (it is written by a process not waited for).
+        ' config.zip is lzma_alone's packing of exactly those bytes, whole by the time the message shows.
         Dim szZip As String = Path.Combine(Folder, "config.zip"), szBack As String = Path.Combine(Path.GetTempPath(), "hscfg-back.raw")
-        Assert.True(AppFixture.WaitFor(Function() File.Exists(szZip) AndAlso New FileInfo(szZip).Length > 0, 10))
         File.Delete(szBack)
         Using oUnpack As Diagnostics.Process = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("lzma_alone", "d """ & szZip & """ """ & szBack & """") With {.UseShellExecute = False})
             Assert.True(oUnpack.WaitForExit(30000))
@@ -77,7 +76,7 @@ Public Class HsConfigGeneratorTests
     End Sub
 
     <Fact>
-    Public Sub EmptyMenuNameAndOverlongHotelNameAreRefused()
+    Public Sub EmptyMenuNameOverlongHotelNameAndRootRemovalAreRefused()
         File.Delete(Path.Combine(Folder, "config.raw"))
         WithForm(Sub(oForm)
                      ' "name version" must fit the 32-byte field: 30 + 1 + 3 bytes does not.
@@ -92,6 +91,14 @@ Public Class HsConfigGeneratorTests
 
                      Assert.Equal("Please enter the menu name.", AddMenu(oForm, "", "MENU_TYPE_SUBMENU"))
                      Assert.Equal(0, AppFixture.OnUi(Function() oForm.TreeViewControl.Nodes(0).Nodes.Count))
+
+                     ' The root menu stays.
+                     AppFixture.OnUi(Sub()
+                                         oForm.TreeViewControl.SelectedNode = oForm.TreeViewControl.Nodes(0)
+                                         AppFixture.Handler(oForm, "cmdHsRemoveSubMenu_Click")()
+                                     End Sub)
+                     Assert.Equal("The root menu can't be removed.", AppFixture.Said())
+                     Assert.Equal(1, AppFixture.OnUi(Function() oForm.TreeViewControl.Nodes.Count))
                  End Sub)
     End Sub
 End Class

@@ -91,6 +91,19 @@ Public Class HsMenuTests
         Assert.Equal("The HS menu name is duplicated. Please re-enter the name.", Save(oDialog, "Twice"))
         Assert.Equal(1, File.ReadAllLines(g_szHsMenuLinkupTableFilePath).Count(Function(l) l.StartsWith("Twice" & vbTab)))
 
+        ' A saved menu with top-level entries only reloads with every one of them.
+        Dim szFlat As String = Xlsx.Temp("hsmenu-flat.txt")
+        File.WriteAllLines(szFlat, {"hs_menu_ver = 2", "hs_menu1 = ""Calls""", "hs_menu2 = ""Contacts"""})
+        LoadAndTick(oDialog, szFlat, "Contacts")
+        Dim szFlatName As String = "Flat " & Now.Ticks
+        Assert.Equal("", Save(oDialog, szFlatName))
+        AppFixture.OnUi(Sub()
+                            oDialog.tcLoadHsMenu.SelectedTab = oDialog.tpExistingMenu
+                            oDialog.lstReloadHsMenuList.SelectedItem = szFlatName
+                        End Sub)
+        Assert.Equal({"Calls", "Contacts"}, AppFixture.OnUi(Function() oDialog.Controls.OfType(Of TreeView)().First().Nodes(0).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray()))
+        LoadAndTick(oDialog, Template(), "Contacts")
+
         ' Leaving with an unsaved menu asks first.
         AppFixture.Answer = "No"
         AppFixture.OnUi(Sub() oDialog.cmdCancel.PerformClick())

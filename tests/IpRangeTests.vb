@@ -16,8 +16,12 @@ Public Class IpRangeTests
                             oForm.txtAddStartIp.Text = "10.1.2.20"
                             oForm.txtAddEndIp.Text = "10.1.2.1"
                             oForm.cmdAddRangeIp.PerformClick()
+                            ' Given in order, it is stored without the spaces too.
+                            oForm.txtAddStartIp.Text = " 10.1.4.1 "
+                            oForm.txtAddEndIp.Text = "10.1.4.9 "
+                            oForm.cmdAddRangeIp.PerformClick()
                         End Sub)
-        Assert.Equal({"IPRange_" & iRows & "=10.1.1.5,0", "IPRange_" & iRows + 1 & "=10.1.2.1-10.1.2.20,0"}, IpLines().Skip(iRows))
+        Assert.Equal({"IPRange_" & iRows & "=10.1.1.5,0", "IPRange_" & iRows + 1 & "=10.1.2.1-10.1.2.20,0", "IPRange_" & iRows + 2 & "=10.1.4.1-10.1.4.9,0"}, IpLines().Skip(iRows))
 
         AppFixture.Said()
         AppFixture.OnUi(Sub()
@@ -28,6 +32,7 @@ Public Class IpRangeTests
                             oForm.dgvShowIpRange.ClearSelection()
                             oForm.dgvShowIpRange.Rows(iRows).Selected = True
                             oForm.dgvShowIpRange.Rows(iRows + 1).Selected = True
+                            oForm.dgvShowIpRange.Rows(iRows + 2).Selected = True
                             oForm.cmdClearIpRange.PerformClick()
                         End Sub)
         Assert.Equal("Remove selected IP(s)?", AppFixture.Said())

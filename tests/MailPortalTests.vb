@@ -35,7 +35,10 @@ Public Class MailPortalTests
         Dim szMail As String = NewMail(aszBefore)
         Assert.Contains("Subject: CynoRel Test Mail", szMail)
         Assert.Matches("To: .*it@hotel\.test.*manager@hotel\.test", szMail)
+        Assert.Contains("Test Mail Contents", szMail)
         Assert.True(AppFixture.WaitFor(Function() AppFixture.Said().Contains("Test mail is sent successfully."), 10))
+        ' The end of the send gives the push tab's path boxes back.
+        Assert.True(AppFixture.WaitFor(Function() AppFixture.OnUi(Function() Not oForm.txtLoadCfgFolderPath.ReadOnly AndAlso Not oForm.txtLoadSingleCfgFilePath.ReadOnly), 10))
     End Sub
 
     <Fact>

@@ -34,10 +34,12 @@ Public Class SettingsTests
         Assert.True(SaveFileSetting(szPath, "Spaced", "9"))
         Assert.Contains("Spaced =9", File.ReadAllLines(szPath))
         Assert.Contains(";Key=commented", File.ReadAllLines(szPath))
-        ' Without a [General] line a new key has nowhere to go.
+        ' Without a [General] line a new key has nowhere to go, and an empty file has none.
         File.WriteAllLines(szPath, {"[IP-Range]"})
-        SaveFileSetting(szPath, "NewKey", "1")
+        Assert.False(SaveFileSetting(szPath, "NewKey", "1"))
         Assert.Equal({"[IP-Range]"}, File.ReadAllLines(szPath))
+        File.WriteAllText(szPath, "")
+        Assert.False(SaveFileSetting(szPath, "NewKey", "1"))
         File.Delete(szPath)
         Assert.False(SaveFileSetting(szPath, "Key", "1"))
         Assert.Equal(ErrorCode.ToolInitFileNotExisted, oForm.ReadSHPToolIniFile(szPath, {"Key"}, aszValues))
