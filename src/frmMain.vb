@@ -531,12 +531,14 @@ Partial Public Class frmMain
                     Dim szStartIP As String
                     Dim szEndIP As String
 
-                    ' The loop walks backwards because each removal shrinks SelectedRows.
-                    For i As Integer = dgvShowIpRange.SelectedRows.Count - 1 To 0 Step -1
-                        szStartIP = dgvShowIpRange.SelectedRows(i).Cells(0).Value
-                        szEndIP = dgvShowIpRange.SelectedRows(i).Cells(1).Value
+                    ' The selected rows are taken first, because a removal can change SelectedRows
+                    ' (under Mono it may select the next row).
+                    Dim aoSelectedRows As DataGridViewRow() = dgvShowIpRange.SelectedRows.Cast(Of DataGridViewRow)().ToArray()
+                    For i As Integer = aoSelectedRows.Length - 1 To 0 Step -1
+                        szStartIP = aoSelectedRows(i).Cells(0).Value
+                        szEndIP = aoSelectedRows(i).Cells(1).Value
 
-                        dgvShowIpRange.Rows.Remove(dgvShowIpRange.SelectedRows(i))
+                        dgvShowIpRange.Rows.Remove(aoSelectedRows(i))
 
                         ' The matching monitor row, with the same start and end, is removed too.
                         ' Only the first match goes, and Exit For also leaves the loop before the
