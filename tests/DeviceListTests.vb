@@ -1,4 +1,4 @@
-''' <summary>J3: device list housekeeping on the main window. Rows other tests left are kept.</summary>
+''' <summary>Device list housekeeping on the main window. Rows other tests left are kept.</summary>
 Public Class DeviceListTests
     ''' <summary>A row as discovery lists a device: 25 text cells, the IP in column 4.</summary>
     Private Shared Sub AddDevice(szRoom As String, szIp As String)

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Device jobs (J2-J12) started from their buttons against the phone stand-ins, checked in the
+''' Device jobs started from their buttons against the phone stand-ins, checked in the
 ''' device grid and on the phones. Each test finds its phones first and leaves them usable, so the
 ''' order of the tests does not matter.
 ''' </summary>

@@ -44,7 +44,7 @@ Friend NotInheritable Class Xlsx
     End Function
 End Class
 
-''' <summary>Issue 3: the workbook wrappers on g_SL (clsSpreadSheetLight).</summary>
+''' <summary>The workbook wrappers on g_SL (clsSpreadSheetLight).</summary>
 Public Class ExcelTests
     <Fact>
     Public Sub WrittenWorkbookReadsBackTheSameValues()

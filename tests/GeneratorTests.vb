@@ -1,4 +1,4 @@
-''' <summary>J15-J18: the file generators on the Tools menu, each fed a small workbook or cfg.</summary>
+''' <summary>The file generators on the Tools menu, each fed a small workbook or cfg.</summary>
 Public Class GeneratorTests
     ''' <summary>Opens the dialog from its menu item, runs the steps on it, then closes it.</summary>
     Private Shared Sub WithDialog(Of T As Form)(oItem As ToolStripMenuItem, oSteps As Action(Of T))

@@ -1,4 +1,4 @@
-''' <summary>J14: Configure HS menu (frmConfigHsMenu with frmHsMenuInputBox).</summary>
+''' <summary>Configure HS menu (frmConfigHsMenu with frmHsMenuInputBox).</summary>
 Public Class HsMenuTests
     Private Shared Function Template() As String
         Dim szPath As String = Xlsx.Temp("hsmenu.txt")

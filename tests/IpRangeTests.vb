@@ -1,4 +1,4 @@
-''' <summary>J1: the IP range table on the Admin Config tab and its IPRange_ lines in SHPTool.txt.</summary>
+''' <summary>The IP range table on the Admin Config tab and its IPRange_ lines in SHPTool.txt.</summary>
 Public Class IpRangeTests
     Private Shared Function IpLines() As String()
         Return File.ReadAllLines(g_szShpToolFilePath).Where(Function(l) l.StartsWith("IPRange_")).ToArray()

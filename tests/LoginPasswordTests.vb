@@ -1,4 +1,4 @@
-''' <summary>J13: the models-and-passwords dialog (frmEnterModelsLoginPwd).</summary>
+''' <summary>The models-and-passwords dialog (frmEnterModelsLoginPwd).</summary>
 Public Class LoginPasswordTests
     ''' <summary>Opens the dialog from the Login admin button; Finish(oOpen) waits for it to close.</summary>
     Private Shared Function OpenDialog(ByRef oOpen As IAsyncResult) As frmEnterModelsLoginPwd
