@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Every String field and array element stays Nothing until assigned.
 ''' </summary>
-Public Class __clsSipStatusGridInfo
+Public Class clsSipStatusGridInfo
     Public m_iGridIndex As Integer
 
     Public m_szRoomNumber As String
