@@ -19,7 +19,7 @@ Public Class frmUserSettingGenerator
     ''' </summary>
     Private m_dictInitGeneralSettings As New Dictionary(Of Integer, String)
     Private m_dictInitCtmClSettings As New Dictionary(Of Integer, String)
-    Private m_dictIntLsSettings As New Dictionary(Of Integer, String)
+    Private m_dictInitLsSettings As New Dictionary(Of Integer, String)
     ''' <summary>
     ''' These maps go from a general or series header name to the parameter name written for that
     ''' series. HeaderFilter uses the CTM/CL and LS maps.
@@ -51,7 +51,7 @@ Public Class frmUserSettingGenerator
         m_dictLsSettings.Clear()
         m_dictInitGeneralSettings.Clear()
         m_dictInitCtmClSettings.Clear()
-        m_dictIntLsSettings.Clear()
+        m_dictInitLsSettings.Clear()
         InitListBox()
         Me.Text = "Phone Specific Settings Excel Generator"
         '*Initial
@@ -116,7 +116,7 @@ Public Class frmUserSettingGenerator
     Private Sub cmdLoadHeader_Click(sender As Object, e As EventArgs) Handles cmdLoadHeader.Click
         Dim iTotalSelectdItem As Integer = 0
         Dim iListboxItem As Integer = 0
-        Dim aszSeletedItem() As String
+        Dim aszSelectedItem() As String
         Dim arrRemoveList As New ArrayList
         Dim iIndex As Integer
         If lstOriginalHeaderList.SelectedItems.Count > 0 Then
@@ -132,13 +132,13 @@ Public Class frmUserSettingGenerator
         ' One array holds the selections from all three lists. iListboxItem keeps counting across
         ' them, so entries never overwrite each other, and new columns are appended in the order
         ' general, CTM/CL, LS.
-        ReDim aszSeletedItem(iTotalSelectdItem - 1)
+        ReDim aszSelectedItem(iTotalSelectdItem - 1)
         If lstOriginalHeaderList.SelectedItems.Count > 0 Then
             arrRemoveList.Clear()
             For iIndex = 0 To lstOriginalHeaderList.SelectedItems.Count - 1
-                aszSeletedItem(iListboxItem) = CStr(lstOriginalHeaderList.SelectedItems.Item(iIndex))
-                lstNewHeaderList.Items.Add(aszSeletedItem(iListboxItem))
-                arrRemoveList.Add(aszSeletedItem(iListboxItem))
+                aszSelectedItem(iListboxItem) = CStr(lstOriginalHeaderList.SelectedItems.Item(iIndex))
+                lstNewHeaderList.Items.Add(aszSelectedItem(iListboxItem))
+                arrRemoveList.Add(aszSelectedItem(iListboxItem))
                 iListboxItem += 1
             Next
             ' Items are removed in a second pass, because removing them while walking
@@ -150,9 +150,9 @@ Public Class frmUserSettingGenerator
         If lstCtmClHeaderList.SelectedItems.Count > 0 Then
             arrRemoveList.Clear()
             For iIndex = 0 To lstCtmClHeaderList.SelectedItems.Count - 1
-                aszSeletedItem(iListboxItem) = CStr(lstCtmClHeaderList.SelectedItems.Item(iIndex))
-                lstNewHeaderList.Items.Add(aszSeletedItem(iListboxItem))
-                arrRemoveList.Add(aszSeletedItem(iListboxItem))
+                aszSelectedItem(iListboxItem) = CStr(lstCtmClHeaderList.SelectedItems.Item(iIndex))
+                lstNewHeaderList.Items.Add(aszSelectedItem(iListboxItem))
+                arrRemoveList.Add(aszSelectedItem(iListboxItem))
                 iListboxItem += 1
             Next
             For iIndex = 0 To arrRemoveList.Count - 1
@@ -162,9 +162,9 @@ Public Class frmUserSettingGenerator
         If lstLsHeaderList.SelectedItems.Count > 0 Then
             arrRemoveList.Clear()
             For iIndex = 0 To lstLsHeaderList.SelectedItems.Count - 1
-                aszSeletedItem(iListboxItem) = CStr(lstLsHeaderList.SelectedItems.Item(iIndex))
-                lstNewHeaderList.Items.Add(aszSeletedItem(iListboxItem))
-                arrRemoveList.Add(aszSeletedItem(iListboxItem))
+                aszSelectedItem(iListboxItem) = CStr(lstLsHeaderList.SelectedItems.Item(iIndex))
+                lstNewHeaderList.Items.Add(aszSelectedItem(iListboxItem))
+                arrRemoveList.Add(aszSelectedItem(iListboxItem))
                 iListboxItem += 1
             Next
             For iIndex = 0 To arrRemoveList.Count - 1
@@ -179,27 +179,27 @@ Public Class frmUserSettingGenerator
             MsgBox("Warning: 'line1_extension' is a main column of excel.", , g_szMsgBoxTitle)
             Return
         End If
-        Dim aszSeletedItem(lstNewHeaderList.SelectedItems.Count - 1) As String
+        Dim aszSelectedItem(lstNewHeaderList.SelectedItems.Count - 1) As String
         For iIndex = 0 To lstNewHeaderList.SelectedItems.Count - 1
-            aszSeletedItem(iIndex) = CStr(lstNewHeaderList.SelectedItems.Item(iIndex))
+            aszSelectedItem(iIndex) = CStr(lstNewHeaderList.SelectedItems.Item(iIndex))
             ' A header found in the CTM/CL init map goes back to the CTM/CL list, then the LS
             ' init map is tried, and anything else returns to the general list. Each target list
             ' is re-sorted after the add.
-            If m_dictInitCtmClSettings.ContainsValue(aszSeletedItem(iIndex)) Then
-                lstCtmClHeaderList.Items.Add(aszSeletedItem(iIndex))
+            If m_dictInitCtmClSettings.ContainsValue(aszSelectedItem(iIndex)) Then
+                lstCtmClHeaderList.Items.Add(aszSelectedItem(iIndex))
                 lstCtmClHeaderList.Sorted = True
-            ElseIf m_dictIntLsSettings.ContainsValue(aszSeletedItem(iIndex)) Then
-                lstLsHeaderList.Items.Add(aszSeletedItem(iIndex))
+            ElseIf m_dictInitLsSettings.ContainsValue(aszSelectedItem(iIndex)) Then
+                lstLsHeaderList.Items.Add(aszSelectedItem(iIndex))
                 lstLsHeaderList.Sorted = True
             Else
-                lstOriginalHeaderList.Items.Add(aszSeletedItem(iIndex))
+                lstOriginalHeaderList.Items.Add(aszSelectedItem(iIndex))
                 lstOriginalHeaderList.Sorted = True
             End If
         Next
         ' Items are removed only after all of them have been routed, for the same reason as in
         ' cmdLoadHeader_Click.
-        For iIndex = 0 To aszSeletedItem.Length - 1
-            lstNewHeaderList.Items.Remove(aszSeletedItem(iIndex))
+        For iIndex = 0 To aszSelectedItem.Length - 1
+            lstNewHeaderList.Items.Remove(aszSelectedItem(iIndex))
         Next
     End Sub
     Private Sub cmdMoveUp_Click(sender As Object, e As EventArgs) Handles cmdMoveUp.Click
@@ -812,7 +812,7 @@ FuncErrorEnd:
         Next
         lstLsHeaderList.Sorted = True
         For iIndex = 0 To lstLsHeaderList.Items.Count - 1
-            m_dictIntLsSettings.Add(iIndex, CStr(lstLsHeaderList.Items.Item(iIndex)))
+            m_dictInitLsSettings.Add(iIndex, CStr(lstLsHeaderList.Items.Item(iIndex)))
         Next
         ' Both series lists start disabled. Only a selected model of the matching generation
         ' enables them.
@@ -876,7 +876,7 @@ FuncErrorEnd:
         For iIndex = 0 To lstLsHeaderList.Items.Count - 1
             dictAlreadyAddedItem.Add(iIndex, CStr(lstLsHeaderList.Items.Item(iIndex)))
         Next
-        value = m_dictIntLsSettings.Values
+        value = m_dictInitLsSettings.Values
         For Each strValue In value
             If dictAlreadyAddedItem.ContainsValue(strValue) = False Then
                 lstLsHeaderList.Items.Add(strValue)
