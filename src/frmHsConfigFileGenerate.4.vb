@@ -387,16 +387,16 @@ Partial Public Class frmHsConfigFileGenerate
         Dim enumKey
         Dim szKey As String
 
-        Dim sltTree As New TreeNode
-        Dim two As New TreeNode
-        Dim three As New TreeNode
-        Dim four As New TreeNode
-        Dim five As New TreeNode
-        Dim six As New TreeNode
-        Dim seven As New TreeNode
-        Dim eight As New TreeNode
-        Dim nine As New TreeNode
-        Dim ten As New TreeNode
+        Dim oLevel1Node As New TreeNode
+        Dim oLevel2Node As New TreeNode
+        Dim oLevel3Node As New TreeNode
+        Dim oLevel4Node As New TreeNode
+        Dim oLevel5Node As New TreeNode
+        Dim oLevel6Node As New TreeNode
+        Dim oLevel7Node As New TreeNode
+        Dim oLevel8Node As New TreeNode
+        Dim oLevel9Node As New TreeNode
+        Dim oLevel10Node As New TreeNode
 
         enumKey = dictMenu.keys
         For Each szKey In enumKey
@@ -404,44 +404,44 @@ Partial Public Class frmHsConfigFileGenerate
                 ' Removing the prefix leaves only the index path, whose part count sets the depth.
                 Dim split() As String = szKey.Replace("menutree_", "").Split("_")
                 If split.Length = 1 Then
-                    sltTree = oSearch.Nodes.Add(dictMenu(szKey))
+                    oLevel1Node = oSearch.Nodes.Add(dictMenu(szKey))
                     oSearch.Nodes(oSearch.Nodes.Count - 1).Tag = szKey
                 End If
                 If split.Length = 2 Then
-                    two = sltTree.Nodes.Add(dictMenu(szKey))
-                    sltTree.Nodes(sltTree.Nodes.Count - 1).Tag = szKey
+                    oLevel2Node = oLevel1Node.Nodes.Add(dictMenu(szKey))
+                    oLevel1Node.Nodes(oLevel1Node.Nodes.Count - 1).Tag = szKey
                 End If
                 If split.Length = 3 Then
-                    three = two.Nodes.Add(dictMenu(szKey))
-                    two.Nodes(two.Nodes.Count - 1).Tag = szKey
+                    oLevel3Node = oLevel2Node.Nodes.Add(dictMenu(szKey))
+                    oLevel2Node.Nodes(oLevel2Node.Nodes.Count - 1).Tag = szKey
                 End If
                 If split.Length = 4 Then
-                    four = three.Nodes.Add(dictMenu(szKey))
-                    three.Nodes(three.Nodes.Count - 1).Tag = szKey
+                    oLevel4Node = oLevel3Node.Nodes.Add(dictMenu(szKey))
+                    oLevel3Node.Nodes(oLevel3Node.Nodes.Count - 1).Tag = szKey
                 End If
                 If split.Length = 5 Then
-                    five = four.Nodes.Add(dictMenu(szKey))
-                    four.Nodes(four.Nodes.Count - 1).Tag = szKey
+                    oLevel5Node = oLevel4Node.Nodes.Add(dictMenu(szKey))
+                    oLevel4Node.Nodes(oLevel4Node.Nodes.Count - 1).Tag = szKey
                 End If
                 If split.Length = 6 Then
-                    six = five.Nodes.Add(dictMenu(szKey))
-                    five.Nodes(five.Nodes.Count - 1).Tag = szKey
+                    oLevel6Node = oLevel5Node.Nodes.Add(dictMenu(szKey))
+                    oLevel5Node.Nodes(oLevel5Node.Nodes.Count - 1).Tag = szKey
                 End If
                 If split.Length = 7 Then
-                    seven = six.Nodes.Add(dictMenu(szKey))
-                    six.Nodes(six.Nodes.Count - 1).Tag = szKey
+                    oLevel7Node = oLevel6Node.Nodes.Add(dictMenu(szKey))
+                    oLevel6Node.Nodes(oLevel6Node.Nodes.Count - 1).Tag = szKey
                 End If
                 If split.Length = 8 Then
-                    eight = seven.Nodes.Add(dictMenu(szKey))
-                    seven.Nodes(seven.Nodes.Count - 1).Tag = szKey
+                    oLevel8Node = oLevel7Node.Nodes.Add(dictMenu(szKey))
+                    oLevel7Node.Nodes(oLevel7Node.Nodes.Count - 1).Tag = szKey
                 End If
                 If split.Length = 9 Then
-                    nine = eight.Nodes.Add(dictMenu(szKey))
-                    eight.Nodes(eight.Nodes.Count - 1).Tag = szKey
+                    oLevel9Node = oLevel8Node.Nodes.Add(dictMenu(szKey))
+                    oLevel8Node.Nodes(oLevel8Node.Nodes.Count - 1).Tag = szKey
                 End If
                 If split.Length = 10 Then
-                    ten = nine.Nodes.Add(dictMenu(szKey))
-                    nine.Nodes(nine.Nodes.Count - 1).Tag = szKey
+                    oLevel10Node = oLevel9Node.Nodes.Add(dictMenu(szKey))
+                    oLevel9Node.Nodes(oLevel9Node.Nodes.Count - 1).Tag = szKey
                 End If
             End If
         Next
