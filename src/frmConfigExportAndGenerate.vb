@@ -1037,7 +1037,6 @@ LabelGenerateCfgError:
     Private Sub GenerateCfgProc()
         ' Thread-pool body: one work item makes the output for one extension and/or one MAC
         ' address, depending on the output mode, then counts itself finished.
-        Dim oGenerateUseThread As New LinkedList
         Dim bGenerateResult As Boolean
         Dim iTotalIndex As Integer
 
@@ -1127,7 +1126,7 @@ LabelGenerateCfgError:
 
         If m_bCfgGenStopRequest = True Then
             eRet = ErrorCode.StopRequest
-            GoTo LabelRountinFinished
+            GoTo LabelRoutineFinished
         End If
 
         Dim szSetOfCfgPath As String = ""
@@ -1239,7 +1238,7 @@ LabelGenerateCfgError:
             eRet = EditPhoneCfgTextFile(szSetOfCfgPath & "\" & szMacAddress & ".cfg", ModelSeries.LS_Series.ToString, dicExcelParamToData)
         End If
 
-LabelRountinFinished:
+LabelRoutineFinished:
         If eRet = ErrorCode.Ok Then
             Return True
         Else
@@ -1289,7 +1288,7 @@ LabelRountinFinished:
         ' so the last item still runs the wrap-up.
         If m_bCfgGenStopRequest = True Then
             eRet = ErrorCode.StopRequest
-            GoTo LabelRountinFinished
+            GoTo LabelRoutineFinished
         End If
 
         ' With version 7 and extension 101, the output goes to Opt66_Output\<yyyyMMdd>_7\EXT\101\.
@@ -1433,7 +1432,7 @@ LabelRountinFinished:
             End If
         End If
 
-LabelRountinFinished:
+LabelRoutineFinished:
         If eRet = ErrorCode.Ok Then
             Return True
         Else
@@ -2424,27 +2423,27 @@ LabelFinished:
         Next
 
         '' Convert core and web dictionaries to arrays
-        Dim iAaszWebCfgToFieldCount As Integer
+        Dim iFieldCount As Integer
         Dim szTempCoreCfgToFieldString As String
 
-        iAaszWebCfgToFieldCount = 0
+        iFieldCount = 0
         oIterator = dictAllCoreCfgFieldAndParams.Keys()
         For Each szTempCoreCfgToFieldString In oIterator
-            ReDim Preserve aszCoreCfgToFieldName(iAaszWebCfgToFieldCount)
-            ReDim Preserve aszCoreParams(iAaszWebCfgToFieldCount)
-            aszCoreCfgToFieldName(iAaszWebCfgToFieldCount) = szTempCoreCfgToFieldString
-            aszCoreParams(iAaszWebCfgToFieldCount) = dictAllCoreCfgFieldAndParams.Item(szTempCoreCfgToFieldString)
-            iAaszWebCfgToFieldCount += 1
+            ReDim Preserve aszCoreCfgToFieldName(iFieldCount)
+            ReDim Preserve aszCoreParams(iFieldCount)
+            aszCoreCfgToFieldName(iFieldCount) = szTempCoreCfgToFieldString
+            aszCoreParams(iFieldCount) = dictAllCoreCfgFieldAndParams.Item(szTempCoreCfgToFieldString)
+            iFieldCount += 1
         Next
 
-        iAaszWebCfgToFieldCount = 0
+        iFieldCount = 0
         oIterator2 = dictAllWebCfgFieldAndParams.Keys()
         For Each szCurrentCfgField In oIterator2
-            ReDim Preserve aszWebCfgToFieldName(iAaszWebCfgToFieldCount)
-            ReDim Preserve aszWebParams(iAaszWebCfgToFieldCount)
-            aszWebCfgToFieldName(iAaszWebCfgToFieldCount) = szCurrentCfgField
-            aszWebParams(iAaszWebCfgToFieldCount) = dictAllWebCfgFieldAndParams.Item(szCurrentCfgField)
-            iAaszWebCfgToFieldCount += 1
+            ReDim Preserve aszWebCfgToFieldName(iFieldCount)
+            ReDim Preserve aszWebParams(iFieldCount)
+            aszWebCfgToFieldName(iFieldCount) = szCurrentCfgField
+            aszWebParams(iFieldCount) = dictAllWebCfgFieldAndParams.Item(szCurrentCfgField)
+            iFieldCount += 1
         Next
 
         ClassifyCfgAndFieldToParamsFunc = True
