@@ -825,8 +825,6 @@ Public Class clsAccessExcel
     End Function
 
     Private Function CSpec(ByVal szValue As String) As String
-        Dim szTemp As String
-        szTemp = szValue.Replace("'", "''")
-        Return szTemp
+        Return szValue.Replace("'", "''")
     End Function
 End Class

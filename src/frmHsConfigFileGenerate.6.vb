@@ -292,7 +292,7 @@ Partial Public Class frmHsConfigFileGenerate
         If (sMenuInfoData.iMenuType = HsMenuType.MENU_TYPE_SPDIAL) Then
             ' Speed-dial slots are 1-based and the combo is 0-based, so slot 1 is index 0 and slot
             ' 5 is index 4.
-            cboHsConfigHsSpDialID.SelectedIndex = CInt(sMenuInfoData.iSpDialID) - 1
+            cboHsConfigHsSpDialID.SelectedIndex = sMenuInfoData.iSpDialID - 1
         End If
 
         If (sMenuInfoData.iMenuType = HsMenuType.MENU_TYPE_DIAL) Then

@@ -41,7 +41,7 @@ Partial Public Class frmHsConfigFileGenerate
             ' Names are compared ignoring case, so two entries can never differ only by letter
             ' case. The name is also the key of m_dictHsMenuNameToMenuInfo and the node text used
             ' for lookups.
-            If (CStr(name).ToLower() = txtHsMenuName.Text.ToLower()) Then
+            If (name.ToLower() = txtHsMenuName.Text.ToLower()) Then
                 MsgBox("The menu name ( " & txtHsMenuName.Text & " ) is used.", MsgBoxStyle.OkOnly, g_szMsgBoxTitle)
                 Exit Sub
             End If

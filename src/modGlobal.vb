@@ -980,9 +980,7 @@ ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Int
     ''' "CynoRel._AllModels.txt".
     ''' </summary>
     Friend Function GetEmbeddedFile(szNameSpace As String, strName As String) As System.IO.Stream
-        Dim s As System.IO.Stream
-        s = System.Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream(szNameSpace & "." & strName)
-        Return s
+        Return System.Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream(szNameSpace & "." & strName)
     End Function
     ''' <summary>
     ''' Sends szText as UTF-8 bytes, with eSpEvtMsg in dwData, to the given window, or to
@@ -1056,15 +1054,15 @@ ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Int
     ''' </summary>
     Public Function InstanceToAppHWnd(target_pid As Integer) As Integer
         Dim pid As Integer
-        Dim hwnd As Integer = Nothing
+        Dim hwnd As Integer
         hwnd = FindWindow(Nothing, Nothing)
-        While (CInt(hwnd) <> 0)
+        While (hwnd <> 0)
             GetWindowThreadProcessId(hwnd, pid)
             If (pid = target_pid) Then
                 ' This is a substring match, so a title with text added before or after APP_TITLE
                 ' still matches.
                 If GetTextFromWinObject(hwnd).IndexOf(APP_TITLE) >= 0 Then
-                    Return CInt(hwnd)
+                    Return hwnd
                 End If
             End If
             ' GetWindow returns 0 after the last window, which ends the loop.
