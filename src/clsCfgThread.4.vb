@@ -12,14 +12,14 @@ Partial Public Class clsCfgThread
         Dim myPhone As clsSipPhone
 
         Dim oSipSocket As clsSIPSocket
-        Dim szMac As String, szBuildVersion As String, szBaseVersion As String, szBootloaderVersion As String, szCynoRelVersion As String, szHWVersion As String, szLsHWVersion As String, szRFVersion As String
-        Dim szLine1Extension As String, szLine2Extension As String, szStatus As String, szLastOperation As String
+        Dim szMac As String, szFirmwareVersion As String, szSerialNumber As String, szFrequencyBand As String, szFlashSize As String, szAccount1 As String, szCfgVer As String, szAccount2 As String
+        Dim szRoomNumber As String, szLine1Extension As String, szLine2Extension As String, szModelNumber As String
         Dim eRet As ErrorCode
         Dim iCount As Integer
         Dim myLoginInfo As LoginInfo
-        Dim bHasLine1Account As Boolean, bLine1Register As Boolean, bHasLine2Account As Boolean
-        Dim bIsDefaultPassword As Boolean, bHasWloggingCmd As Boolean, bHasPcapCmd As Boolean
-        Dim bDoneVolumeConfig As Boolean, bDoneAutoANSWR As Boolean, bValue1 As Boolean, bValue2 As Boolean
+        Dim bHaveRegisterFile As Boolean, bRegisterStatus As Boolean, bIsCordlessPhone As Boolean
+        Dim bHaveLoadHtmlCgiUrl As Boolean, bIsSyslogSupport As Boolean, bSyslogEnable As Boolean
+        Dim bHaveSyslogDebugFeature As Boolean, bHaveFirmwareConfirmPage As Boolean, bIsCgiHotelInfoPage As Boolean, bMergeLine1Line2SipAccountPage As Boolean
         Dim szErrorMessage As String
         ' tmpCookie starts empty for each device and is handed to the later web calls for that
         ' phone, including the LS reads and the reboot request.
@@ -30,12 +30,12 @@ Partial Public Class clsCfgThread
             szIP = ""
             ' Every output value is reset for each device so that a failed read never reports the
             ' previous phone's details.
-            szMac = "" : szBuildVersion = "" : szBaseVersion = "" : szBootloaderVersion = "" : szCynoRelVersion = "" : szHWVersion = "" : szRFVersion = ""
-            szLine1Extension = "" : szLine2Extension = "" : szStatus = "" : szLastOperation = ""
-            szLsHWVersion = ""
-            bHasLine1Account = False : bLine1Register = False : bHasLine2Account = False
-            bIsDefaultPassword = False : bHasWloggingCmd = False : bHasPcapCmd = False
-            bDoneVolumeConfig = False : bDoneAutoANSWR = False : bValue1 = False : bValue2 = False
+            szMac = "" : szFirmwareVersion = "" : szSerialNumber = "" : szFrequencyBand = "" : szFlashSize = "" : szAccount1 = "" : szAccount2 = ""
+            szRoomNumber = "" : szLine1Extension = "" : szLine2Extension = "" : szModelNumber = ""
+            szCfgVer = ""
+            bHaveRegisterFile = False : bRegisterStatus = False : bIsCordlessPhone = False
+            bHaveLoadHtmlCgiUrl = False : bIsSyslogSupport = False : bSyslogEnable = False
+            bHaveSyslogDebugFeature = False : bHaveFirmwareConfirmPage = False : bIsCgiHotelInfoPage = False : bMergeLine1Line2SipAccountPage = False
             myLoginInfo = Nothing
 
             szErrorMessage = ""
@@ -103,7 +103,7 @@ Partial Public Class clsCfgThread
                         oDataLog.HtmlLog(szIP, "Web login need retry ... #" & CStr(iCount))
                     End If
 
-                    eRet = g_oFirmwareThread.LoginWebPortalHttpFunc(szIP, myLoginInfo.szUsername, myLoginInfo.szPwd, myLoginInfo.eModelSeries, myPhone.m_bHttps, bIsDefaultPassword, tmpCookie, szErrorMessage)
+                    eRet = g_oFirmwareThread.LoginWebPortalHttpFunc(szIP, myLoginInfo.szUsername, myLoginInfo.szPwd, myLoginInfo.eModelSeries, myPhone.m_bHttps, bHaveLoadHtmlCgiUrl, tmpCookie, szErrorMessage)
 
                     If eRet = ErrorCode.Ok Then
                         oDataLog.OperationLog(szIP, "Web login success ....")
@@ -156,7 +156,7 @@ Partial Public Class clsCfgThread
                                 oDataLog.HtmlLog(szIP, "Web get firmware version need retry ... #" & CStr(iCount))
                             End If
 
-                            eRet = g_oFirmwareThread.ReadFirmwareVersionHttpFunc(szIP, myLoginInfo.szUsername, myLoginInfo.szPwd, myPhone.m_bHttps, bIsDefaultPassword, szMac, szLastOperation, szBuildVersion, szBaseVersion, szBootloaderVersion, szCynoRelVersion, szErrorMessage)
+                            eRet = g_oFirmwareThread.ReadFirmwareVersionHttpFunc(szIP, myLoginInfo.szUsername, myLoginInfo.szPwd, myPhone.m_bHttps, bHaveLoadHtmlCgiUrl, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szFlashSize, szErrorMessage)
 
                             If eRet = ErrorCode.Ok Then
                                 Exit For
@@ -172,9 +172,9 @@ Partial Public Class clsCfgThread
                                 oDataLog.HtmlLog(szIP, "Web get firmware version need retry ... #" & CStr(iCount))
                             End If
 
-                            eRet = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szIP, myLoginInfo.szUsername, myLoginInfo.szPwd, myPhone.m_bHttps, tmpCookie, szMac, szLastOperation, szBuildVersion, szBaseVersion, szBootloaderVersion, szLsHWVersion, szErrorMessage)
-                            ' LS phones report no CynoRel version, so "-" is stored in its place.
-                            szCynoRelVersion = "-"
+                            eRet = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szIP, myLoginInfo.szUsername, myLoginInfo.szPwd, myPhone.m_bHttps, tmpCookie, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szCfgVer, szErrorMessage)
+                            ' LS phones report no flash size, so "-" is stored in its place.
+                            szFlashSize = "-"
 
                             If eRet = ErrorCode.Ok Then
                                 Exit For
@@ -184,7 +184,7 @@ Partial Public Class clsCfgThread
                 Else
                     ' Telnet reads line, registration and firmware details in one call, so no
                     ' separate phone info read follows in this branch.
-                    eRet = oSipSocket.GetDeviceInfoStatus(szIP, szLine1Extension, szLine2Extension, szStatus, szMac, szLastOperation, szBuildVersion, szBaseVersion, szBootloaderVersion, szHWVersion, szRFVersion, bHasLine1Account, bLine1Register, bHasLine2Account, bHasWloggingCmd, bHasPcapCmd)
+                    eRet = oSipSocket.GetDeviceInfoStatus(szIP, szRoomNumber, szLine1Extension, szLine2Extension, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szAccount1, szAccount2, bHaveRegisterFile, bRegisterStatus, bIsCordlessPhone, bIsSyslogSupport, bSyslogEnable)
                 End If
 
                 If eRet <> ErrorCode.Ok Then
@@ -309,7 +309,7 @@ Rebooting:
                             oDataLog.HtmlLog(szIP, "Web login need retry ... #" & CStr(iCount))
                         End If
 
-                        eRet = g_oFirmwareThread.LoginWebPortalHttpFunc(szIP, myLoginInfo.szUsername, myLoginInfo.szPwd, myLoginInfo.eModelSeries, myPhone.m_bHttps, bIsDefaultPassword, tmpCookie, szErrorMessage)
+                        eRet = g_oFirmwareThread.LoginWebPortalHttpFunc(szIP, myLoginInfo.szUsername, myLoginInfo.szPwd, myLoginInfo.eModelSeries, myPhone.m_bHttps, bHaveLoadHtmlCgiUrl, tmpCookie, szErrorMessage)
 
                         If eRet = ErrorCode.Ok Then
                             Exit For
@@ -350,10 +350,10 @@ Rebooting:
                         End If
 
                         If myPhone.m_eModelSeries = ModelSeries.CTM_CL_Series Then
-                            eRet = g_oFirmwareThread.ReadFirmwareVersionHttpFunc(szIP, myLoginInfo.szUsername, myLoginInfo.szPwd, myPhone.m_bHttps, bIsDefaultPassword, szMac, szLastOperation, szBuildVersion, szBaseVersion, szBootloaderVersion, szCynoRelVersion, szErrorMessage)
+                            eRet = g_oFirmwareThread.ReadFirmwareVersionHttpFunc(szIP, myLoginInfo.szUsername, myLoginInfo.szPwd, myPhone.m_bHttps, bHaveLoadHtmlCgiUrl, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szFlashSize, szErrorMessage)
                         Else
-                            eRet = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szIP, myLoginInfo.szUsername, myLoginInfo.szPwd, myPhone.m_bHttps, tmpCookie, szMac, szLastOperation, szBuildVersion, szBaseVersion, szBootloaderVersion, szLsHWVersion, szErrorMessage)
-                            szCynoRelVersion = "-"
+                            eRet = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szIP, myLoginInfo.szUsername, myLoginInfo.szPwd, myPhone.m_bHttps, tmpCookie, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szCfgVer, szErrorMessage)
+                            szFlashSize = "-"
                         End If
 
 
@@ -362,8 +362,9 @@ Rebooting:
                         End If
                     Next
 
-                    ' For BA phones the home menu must be read first, because the bValue1, bValue2
-                    ' and bDoneVolumeConfig it fills are passed into ReadPhoneInfoHttpFunc. A home
+                    ' For BA phones the home menu must be read first, because the
+                    ' bIsCgiHotelInfoPage, bMergeLine1Line2SipAccountPage and
+                    ' bHaveSyslogDebugFeature it fills are passed into ReadPhoneInfoHttpFunc. A home
                     ' menu failure ends this device here, while a phone info failure falls through
                     ' to the eRet check below.
                     If eRet = ErrorCode.Ok Then
@@ -377,7 +378,7 @@ Rebooting:
                                     oDataLog.HtmlLog(szIP, "Get home menu info need retry ... #" & CStr(iCount))
                                 End If
 
-                                eRet = g_oFirmwareThread.ReadWebPortalHomeMenuHttpFunc(szIP, myLoginInfo.szUsername, myLoginInfo.szPwd, myPhone.m_bHttps, bIsDefaultPassword, bValue1, bValue2, bDoneAutoANSWR, bDoneVolumeConfig, szErrorMessage)
+                                eRet = g_oFirmwareThread.ReadWebPortalHomeMenuHttpFunc(szIP, myLoginInfo.szUsername, myLoginInfo.szPwd, myPhone.m_bHttps, bHaveLoadHtmlCgiUrl, bIsCgiHotelInfoPage, bMergeLine1Line2SipAccountPage, bHaveFirmwareConfirmPage, bHaveSyslogDebugFeature, szErrorMessage)
 
                                 If eRet = ErrorCode.Ok Then
                                     Exit For
@@ -398,7 +399,7 @@ Rebooting:
                                     oDataLog.HtmlLog(szIP, "Get phone information need retry ... #" & CStr(iCount))
                                 End If
 
-                                eRet = g_oFirmwareThread.ReadPhoneInfoHttpFunc(szIP, myLoginInfo.szUsername, myLoginInfo.szPwd, myPhone.m_bHttps, bValue1, bValue2, bDoneVolumeConfig, szLine1Extension, szLine2Extension, szStatus, bHasLine1Account, bLine1Register, bHasWloggingCmd, bHasPcapCmd, szErrorMessage)
+                                eRet = g_oFirmwareThread.ReadPhoneInfoHttpFunc(szIP, myLoginInfo.szUsername, myLoginInfo.szPwd, myPhone.m_bHttps, bIsCgiHotelInfoPage, bMergeLine1Line2SipAccountPage, bHaveSyslogDebugFeature, szRoomNumber, szLine1Extension, szLine2Extension, bHaveRegisterFile, bRegisterStatus, bIsSyslogSupport, bSyslogEnable, szErrorMessage)
 
                                 If eRet = ErrorCode.Ok Then
                                     Exit For
@@ -410,11 +411,11 @@ Rebooting:
                                     oDataLog.HtmlLog(szIP, "Get phone information need retry ... #" & CStr(iCount))
                                 End If
 
-                                eRet = g_oFirmwareThread.ReadLsSeriesPhoneInfoHttpFunc(szIP, myLoginInfo.szUsername, myLoginInfo.szPwd, myPhone.m_bHttps, tmpCookie, szLine1Extension, szLine2Extension, szStatus, bLine1Register, bHasPcapCmd, szErrorMessage)
+                                eRet = g_oFirmwareThread.ReadLsSeriesPhoneInfoHttpFunc(szIP, myLoginInfo.szUsername, myLoginInfo.szPwd, myPhone.m_bHttps, tmpCookie, szRoomNumber, szLine1Extension, szLine2Extension, bRegisterStatus, bSyslogEnable, szErrorMessage)
                                 ' Both flags are set True whatever the read returns, so an LS
                                 ' phone is reported as Registered or Unregistered, never Ready.
-                                bHasLine1Account = True
-                                bHasWloggingCmd = True
+                                bHaveRegisterFile = True
+                                bIsSyslogSupport = True
 
                                 If eRet = ErrorCode.Ok Then
                                     Exit For
@@ -425,12 +426,12 @@ Rebooting:
 
                     End If
                 Else
-                    eRet = oSipSocket.GetDeviceInfoStatus(szIP, szLine1Extension, szLine2Extension, szStatus, szMac, szLastOperation, szBuildVersion, szBaseVersion, szBootloaderVersion, szHWVersion, szRFVersion, bHasLine1Account, bLine1Register, bHasLine2Account, bHasWloggingCmd, bHasPcapCmd)
+                    eRet = oSipSocket.GetDeviceInfoStatus(szIP, szRoomNumber, szLine1Extension, szLine2Extension, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szAccount1, szAccount2, bHaveRegisterFile, bRegisterStatus, bIsCordlessPhone, bIsSyslogSupport, bSyslogEnable)
                 End If
 
                 If eRet = ErrorCode.Ok Then
-                    If bHasLine1Account Then
-                        If bLine1Register Then
+                    If bHaveRegisterFile Then
+                        If bRegisterStatus Then
                             myPhone.m_szStatus = "Registered"
                         Else
                             myPhone.m_szStatus = "Unregistered"

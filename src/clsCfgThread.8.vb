@@ -67,9 +67,9 @@ Partial Public Class clsCfgThread
     ''' </summary>
     Private Function ProcessWebLogin(ByVal szIpAddress As String, ByVal oSIPSocket As clsSIPSocket, ByRef oCookies As CookieContainer, ByRef oLoginInfo As LoginInfo, ByRef szErrorString As String) As ErrorCode
         Dim eRes As ErrorCode
-        Dim bIsDefaultPage As Boolean
+        Dim bHaveLoadHtmlCgiUrl As Boolean
         eRes = ErrorCode.Ok
-        bIsDefaultPage = False
+        bHaveLoadHtmlCgiUrl = False
 
         oDataLog.OperationLog(szIpAddress, "Find devices thru web portal.")
 
@@ -116,7 +116,7 @@ Partial Public Class clsCfgThread
                                 oLoginInfo.bIsHttps = False
                             End If
                         End If
-                        eRes = g_oFirmwareThread.LoginWebPortalHttpFunc(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.eModelSeries, oLoginInfo.bIsHttps, bIsDefaultPage, oCookies, szErrorString)
+                        eRes = g_oFirmwareThread.LoginWebPortalHttpFunc(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.eModelSeries, oLoginInfo.bIsHttps, bHaveLoadHtmlCgiUrl, oCookies, szErrorString)
                         If eRes = ErrorCode.Ok Then
                             Exit For
                         End If
@@ -134,7 +134,7 @@ Partial Public Class clsCfgThread
                         eRes = ErrorCode.StopRequest
                         Return eRes
                     End If
-                    eRes = g_oFirmwareThread.LoginWebPortalHttpFunc(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.eModelSeries, oLoginInfo.bIsHttps, bIsDefaultPage, oCookies, szErrorString)
+                    eRes = g_oFirmwareThread.LoginWebPortalHttpFunc(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.eModelSeries, oLoginInfo.bIsHttps, bHaveLoadHtmlCgiUrl, oCookies, szErrorString)
                     If eRes = ErrorCode.Ok Then
                         Return eRes
                     End If
@@ -150,7 +150,7 @@ Partial Public Class clsCfgThread
                         Return eRes
                     End If
 
-                    eRes = g_oFirmwareThread.LoginWebPortalHttpFunc(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.eModelSeries, oLoginInfo.bIsHttps, bIsDefaultPage, oCookies, szErrorString)
+                    eRes = g_oFirmwareThread.LoginWebPortalHttpFunc(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.eModelSeries, oLoginInfo.bIsHttps, bHaveLoadHtmlCgiUrl, oCookies, szErrorString)
                     If eRes = ErrorCode.Ok Then
                         Return eRes
                     End If
@@ -190,7 +190,7 @@ Partial Public Class clsCfgThread
                         Else
                             oLoginInfo.bIsHttps = False
                         End If
-                        eRes = g_oFirmwareThread.LoginWebPortalHttpFunc(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.eModelSeries, oLoginInfo.bIsHttps, bIsDefaultPage, oCookies, szErrorString)
+                        eRes = g_oFirmwareThread.LoginWebPortalHttpFunc(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.eModelSeries, oLoginInfo.bIsHttps, bHaveLoadHtmlCgiUrl, oCookies, szErrorString)
                         If eRes = ErrorCode.Ok Then
                             Exit For
                         End If
@@ -223,10 +223,10 @@ Partial Public Class clsCfgThread
         Dim oLoginInfo As LoginInfo = New LoginInfo
         Dim szErrorString As String = ""
 
-        Dim bIsDefaultPaage As Boolean = False
+        Dim bHaveLoadHtmlCgiUrl As Boolean = False
 
         Dim szShortHandsetStatus As String = ""
-        Dim bSubscribeRemoteMOH As Boolean = False
+        Dim bSupportRemoteMOH As Boolean = False
         Dim szCfgVer As String = ""
 
         szMac = ""
@@ -251,19 +251,19 @@ Partial Public Class clsCfgThread
             aeHsLinkStatus(i) = EHandsetLinkStatus.None
         Next
 
-        Dim bCallWaitingEnabled As Boolean = False
-        Dim bSysLogSupportDetail As Boolean = False
-        Dim bSysLogSupport As Boolean = False
-        Dim bSyslog As Boolean = False
-        Dim bGetCallSettingDetail As Boolean = False
+        Dim bIsCgiHotelInfoPage As Boolean = False
+        Dim bMergeLine1Line2SipAccountPage As Boolean = False
+        Dim bHaveFirmwareConfirmPage As Boolean = False
+        Dim bHaveSyslogDebugFeature As Boolean = False
+        Dim bIsSyslogSupport As Boolean = False
         Dim bSyslogEnabled As Boolean = False
-        Dim bInfLinkStatus As Boolean = False
-        Dim bGetCallSettingOk As Boolean = False
-        Dim bTelnetCallWaiting As Boolean
+        Dim bHaveRegisterFile As Boolean = False
+        Dim bRegisterStatus As Boolean = False
+        Dim bIsCordlessPhone As Boolean
 
-        Dim szMacAddress As String = ""
+        Dim szAccount1 As String = ""
         Dim szRoomNumber As String = ""
-        Dim szSipStatus As String = ""
+        Dim szAccount2 As String = ""
         Dim szLine1Extension As String = ""
         Dim szLine2Extension As String = ""
 
@@ -300,7 +300,7 @@ Partial Public Class clsCfgThread
 
                     ' CTM/CL reads take no cookies; LS reads reuse the cookies from the login.
                     If oLoginInfo.eModelSeries = ModelSeries.CTM_CL_Series Then
-                        oSipPhone.m_eErrorCode = g_oFirmwareThread.ReadFirmwareVersionHttpFunc(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, bIsDefaultPaage, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szFlashSize, szErrorString)
+                        oSipPhone.m_eErrorCode = g_oFirmwareThread.ReadFirmwareVersionHttpFunc(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, bHaveLoadHtmlCgiUrl, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szFlashSize, szErrorString)
                     Else
                         oSipPhone.m_eErrorCode = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, oCookies, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szCfgVer, szErrorString)
                         If oSipPhone.m_eErrorCode = ErrorCode.Ok Then
@@ -345,7 +345,7 @@ Partial Public Class clsCfgThread
                         End If
 
                         If oSipPhone.m_eErrorCode = ErrorCode.Ok Then
-                            oSipPhone.m_eErrorCode = g_oFirmwareThread.ReadLsSeriesCallSettingsHttpFunc(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, oCookies, bSubscribeRemoteMOH, szErrorString)
+                            oSipPhone.m_eErrorCode = g_oFirmwareThread.ReadLsSeriesCallSettingsHttpFunc(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, oCookies, bSupportRemoteMOH, szErrorString)
                         End If
                     End If
 
@@ -357,14 +357,15 @@ Partial Public Class clsCfgThread
                 If oSipPhone.m_eErrorCode = ErrorCode.Ok Then
 
                     ' The home menu read must succeed before phone info is read, because its flags
-                    ' (call waiting, syslog support, syslog) are inputs to ReadPhoneInfoHttpFunc.
+                    ' (CGI hotel info page, merged Line1/Line2 SIP account page, syslog debug feature)
+                    ' are inputs to ReadPhoneInfoHttpFunc.
                     If oLoginInfo.eModelSeries = ModelSeries.CTM_CL_Series Then
                         For j = 0 To g_iWebRequestReTry
                             If j > 0 Then
                                 oDataLog.HtmlLog(szIpAddress, "Get home menu info need retry ... #" & j)
                             End If
 
-                            oSipPhone.m_eErrorCode = g_oFirmwareThread.ReadWebPortalHomeMenuHttpFunc(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, bIsDefaultPaage, bCallWaitingEnabled, bSysLogSupportDetail, bSysLogSupport, bSyslog, szErrorString)
+                            oSipPhone.m_eErrorCode = g_oFirmwareThread.ReadWebPortalHomeMenuHttpFunc(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, bHaveLoadHtmlCgiUrl, bIsCgiHotelInfoPage, bMergeLine1Line2SipAccountPage, bHaveFirmwareConfirmPage, bHaveSyslogDebugFeature, szErrorString)
                             If oSipPhone.m_eErrorCode = ErrorCode.Ok Then
                                 Exit For
                             End If
@@ -380,7 +381,7 @@ Partial Public Class clsCfgThread
                                 oDataLog.HtmlLog(szIpAddress, "Get phone information need retry ... #" & j)
                             End If
 
-                            oSipPhone.m_eErrorCode = g_oFirmwareThread.ReadPhoneInfoHttpFunc(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, bCallWaitingEnabled, bSysLogSupportDetail, bSyslog, szRoomNumber, szLine1Extension, szLine2Extension, bInfLinkStatus, bGetCallSettingOk, bGetCallSettingDetail, bSyslogEnabled, szErrorString)
+                            oSipPhone.m_eErrorCode = g_oFirmwareThread.ReadPhoneInfoHttpFunc(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, bIsCgiHotelInfoPage, bMergeLine1Line2SipAccountPage, bHaveSyslogDebugFeature, szRoomNumber, szLine1Extension, szLine2Extension, bHaveRegisterFile, bRegisterStatus, bIsSyslogSupport, bSyslogEnabled, szErrorString)
                             If oSipPhone.m_eErrorCode = ErrorCode.Ok Then
                                 Exit For
                             End If
@@ -391,12 +392,12 @@ Partial Public Class clsCfgThread
                                 oDataLog.HtmlLog(szIpAddress, "Get phone information need retry ... #" & j)
                             End If
 
-                            oSipPhone.m_eErrorCode = g_oFirmwareThread.ReadLsSeriesPhoneInfoHttpFunc(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, oCookies, szRoomNumber, szLine1Extension, szLine2Extension, bGetCallSettingOk, bSyslogEnabled, szErrorString)
+                            oSipPhone.m_eErrorCode = g_oFirmwareThread.ReadLsSeriesPhoneInfoHttpFunc(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, oCookies, szRoomNumber, szLine1Extension, szLine2Extension, bRegisterStatus, bSyslogEnabled, szErrorString)
                             ' The LS series path sets both flags whatever the read returns. Its
                             ' status is therefore always Registered or Unregistered and its syslog
                             ' always Enabled or Disabled, never Ready or Not Supported.
-                            bInfLinkStatus = True
-                            bGetCallSettingDetail = True
+                            bHaveRegisterFile = True
+                            bIsSyslogSupport = True
                             If oSipPhone.m_eErrorCode = ErrorCode.Ok Then
                                 Exit For
                             End If
@@ -416,7 +417,7 @@ Partial Public Class clsCfgThread
             oSipPhone.m_eErrorCode = oSIPSocket.TcpConnect(szIpAddress, oLoginInfo.szUsername, oLoginInfo.szPwd)
 
             If oSipPhone.m_eErrorCode = ErrorCode.Ok Then
-                oSipPhone.m_eErrorCode = oSIPSocket.GetDeviceInfoStatus(szIpAddress, szRoomNumber, szLine1Extension, szLine2Extension, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szMacAddress, szSipStatus, bInfLinkStatus, bGetCallSettingOk, bTelnetCallWaiting, bGetCallSettingDetail, bSyslogEnabled)
+                oSipPhone.m_eErrorCode = oSIPSocket.GetDeviceInfoStatus(szIpAddress, szRoomNumber, szLine1Extension, szLine2Extension, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szAccount1, szAccount2, bHaveRegisterFile, bRegisterStatus, bIsCordlessPhone, bIsSyslogSupport, bSyslogEnabled)
             End If
 
         End If
@@ -458,17 +459,17 @@ SetResult:
         oSipPhone.m_szSyslogStatus = szSyslogStatus
         oSipPhone.m_eModelSeries = oLoginInfo.eModelSeries
         oSipPhone.m_bHttps = oLoginInfo.bIsHttps
-        oSipPhone.m_bRemoteMOH = bSubscribeRemoteMOH
+        oSipPhone.m_bRemoteMOH = bSupportRemoteMOH
         oSipPhone.m_szFlashSize = szFlashSize
 
 
         ' Status and syslog text are derived only on success. On failure the syslog text stays
         ' empty and DiscoveryThreadProc sets the status to Unknown.
         If oSipPhone.m_eErrorCode = ErrorCode.Ok Then
-            ' Link status plus a call settings read gives Registered, link status alone gives
-            ' Unregistered, and no link status gives Ready.
-            If bInfLinkStatus Then
-                If bGetCallSettingOk Then
+            ' A register file plus a registered status gives Registered, a register file alone
+            ' gives Unregistered, and no register file gives Ready.
+            If bHaveRegisterFile Then
+                If bRegisterStatus Then
                     oSipPhone.m_szStatus = "Registered"
                 Else
                     oSipPhone.m_szStatus = "Unregistered"
@@ -477,7 +478,7 @@ SetResult:
                 oSipPhone.m_szStatus = "Ready"
             End If
 
-            If bGetCallSettingDetail Then
+            If bIsSyslogSupport Then
                 If bSyslogEnabled Then
                     oSipPhone.m_szSyslogStatus = "Enabled"
                 Else
@@ -642,12 +643,12 @@ SetResult:
             End SyncLock
 
             ' Once every IP in the pool has been counted, the thread that finished last re-enables
-            ' the GUI and resets g_iToolRunTimeStatus to 0.
+            ' the GUI and resets g_iToolRunTimeStatus to RunTimeMode.Idle.
             If m_dictPingIPPool.Count = m_iThreadIndexCount Then
                 DoEnableRefreshGUI()
                 DoEnableButtonGUI()
 
-                g_iToolRunTimeStatus = 0
+                g_iToolRunTimeStatus = RunTimeMode.Idle
             End If
 
         Loop Until (szIp = "") Or (g_bStopRequest = True)

@@ -269,18 +269,17 @@ SCAN_END:
         Dim aszInfo() As String = Nothing
         Dim eResult As ErrorCode
 
-        Dim szCellValue As String = ""
+        Dim szErrorMsg As String = ""
 
         ' Each entry returned is "room;key", where the key is the MAC or the extension depending
         ' on the checkbox.
         If myForm.chkMonitorByMac.Checked Then
-            eResult = g_SL.ReadExcelParamsInAllSheet(g_szScanMasterFilePath, "roomnumber;MacAddress", aszRoomNumberInfo, szCellValue)
+            eResult = g_SL.ReadExcelParamsInAllSheet(g_szScanMasterFilePath, "roomnumber;MacAddress", aszRoomNumberInfo, szErrorMsg)
         Else
-            eResult = g_SL.ReadExcelParamsInAllSheet(g_szScanMasterFilePath, "roomnumber;extension", aszRoomNumberInfo, szCellValue)
+            eResult = g_SL.ReadExcelParamsInAllSheet(g_szScanMasterFilePath, "roomnumber;extension", aszRoomNumberInfo, szErrorMsg)
         End If
         If eResult <> ErrorCode.Ok Then
-            GetDeviceInfoFromExcel = eResult
-            Return GetDeviceInfoFromExcel
+            Return eResult
         End If
 
         ' Nothing counts as a read failure, while an empty array still returns Ok.
@@ -591,22 +590,22 @@ SCAN_END:
     ''' </summary>
     Private Function GetHsSyncReportFunc(ByVal szIpAddress As String, ByRef szHsStatusReport As String, ByRef alHsInRangeList As ArrayList, ByRef alHsOutOfRangeList As ArrayList) As ErrorCode
         Dim oTcpConnect As New clsSIPSocket
-        Dim szPowerOnTime As String = ""
-        Dim szVersion As String = ""
-        Dim szHWVer As String = ""
-        Dim szSerialNumber As String = ""
-        Dim szMac As String = ""
-        Dim szAuthorizedMac As String = ""
         Dim szRoomNumber As String = ""
         Dim szLine1Extension As String = ""
         Dim szLine2Extension As String = ""
+        Dim szFirmwareVersion As String = ""
         Dim szFrequencyBand As String = ""
+        Dim szModelNumber As String = ""
+        Dim szSerialNumber As String = ""
+        Dim szAccount1 As String = ""
+        Dim szAccount2 As String = ""
+        Dim szMac As String = ""
 
-        Dim bMohEnable As Boolean
-        Dim bHMohEnable As Boolean
-        Dim bDefaultRingEnable As Boolean
-        Dim bHandsetReportAvailable As Boolean
-        Dim bSipExtensionReportAvailable As Boolean
+        Dim bHaveRegisterFile As Boolean
+        Dim bIsSyslogSupport As Boolean
+        Dim bRegisterStatus As Boolean
+        Dim bIsCordlessPhone As Boolean
+        Dim bSyslogEnable As Boolean
 
         oDataLog.OperationLog(szIpAddress, "Scan devices thru telnet.")
         ' If the connection fails, the function returns before asking for device info.
@@ -614,10 +613,10 @@ SCAN_END:
             szHsStatusReport = "Handset report does not found"
             Exit Function
         End If
-        If oTcpConnect.GetDeviceInfoStatus(szIpAddress, szPowerOnTime, szVersion, szHWVer, szFrequencyBand, szAuthorizedMac, szSerialNumber, szRoomNumber, szMac, szLine1Extension, szLine2Extension, bMohEnable, bDefaultRingEnable, bHandsetReportAvailable, bHMohEnable, bSipExtensionReportAvailable) = ErrorCode.Ok Then
-            ' A device that reports no handset report is treated as a corded phone, and the sync
-            ' report is not requested.
-            If bHandsetReportAvailable Then
+        If oTcpConnect.GetDeviceInfoStatus(szIpAddress, szRoomNumber, szLine1Extension, szLine2Extension, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szAccount1, szAccount2, bHaveRegisterFile, bRegisterStatus, bIsCordlessPhone, bIsSyslogSupport, bSyslogEnable) = ErrorCode.Ok Then
+            ' A device not reported as cordless is treated as a corded phone, and the sync report
+            ' is not requested.
+            If bIsCordlessPhone Then
                 If oTcpConnect.GetHsSynchronizationReport(szIpAddress, szHsStatusReport, alHsInRangeList, alHsOutOfRangeList) <> ErrorCode.Ok Then
                     szHsStatusReport = "Handset report does not found"
                 End If
