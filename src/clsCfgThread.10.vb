@@ -308,23 +308,23 @@ Partial Public Class clsCfgThread
                     Next
                     szOnlineSmartPhoneForInTabReport &= "------------------------------------------------------------------------------------" & vbCrLf
 
-                    ' Format 0 includes every unit and 1 only abnormal ones; any other value
-                    ' leaves the handset detail empty.
-                    If g_iTextReportContentFormatIndex = 0 Then 'show all ipei
+                    ' Full includes every unit and FailSetsOnly only abnormal ones; any other
+                    ' value leaves the handset detail empty.
+                    If g_iTextReportContentFormatIndex = EmailTextReportContentSelect.Full Then 'show all ipei
                         szHsDetailReport &= szOnlineSmartPhoneForInTabReport
 
-                    ElseIf g_iTextReportContentFormatIndex = 1 Then 'only abnormal units
+                    ElseIf g_iTextReportContentFormatIndex = EmailTextReportContentSelect.FailSetsOnly Then 'only abnormal units
                         If bIsRegisterStatusExpcted = False Then
                             szHsDetailReport &= szOnlineSmartPhoneForInTabReport
                         End If
                     End If
                 End If
 
-                ' With any format other than 0 or 1 no rows are added, and the ONLINE section
-                ' header below is then omitted.
-                If g_iTextReportContentFormatIndex = 0 Then 'show all ipei
+                ' With any format other than Full or FailSetsOnly no rows are added, and the
+                ' ONLINE section header below is then omitted.
+                If g_iTextReportContentFormatIndex = EmailTextReportContentSelect.Full Then 'show all ipei
                     szOnlineSmartPhoneInTab &= szOnlineSmartPhone
-                ElseIf g_iTextReportContentFormatIndex = 1 Then 'only abnormal units
+                ElseIf g_iTextReportContentFormatIndex = EmailTextReportContentSelect.FailSetsOnly Then 'only abnormal units
                     If bIsRegisterStatusExpcted = False Then
 
                         szOnlineSmartPhoneInTab &= szOnlineSmartPhone
@@ -581,19 +581,19 @@ Partial Public Class clsCfgThread
                     Next
                     szOnlineSmartPhoneForInTabReport &= "------------------------------------------------------------------------------------" & vbCrLf
 
-                    If g_iTextReportContentFormatIndex = 0 Then 'show all ipei
+                    If g_iTextReportContentFormatIndex = EmailTextReportContentSelect.Full Then 'show all ipei
                         szHsDetailReportForEmailAlert &= szOnlineSmartPhoneForInTabReport
 
-                    ElseIf g_iTextReportContentFormatIndex = 1 Then 'only abnormal units
+                    ElseIf g_iTextReportContentFormatIndex = EmailTextReportContentSelect.FailSetsOnly Then 'only abnormal units
                         If bIsRegisterStatusExpcted = False Then
                             szHsDetailReportForEmailAlert &= szOnlineSmartPhoneForInTabReport
                         End If
                     End If
                 End If
 
-                If g_iTextReportContentFormatIndex = 0 Then 'show all ipei
+                If g_iTextReportContentFormatIndex = EmailTextReportContentSelect.Full Then 'show all ipei
                     szOnlineSmartPhoneInTab &= szOnlineSmartPhone
-                ElseIf g_iTextReportContentFormatIndex = 1 Then 'only abnormal units
+                ElseIf g_iTextReportContentFormatIndex = EmailTextReportContentSelect.FailSetsOnly Then 'only abnormal units
                     If bIsRegisterStatusExpcted = False Then
                         szOnlineSmartPhoneInTab &= szOnlineSmartPhone
                     End If

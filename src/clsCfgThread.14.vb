@@ -389,9 +389,9 @@ Partial Public Class clsCfgThread
         End If
 
         ' The schedule, scan and email-alert controls are re-enabled only when no scheduled scan
-        ' mode is set and g_iToolRunTimeStatus is not 7. Otherwise they keep whatever state they
-        ' had.
-        If g_bScheduleScanMode = False And g_iToolRunTimeStatus <> 7 Then
+        ' mode is set and g_iToolRunTimeStatus is not RunTimeMode.ScheduleScan. Otherwise they keep
+        ' whatever state they had.
+        If g_bScheduleScanMode = False And g_iToolRunTimeStatus <> RunTimeMode.ScheduleScan Then
             If myForm.chkScanMasterConfigFileNeed.InvokeRequired Then
                 myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
             Else

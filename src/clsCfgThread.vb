@@ -292,7 +292,7 @@ Partial Public Class clsCfgThread
         DoShowMsgBox("Operation finished.", MessageBoxButtons.OK)
         DoEnableButtonGUI()
         ' The status flags are reset last, after the message and the button update.
-        g_iToolRunTimeStatus = 0
+        g_iToolRunTimeStatus = RunTimeMode.Idle
         g_bDeviceConfigThreadEnd = True
     End Sub
 
@@ -316,7 +316,7 @@ Partial Public Class clsCfgThread
         Next
         DoShowMsgBox("Operation finished.", MessageBoxButtons.OK)
         DoEnableButtonGUI()
-        g_iToolRunTimeStatus = 0
+        g_iToolRunTimeStatus = RunTimeMode.Idle
         g_bDeviceConfigThreadEnd = True
     End Sub
 
@@ -340,7 +340,7 @@ Partial Public Class clsCfgThread
         Next
         DoShowMsgBox("Operation finished.", MessageBoxButtons.OK)
         DoEnableButtonGUI()
-        g_iToolRunTimeStatus = 0
+        g_iToolRunTimeStatus = RunTimeMode.Idle
         g_bDeviceConfigThreadEnd = True
     End Sub
 
