@@ -224,7 +224,7 @@ Public Class clsSIPSocket
         For iLoop = 0 To 5
             TcpWriteString(szIpAddress, "cat sip_account_reg_status")
             ErrorStatus = ShowTcpString("#", szTmp)
-            If ErrorStatus = 0 And InStr(szTmp, "FW_Version=") > 0 Then Exit For
+            If ErrorStatus = ErrorCode.Ok And InStr(szTmp, "FW_Version=") > 0 Then Exit For
             oDataLog.OperationLog(szIpAddress, szTmp)
             Thread.Sleep(500)
         Next
@@ -297,7 +297,7 @@ Public Class clsSIPSocket
         For iLoop = 0 To 5
             TcpWriteString(szIpAddress, "cat hotel_user_setting.cfg")
             ErrorStatus = ShowTcpString("#", szTmp)
-            If ErrorStatus = 0 And InStr(szTmp, "RoomNumber=") > 0 Then Exit For
+            If ErrorStatus = ErrorCode.Ok And InStr(szTmp, "RoomNumber=") > 0 Then Exit For
             oDataLog.OperationLog(szIpAddress, szTmp)
             Thread.Sleep(500)
         Next
@@ -324,7 +324,7 @@ Public Class clsSIPSocket
         For iLoop = 0 To 5
             TcpWriteString(szIpAddress, "cat appl_version_log.cfg")
             ErrorStatus = ShowTcpString("#", szTmp)
-            If ErrorStatus = 0 And InStr(szTmp, "MAC=") > 0 Then Exit For
+            If ErrorStatus = ErrorCode.Ok And InStr(szTmp, "MAC=") > 0 Then Exit For
             oDataLog.OperationLog(szIpAddress, szTmp)
             Thread.Sleep(500)
         Next
@@ -369,7 +369,7 @@ Public Class clsSIPSocket
         For iLoop = 0 To 5
             TcpWriteString(szIpAddress, "cat SIP_account_1.cfg")
             ErrorStatus = ShowTcpString("#", szTmp)
-            If ErrorStatus = 0 And InStr(szTmp, "user_name=") > 0 Then Exit For
+            If ErrorStatus = ErrorCode.Ok And InStr(szTmp, "user_name=") > 0 Then Exit For
             oDataLog.OperationLog(szIpAddress, szTmp)
             Thread.Sleep(500)
         Next
@@ -397,7 +397,7 @@ Public Class clsSIPSocket
             For iLoop = 0 To 5
                 TcpWriteString(szIpAddress, "cat SIP_account_2.cfg")
                 ErrorStatus = ShowTcpString("#", szTmp)
-                If ErrorStatus = 0 And InStr(szTmp, "user_name=") > 0 Then Exit For
+                If ErrorStatus = ErrorCode.Ok And InStr(szTmp, "user_name=") > 0 Then Exit For
                 oDataLog.OperationLog(szIpAddress, szTmp)
                 Thread.Sleep(500)
             Next
@@ -463,7 +463,7 @@ Public Class clsSIPSocket
                 For iLoop = 0 To 5
                     TcpWriteString(szIpAddress, "cat print_log_settings.cfg")
                     ErrorStatus = ShowTcpString("#", szTmp)
-                    If ErrorStatus = 0 And InStr(szTmp, "print_enable=") > 0 Then Exit For
+                    If ErrorStatus = ErrorCode.Ok And InStr(szTmp, "print_enable=") > 0 Then Exit For
                     oDataLog.OperationLog(szIpAddress, szTmp)
                     Thread.Sleep(500)
                 Next
@@ -549,7 +549,7 @@ Public Class clsSIPSocket
         '//Go to root directory.
         For iLoop = 0 To 5
             ErrorStatus = GoToRootDir(szIpAddress)
-            If ErrorStatus = 0 Then Exit For
+            If ErrorStatus = ErrorCode.Ok Then Exit For
             oDataLog.OperationLog(szIpAddress, "Error: Cannot return to root directory.")
             Thread.Sleep(500)
         Next
@@ -564,7 +564,7 @@ Public Class clsSIPSocket
             End If
             Thread.Sleep(500)
         Next
-        If ErrorStatus <> 0 Then
+        If ErrorStatus <> ErrorCode.Ok Then
             Return ErrorCode.CannotRemoveHsSynchronizationStatusReq
         End If
 
@@ -577,7 +577,7 @@ Public Class clsSIPSocket
             End If
             Thread.Sleep(500)
         Next
-        If ErrorStatus <> 0 Then
+        If ErrorStatus <> ErrorCode.Ok Then
             Return ErrorCode.CannotRemoveReportHsSynchronizationStatus
         End If
 
@@ -586,10 +586,10 @@ Public Class clsSIPSocket
             TcpWriteString(szIpAddress, "cd tmp/")
             ErrorStatus = ShowTcpString("#", szTmp)
             oDataLog.OperationLog(szIpAddress, szTmp)
-            If ErrorStatus = 0 Then Exit For
+            If ErrorStatus = ErrorCode.Ok Then Exit For
             Thread.Sleep(500)
         Next
-        If ErrorStatus <> 0 Then
+        If ErrorStatus <> ErrorCode.Ok Then
             Return ErrorStatus
         End If
 
@@ -597,7 +597,7 @@ Public Class clsSIPSocket
         For iLoop = 0 To 5
             TcpWriteString(szIpAddress, "touch HsSynchronizationStatusReq")
             ErrorStatus = ShowTcpString("#", szTmp)
-            If ErrorStatus <> 0 Then
+            If ErrorStatus <> ErrorCode.Ok Then
                 Return ErrorStatus
             Else
                 '//Wait for the new file created.
@@ -618,7 +618,7 @@ Public Class clsSIPSocket
             TcpWriteString(szIpAddress, "ls -al")
             ErrorStatus = ShowTcpString("#", szTmp)
             oDataLog.OperationLog(szIpAddress, szTmp)
-            If ErrorStatus <> 0 Then
+            If ErrorStatus <> ErrorCode.Ok Then
                 Return ErrorStatus
             ElseIf InStr(szTmp, "ReportHsSynchronizationStatus") > 0 Then
                 Dim iRetryCount As Integer
@@ -626,17 +626,17 @@ Public Class clsSIPSocket
                     TcpWriteString(szIpAddress, "cat ReportHsSynchronizationStatus")
                     ErrorStatus = ShowTcpString("#", szTmp)
                     oDataLog.OperationLog(szIpAddress, szTmp)
-                    If ErrorStatus = 0 Then
+                    If ErrorStatus = ErrorCode.Ok Then
                         Exit For
                     Else
                         Thread.Sleep(500)
                     End If
                 Next
-                If ErrorStatus <> 0 Then
+                If ErrorStatus <> ErrorCode.Ok Then
                     Return ErrorCode.CannotReadReportHsSynchronizationStatus
                 End If
                 ErrorStatus = ShowHsSynchronizationStatus(szTmp, szHsStatusReport, alHsInRangeList, alHsOutOfRangeList)
-                If ErrorStatus <> 0 Then
+                If ErrorStatus <> ErrorCode.Ok Then
                     Return ErrorStatus
                 End If
                 bHsSynchronizationReport = True
@@ -736,7 +736,7 @@ Public Class clsSIPSocket
         For iLoop = 0 To 5
             TcpWriteString(szIpAddress, "cat " & szFileName)
             ErrorStatus = ShowTcpString("#", szTmp)
-            If ErrorStatus = 0 And InStr(szTmp, "root:") > 0 Then
+            If ErrorStatus = ErrorCode.Ok And InStr(szTmp, "root:") > 0 Then
                 Exit For
             Else
                 Thread.Sleep(500)
@@ -745,7 +745,7 @@ Public Class clsSIPSocket
                 Thread.Sleep(500)
             End If
         Next
-        If ErrorStatus = 0 Then
+        If ErrorStatus = ErrorCode.Ok Then
             szTmp = szTmp.Replace(vbCr, "")
             szFileContent = szTmp
             Return ErrorCode.Ok
@@ -808,7 +808,7 @@ Public Class clsSIPSocket
                         TcpWriteString(szIpAddress, "tftp -g " & strTmp & " -l admin.cgi")
                         ErrorStatus = ShowTcpString("#", szTmp, "", 200)
                         oDataLog.OperationLog(szIpAddress, szTmp)
-                        If ErrorStatus = 0 And InStr(szTmp, "tftp:") = 0 Then
+                        If ErrorStatus = ErrorCode.Ok And InStr(szTmp, "tftp:") = 0 Then
                             If CheckCgiFileSize(szIpAddress, "53470") = True Then
                                 g_szTftpServerIP = strTmp
                                 bResult = True
@@ -825,7 +825,7 @@ Public Class clsSIPSocket
                     TcpWriteString(szIpAddress, "tftp -g " & g_szTftpServerIP & " -l admin.cgi")
                     ErrorStatus = ShowTcpString("#", szTmp, "", 200)
                     oDataLog.OperationLog(szIpAddress, szTmp)
-                    If ErrorStatus = 0 And InStr(szTmp, "tftp:") = 0 Then
+                    If ErrorStatus = ErrorCode.Ok And InStr(szTmp, "tftp:") = 0 Then
                         If CheckCgiFileSize(szIpAddress, "53470") = True Then
                             bResult = True
                         Else
@@ -882,7 +882,7 @@ Public Class clsSIPSocket
                 TcpWriteString(szIpAddress, "ls -al")
                 ErrorStatus = ShowTcpString("#", szTmp, "", 200)
                 oDataLog.OperationLog(szIpAddress, szTmp)
-                If ErrorStatus = 0 And szTmp <> "" Then
+                If ErrorStatus = ErrorCode.Ok And szTmp <> "" Then
                     szTmpArray = szTmp.Split(vbCr) '//Use vbCr char to split string into array.
                     For iRetryCount2 = 0 To szTmpArray.Length - 1
                         If InStr(szTmpArray(iRetryCount2), "admin.cgi") > 0 AndAlso InStr(szTmpArray(iRetryCount2), szFileSize) > 0 Then
@@ -938,7 +938,7 @@ Public Class clsSIPSocket
         szFlashSize = ""
         '//return value.no-existence directory,no-existence file.
         ErrorStatus = CatFileContentFunc(szIpAddress, "appl_version_log.cfg", szCatText)
-        If ErrorStatus = 0 Then
+        If ErrorStatus = ErrorCode.Ok Then
             If szCatText <> "" Then
                 szCatText = szCatText.Replace(vbCr, "") '//Remove "vbCr" string.
                 szCatTextArray = szCatText.Split(vbLf) '//Use vbLf char to split string into array.
@@ -978,7 +978,7 @@ Public Class clsSIPSocket
         For iRetryCount = 0 To 5
             TcpWriteString(szIpAddress, "ls -1")
             ErrorStatus = ShowTcpString("#", szTmp)
-            If ErrorStatus = 0 And InStr(szTmp, ".cfg") > 0 Then
+            If ErrorStatus = ErrorCode.Ok And InStr(szTmp, ".cfg") > 0 Then
                 Exit For
             Else
                 Thread.Sleep(500)
@@ -987,7 +987,7 @@ Public Class clsSIPSocket
                 Thread.Sleep(500)
             End If
         Next
-        If ErrorStatus = 0 Then
+        If ErrorStatus = ErrorCode.Ok Then
             szTmp = szTmp.Replace(vbTab, "") '//Remove "vbTab" string.
             szTmp = szTmp.Replace(vbLf, "") '//Remove "vbLf" string.
             szTmp = szTmp.Replace(vbVerticalTab, "") '//Remove "vbVerticalTab" string.
@@ -1018,7 +1018,7 @@ Public Class clsSIPSocket
         For iRetryCount = 0 To 5
             TcpWriteString(szIpAddress, "cat " & szCfgName)
             ErrorStatus = ShowTcpString("#", szTmp)
-            If ErrorStatus = 0 And InStr(szTmp, "=") > 0 Then
+            If ErrorStatus = ErrorCode.Ok And InStr(szTmp, "=") > 0 Then
                 Exit For
             Else
                 Thread.Sleep(500)
@@ -1027,7 +1027,7 @@ Public Class clsSIPSocket
                 Thread.Sleep(500)
             End If
         Next
-        If ErrorStatus = 0 Then
+        If ErrorStatus = ErrorCode.Ok Then
             szTmp = szTmp.Replace(vbCr, "") '//Remove "vbCr" string.
             szCfgContent = szTmp
             Return ErrorCode.Ok
@@ -1042,7 +1042,7 @@ Public Class clsSIPSocket
         Dim ErrorStatus As ErrorCode
         For iRetryCount = 0 To 5
             ErrorStatus = TcpWriteString(szIpAddress, "cat > " & szFileName)
-            If ErrorStatus <> 0 Then
+            If ErrorStatus <> ErrorCode.Ok Then
                 szError = "Cat write cfg fail."
                 Return ErrorStatus
             Else
@@ -1050,21 +1050,21 @@ Public Class clsSIPSocket
             End If
 
             ErrorStatus = ShowTcpString("passwd", szTmp)
-            If ErrorStatus = 0 Then
+            If ErrorStatus = ErrorCode.Ok Then
                 ErrorStatus = TcpCatWriteString(szIpAddress, szContent)
-                If ErrorStatus <> 0 Then
+                If ErrorStatus <> ErrorCode.Ok Then
                     szError = "Cat write content into cfg fail."
                     Return ErrorStatus
                 End If
                 ErrorStatus = ShowTcpString("#", szTmp)
-                If ErrorStatus <> 0 Then
+                If ErrorStatus <> ErrorCode.Ok Then
                     Continue For
                 End If
 
                 Return ErrorCode.Ok
             Else
                 ErrorStatus = TcpWriteString(szIpAddress, "")
-                If ErrorStatus <> 0 Then
+                If ErrorStatus <> ErrorCode.Ok Then
                     szError = "Check current directory fail."
                     Return ErrorStatus
                 Else
@@ -1072,11 +1072,11 @@ Public Class clsSIPSocket
                 End If
 
                 ErrorStatus = ShowTcpString("#", szTmp)
-                If ErrorStatus <> 0 Then
+                If ErrorStatus <> ErrorCode.Ok Then
                     TcpCatWriteString(szIpAddress, "")
                     Thread.Sleep(500)
                     ErrorStatus = ShowTcpString("#", szTmp)
-                    If ErrorStatus <> 0 Then
+                    If ErrorStatus <> ErrorCode.Ok Then
                         szError = "Leave cat write linux directory fail."
                         Return ErrorStatus
                     End If
@@ -1092,7 +1092,7 @@ Public Class clsSIPSocket
         Dim ErrorStatus As ErrorCode
         For iRetryCount = 0 To 5
             ErrorStatus = TcpWriteString(szIpAddress, "cat > " & szExcelCfgName)
-            If ErrorStatus <> 0 Then
+            If ErrorStatus <> ErrorCode.Ok Then
                 szError = "Cat write cfg fail."
                 Return ErrorStatus
             Else
@@ -1100,21 +1100,21 @@ Public Class clsSIPSocket
             End If
 
             ErrorStatus = ShowTcpString(".cfg", szTmp)
-            If ErrorStatus = 0 Then
+            If ErrorStatus = ErrorCode.Ok Then
                 ErrorStatus = TcpCatWriteString(szIpAddress, szContent)
-                If ErrorStatus <> 0 Then
+                If ErrorStatus <> ErrorCode.Ok Then
                     szError = "Cat write content into cfg fail."
                     Return ErrorStatus
                 End If
                 ErrorStatus = ShowTcpString("#", szTmp)
-                If ErrorStatus <> 0 Then
+                If ErrorStatus <> ErrorCode.Ok Then
                     Continue For
                 End If
 
                 Return ErrorCode.Ok
             Else
                 ErrorStatus = TcpWriteString(szIpAddress, "")
-                If ErrorStatus <> 0 Then
+                If ErrorStatus <> ErrorCode.Ok Then
                     szError = "Check current directory fail."
                     Return ErrorStatus
                 Else
@@ -1122,11 +1122,11 @@ Public Class clsSIPSocket
                 End If
 
                 ErrorStatus = ShowTcpString("#", szTmp)
-                If ErrorStatus <> 0 Then
+                If ErrorStatus <> ErrorCode.Ok Then
                     TcpCatWriteString(szIpAddress, "")
                     Thread.Sleep(500)
                     ErrorStatus = ShowTcpString("#", szTmp)
-                    If ErrorStatus <> 0 Then
+                    If ErrorStatus <> ErrorCode.Ok Then
                         szError = "Leave cat write linux directory fail."
                         Return ErrorStatus
                     End If
@@ -1142,7 +1142,7 @@ Public Class clsSIPSocket
         TcpWriteString(szIpAddress, "kill -9 `cat /tmp/watchdog_pid`")
         ErrorStatus = ShowTcpString("#", szTmp)
         oDataLog.OperationLog(szIpAddress, szTmp) '//Write the result to log file to record running status.
-        If ErrorStatus = 0 Then
+        If ErrorStatus = ErrorCode.Ok Then
             TcpWriteString(szIpAddress, "reboot")
             Return ErrorCode.Ok
         Else
@@ -1160,7 +1160,7 @@ Public Class clsSIPSocket
             If g_bStopRequest Then Return ErrorCode.StopRequest
             ErrorStatus = PingFunction(szIpAddress, g_iPingMillisecondsTimeout)
             oDataLog.OperationLog(szIpAddress, "ping check #" & CStr(iRetryCount2 + 1) & " ...")
-            If ErrorStatus <> 0 Then
+            If ErrorStatus <> ErrorCode.Ok Then
                 iFailVerifyCount = iFailVerifyCount + 1
                 If iFailVerifyCount >= 2 Then
                     Return ErrorCode.Ok
@@ -1175,11 +1175,11 @@ Public Class clsSIPSocket
     Public Function GoToRootDir(ByVal szIpAddress As String) As ErrorCode
         Dim szTmp As String = ""
         Dim iRetryCount As Integer
-        Dim ErrorStatus As Integer
+        Dim ErrorStatus As ErrorCode
         For iRetryCount = 0 To 5
             TcpWriteString(szIpAddress, "cd") '//Write string to goto root directory.
             ErrorStatus = ShowTcpString("#", szTmp)
-            If ErrorStatus = 0 Then Exit For
+            If ErrorStatus = ErrorCode.Ok Then Exit For
             Thread.Sleep(500)
         Next
         Return ErrorStatus
@@ -1188,7 +1188,7 @@ Public Class clsSIPSocket
     Public Function CreateNewLinuxFile(ByVal szIpAddress As String, ByVal szLinuxDirectory As String, ByVal szFileName As String) As ErrorCode
         Dim szTmp As String = ""
         Dim iRetryCount As Integer
-        Dim ErrorStatus As Integer
+        Dim ErrorStatus As ErrorCode
 
         '//Go to the directory and create new file.        
         For iRetryCount = 0 To 5
@@ -1202,47 +1202,47 @@ Public Class clsSIPSocket
                 szTmp = szTmp.Replace(vbLf, "")
                 szTmp = szTmp.Replace(vbCr, "")
                 If InStr(szTmp, "cd " & szLinuxDirectory & "#") > 0 Then
-                    If ErrorStatus = 0 Then
+                    If ErrorStatus = ErrorCode.Ok Then
                         Exit For
                     Else
                         Thread.Sleep(500)
                     End If
                 Else
                     oDataLog.OperationLog(szIpAddress, "Error: Cannot go to '" & szLinuxDirectory & "' directory.")
-                    ErrorStatus = -2147483632
+                    ErrorStatus = ErrorCode.TcpStringNotFound
                     Thread.Sleep(500)
                 End If
             Else
                 oDataLog.OperationLog(szIpAddress, "Error: Cannot return to root directory.")
-                ErrorStatus = -2147483632
+                ErrorStatus = ErrorCode.TcpStringNotFound
                 Thread.Sleep(500)
             End If
         Next
-        If ErrorStatus <> 0 Then Return ErrorStatus
+        If ErrorStatus <> ErrorCode.Ok Then Return ErrorStatus
 
         For iRetryCount = 0 To 5
             TcpWriteString(szIpAddress, "touch " & szFileName)
             ErrorStatus = ShowTcpString("#", szTmp)
             oDataLog.OperationLog(szIpAddress, szTmp)
-            If ErrorStatus = 0 Then
+            If ErrorStatus = ErrorCode.Ok Then
                 TcpWriteString(szIpAddress, "ls -al")
                 ErrorStatus = ShowTcpString("#", szTmp, "", 200)
                 oDataLog.OperationLog(szIpAddress, szTmp)
                 If InStr(szTmp, szFileName) > 0 Then
-                    ErrorStatus = 0
+                    ErrorStatus = ErrorCode.Ok
                     Exit For
                 Else
                     oDataLog.OperationLog(szIpAddress, "Error: Cannot create '" & szFileName & "' file.")
-                    ErrorStatus = -2147483642
+                    ErrorStatus = ErrorCode.FileNotExisted
                 End If
             End If
             Thread.Sleep(500)
         Next
-        If ErrorStatus <> 0 Then Return ErrorStatus
+        If ErrorStatus <> ErrorCode.Ok Then Return ErrorStatus
 
         For iRetryCount = 0 To 5
             ErrorStatus = GoToRootDir(szIpAddress) '//Write string to goto root directory.
-            If ErrorStatus = 0 Then Exit For
+            If ErrorStatus = ErrorCode.Ok Then Exit For
             oDataLog.OperationLog(szIpAddress, "Error: Cannot return to root directory.")
             Thread.Sleep(500)
         Next
@@ -1258,7 +1258,7 @@ Public Class clsSIPSocket
         Dim iCount As Integer
         Dim szTmpArray() As String
         Dim szTmpArray1() As String
-        Dim ErrorStatus As Integer
+        Dim ErrorStatus As ErrorCode
 
         For iLoop = 0 To 5
             TcpWriteString(szIpAddress, "cd")
@@ -1271,33 +1271,33 @@ Public Class clsSIPSocket
                 szTmp = szTmp.Replace(vbLf, "")
                 szTmp = szTmp.Replace(vbCr, "")
                 If InStr(szTmp, "cd mnt/flash/#") > 0 Then
-                    If ErrorStatus = 0 Then
+                    If ErrorStatus = ErrorCode.Ok Then
                         bSetDirectory = True
                         Exit For
                     Else
                         Thread.Sleep(500)
                     End If
                 Else
-                    ErrorStatus = -2147483632
+                    ErrorStatus = ErrorCode.TcpStringNotFound
                     Thread.Sleep(500)
                 End If
             Else
-                ErrorStatus = -2147483632
+                ErrorStatus = ErrorCode.TcpStringNotFound
                 Thread.Sleep(500)
             End If
         Next
-        If ErrorStatus = 0 Then
+        If ErrorStatus = ErrorCode.Ok Then
             For iLoop = 0 To 5
                 TcpWriteString(szIpAddress, "cat sip_account_reg_status")
                 ErrorStatus = ShowTcpString("#", szTmp)
-                If ErrorStatus = 0 Then
+                If ErrorStatus = ErrorCode.Ok Then
                     Exit For
                 Else
                     Thread.Sleep(500)
                 End If
             Next
             If InStr(szTmp, "cat: sip_account_reg_status: No such file or directory") > 0 Then
-                ErrorStatus = -2147483630
+                ErrorStatus = ErrorCode.TcpRegisterStatusFileNotFound
                 GoTo End2
             End If
 
@@ -1329,7 +1329,7 @@ Public Class clsSIPSocket
                 End If
             Next
         Else
-            ErrorStatus = -2147483631
+            ErrorStatus = ErrorCode.TcpGoToRegisterStatusDirectoryFail
             GoTo End2
         End If
         Exit Function
@@ -1351,7 +1351,7 @@ End2:
         Dim szTmpArray() As String
         Dim szTmpArray1() As String
         Dim szTmpArray2() As String
-        Dim ErrorStatus As Integer
+        Dim ErrorStatus As ErrorCode
         szModelNum = ""
         szMac = ""
         szFirmwareVersion = ""
@@ -1359,13 +1359,13 @@ End2:
         For iLoop = 0 To 5
             TcpWriteString(szIpAddress, "cat appl_version_log.cfg")
             ErrorStatus = ShowTcpString("#", szTmp)
-            If ErrorStatus = 0 Then
+            If ErrorStatus = ErrorCode.Ok Then
                 Exit For
             Else
                 Thread.Sleep(500)
             End If
         Next
-        If ErrorStatus = 0 Then
+        If ErrorStatus = ErrorCode.Ok Then
             szTmpArray = Split(szTmp.Replace(vbLf, ""), vbCr) '//Use vbCr char to split string into array.
             For iLoop = 0 To szTmpArray.Length - 1
                 If InStr(szTmpArray(iLoop), "ModelNumber=") > 0 Then
@@ -1393,21 +1393,21 @@ End2:
         Dim szTmpArray() As String
         Dim szTmpArray2() As String
         Dim iLoop As Integer
-        Dim ErrorStatus As Integer
+        Dim ErrorStatus As ErrorCode
 
         szParam = ""
         '//return value.no-existence directory,no-existence file.
         For iLoop = 0 To 5
             TcpWriteString(szIpAddress, "cat " & szCfgName)
             ErrorStatus = ShowTcpString("#", szTmp, "")
-            If ErrorStatus = 0 Then
+            If ErrorStatus = ErrorCode.Ok Then
                 Exit For
             Else
                 oDataLog.OperationLog(szIpAddress, szTmp)
                 Thread.Sleep(500)
             End If
         Next
-        If ErrorStatus = 0 Then
+        If ErrorStatus = ErrorCode.Ok Then
             szTmpArray = Split(szTmp.Replace(vbLf, ""), vbCr)
             For iLoop = 0 To szTmpArray.Length - 1
                 oDataLog.OperationLog(szIpAddress, szTmpArray(iLoop))
