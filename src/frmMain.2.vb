@@ -109,7 +109,7 @@ Partial Public Class frmMain
         Dim szSplitStr() As String
         Dim oReadIPRangeConfig As StreamReader
         Dim iDelIndex As Integer
-        Dim bCheckRange As Boolean = False
+        Dim bMonitorRowIsSelected As Boolean = False
 
         'Initial temp variable
         szFilePath = g_szDataPath & "\SHPTool.txt"
@@ -127,7 +127,7 @@ Partial Public Class frmMain
             'remove the spaces(ascii char 32) of start string
             szString = szString.TrimStart()
             'set default value as unselected
-            bCheckRange = False
+            bMonitorRowIsSelected = False
 
             'if line is commented with ';' then ignore
             If szString.StartsWith(";") = False And InStr(szString, "IPRange_") > 0 And InStr(szString, "=") > 0 Then
@@ -141,10 +141,10 @@ Partial Public Class frmMain
                     ' "1", means selected. A line with no comma stays unselected.
                     If szSplitString(1).Split(",")(1) = "0" Then
                         'unselected
-                        bCheckRange = False
+                        bMonitorRowIsSelected = False
                     Else
                         'selected
-                        bCheckRange = True
+                        bMonitorRowIsSelected = True
                     End If
                 End If
 
@@ -156,7 +156,7 @@ Partial Public Class frmMain
                     If iDelIndex >= 0 Then
                         szSplitStr(1) = szSplitStr(1).Substring(0, iDelIndex)
                     End If
-                    AddIpToDataGrid(szSplitStr(0), szSplitStr(1), bCheckRange)
+                    AddIpToDataGrid(szSplitStr(0), szSplitStr(1), bMonitorRowIsSelected)
                 Else
                     'without end ip
                     'remove end ip string if comment with ','
@@ -166,7 +166,7 @@ Partial Public Class frmMain
                     End If
                     ' A single address is passed with an empty end IP. This matches the writer,
                     ' which writes an end IP only when the cell is non-empty.
-                    AddIpToDataGrid(szSplitString(1), "", bCheckRange)
+                    AddIpToDataGrid(szSplitString(1), "", bMonitorRowIsSelected)
                 End If
 
             End If

@@ -54,8 +54,8 @@ Partial Public Class frmMain
     ''' </summary>
     Private Sub ScheduleScanSettingLoad()
 
-        Dim szSectionEnd() As String = Nothing
-        Dim szSectionStart() As String = {"ScheduleMasterConfigFileNeed", "ScheduleMasterConfigFilePath", "HsSynchronizationEnable", "TextReportContentIndex", "ScheduleStartTime", "NextStartTime",
+        Dim aszParams() As String = Nothing
+        Dim aszFieldName() As String = {"ScheduleMasterConfigFileNeed", "ScheduleMasterConfigFilePath", "HsSynchronizationEnable", "TextReportContentIndex", "ScheduleStartTime", "NextStartTime",
                                           "TimeSlot", "SlotUnit", "EmailAlertMode", "EmailFalseAlert", "IpRangeIndex", "ScheduleScanMode", "SmtpServer",
                                           "SmtpPort", "UserEmailName", "UserEmailAddress", "UserEmailPwd", "RequireSSL", "RecipientEmailAddress", "MonitorScanByMac"}
         Dim szScheduleScanMasterConfigFileNeed As String
@@ -75,39 +75,39 @@ Partial Public Class frmMain
         Dim szUserEmailName As String
         Dim szUserEmailAddress As String
         Dim szUserEmailPwd As String
-        Dim iRequireSSL As String
+        Dim szRequireSSL As String
         Dim szRecipientEmailAddresses As String
         Dim szMonitorScanByMac As String
 
         Dim szIpRangeIndexArray() As String
 
-        If ReadSHPToolIniFile(g_szShpToolFilePath, szSectionStart, szSectionEnd) = 0 Then
+        If ReadSHPToolIniFile(g_szShpToolFilePath, aszFieldName, aszParams) = ErrorCode.Ok Then
 
-            ' The values come back in the same order as the keys in szSectionStart, so each index
+            ' The values come back in the same order as the keys in aszFieldName, so each index
             ' below is tied to one key position. Adding or moving a key means changing this count
             ' and every index together.
-            If szSectionEnd.Length = 20 Then
+            If aszParams.Length = 20 Then
 
-                szScheduleScanMasterConfigFileNeed = szSectionEnd(0)
-                szScheduleScanConfigFilePath = szSectionEnd(1)
-                szHsSynchronizationEnable = szSectionEnd(2)
-                szTextReportContentFormat = szSectionEnd(3)
-                szScheduleScanStartTime = szSectionEnd(4)
-                szScheduleScanNextStartTime = szSectionEnd(5)
-                szTimeSlot = szSectionEnd(6)
-                szTimeSlotUnit = szSectionEnd(7)    '' "minutes", "hours", "days"
-                szEmailAlertMode = szSectionEnd(8)
-                szEmailFalseAlert = szSectionEnd(9)
-                szIpRangeIndex = szSectionEnd(10)
-                szScheduleScanMode = szSectionEnd(11)
-                szSmtpServer = szSectionEnd(12)
-                szSmtpPort = szSectionEnd(13)
-                szUserEmailName = szSectionEnd(14)
-                szUserEmailAddress = szSectionEnd(15)
-                szUserEmailPwd = Base64HexStringToText(szSectionEnd(16))
-                iRequireSSL = szSectionEnd(17)
-                szRecipientEmailAddresses = szSectionEnd(18)
-                szMonitorScanByMac = szSectionEnd(19)
+                szScheduleScanMasterConfigFileNeed = aszParams(0)
+                szScheduleScanConfigFilePath = aszParams(1)
+                szHsSynchronizationEnable = aszParams(2)
+                szTextReportContentFormat = aszParams(3)
+                szScheduleScanStartTime = aszParams(4)
+                szScheduleScanNextStartTime = aszParams(5)
+                szTimeSlot = aszParams(6)
+                szTimeSlotUnit = aszParams(7)    '' "minutes", "hours", "days"
+                szEmailAlertMode = aszParams(8)
+                szEmailFalseAlert = aszParams(9)
+                szIpRangeIndex = aszParams(10)
+                szScheduleScanMode = aszParams(11)
+                szSmtpServer = aszParams(12)
+                szSmtpPort = aszParams(13)
+                szUserEmailName = aszParams(14)
+                szUserEmailAddress = aszParams(15)
+                szUserEmailPwd = Base64HexStringToText(aszParams(16))
+                szRequireSSL = aszParams(17)
+                szRecipientEmailAddresses = aszParams(18)
+                szMonitorScanByMac = aszParams(19)
             Else
                 ' Any other count means the file does not match the expected key list; loading
                 ' stops and the controls keep their current state.
@@ -328,7 +328,7 @@ Partial Public Class frmMain
         txtEmailUserMailAddress.Text = szUserEmailAddress
         txtEmailPwd.Text = szUserEmailPwd
 
-        If iRequireSSL = "" Or iRequireSSL = "0" Then
+        If szRequireSSL = "" Or szRequireSSL = "0" Then
             chkRequireSsl.Checked = False
         Else
             chkRequireSsl.Checked = True

@@ -240,8 +240,8 @@ Partial Public Class frmMain
         Dim dtHour As Integer = szDateTime.Substring(11, 2)
         Dim dtMinute As Integer = szDateTime.Substring(14, 2)
         Dim oDateAndTime As DateTime = New DateTime(dtyear, dtmonth, dtDate, dtHour, dtMinute, 0)
-        Dim szResult As DateTime = CType(oDateAndTime.ToString("yyyy/MM/dd HH:mm"), DateTime)
-        Return szResult
+        Dim dtResult As DateTime = CType(oDateAndTime.ToString("yyyy/MM/dd HH:mm"), DateTime)
+        Return dtResult
 
     End Function
 
