@@ -342,7 +342,7 @@ Error_CfgProcess:
             Catch ex As InvalidOperationException
             End Try
         End If
-        g_iToolRunTimeStatus = 0
+        g_iToolRunTimeStatus = RunTimeMode.Idle
     End Sub
 
     Private Sub GenerateCfgProc()
@@ -440,7 +440,7 @@ Error_CfgProcess:
                     Catch ex As InvalidOperationException
                     End Try
                 End If
-                g_iToolRunTimeStatus = 0
+                g_iToolRunTimeStatus = RunTimeMode.Idle
             End If
         End SyncLock
     End Sub
@@ -452,7 +452,7 @@ Error_CfgProcess:
         Dim szFolderPath As String
         Dim iCount As Integer
         Dim iHeaderCount As Integer
-        Dim czWriteString As String
+        Dim szWriteString As String
         Dim szExcelFieldParams As String
 
         szFolderPath = szOutputDirectory & "\" & szSipAccount1UserName
@@ -478,10 +478,10 @@ Error_CfgProcess:
                     ' Append mode lets several fields of the same .cfg add one line each. The file
                     ' is opened and closed once per field.
                     Dim swCfgFile = New IO.StreamWriter(szFolderPath & "\" & aszGenUniqueExcelCfgName(iCount), True)
-                    czWriteString = aszExcelFieldName(iHeaderCount)
+                    szWriteString = aszExcelFieldName(iHeaderCount)
                     ' Field names carry "_C46_" where the written key has ".", so "a_C46_b" is
                     ' written as "a.b".
-                    czWriteString = czWriteString.Replace("_C46_", ".")
+                    szWriteString = szWriteString.Replace("_C46_", ".")
                     ' The DefaultValues entry for the same "cfg/field" decides quoting. If that
                     ' entry starts with a double quote, the value is written in quotes, so 201
                     ' becomes "201". Every field in the master sheet needs a DefaultValues entry
@@ -495,7 +495,7 @@ Error_CfgProcess:
                     Else
                         szExcelFieldParams = aszExcelFieldParams(iHeaderCount)
                     End If
-                    swCfgFile.Write(czWriteString & "=" & szExcelFieldParams & vbLf)
+                    swCfgFile.Write(szWriteString & "=" & szExcelFieldParams & vbLf)
                     swCfgFile.Close()
                 End If
             Next

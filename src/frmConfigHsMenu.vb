@@ -872,8 +872,8 @@ Public Class frmConfigHsMenu
         oReaderLinkedTable.Close()
         oReaderLinkedTable.Dispose()
 
-        ' Mode 1 targets the push file; any other value targets the option 66 file.
-        If g_iHsMenuConfigMode = 1 Then
+        ' PushConfig targets the push file; any other value targets the option 66 file.
+        If g_iHsMenuConfigMode = HsMenuConfigMode.PushConfig Then
             szTargetHsCustomMenuFilePath = g_szHsCustomMenuForPushConfigFilePath
         Else
             szTargetHsCustomMenuFilePath = g_szHsCustomMenuForOption66ConfigFilePath

@@ -133,7 +133,7 @@ Partial Public Class frmMain
         szVarArray(2) = "Gen2PrintSyslogServerPort"
         szVarArray(3) = "Gen2PrintLogLevel"
 
-        If ReadSHPToolIniFile(g_szShpToolFilePath, szVarArray, szValArray) = 0 Then
+        If ReadSHPToolIniFile(g_szShpToolFilePath, szVarArray, szValArray) = ErrorCode.Ok Then
             If szValArray.Length = 4 Then
                 szGen2PrintLogEnable = szValArray(0)
                 szGen2PrintSyslogServer = szValArray(1)
@@ -214,7 +214,7 @@ Partial Public Class frmMain
         ' The button caption holds the run state. "Update" starts a run, and any other caption
         ' means a run is in progress, so this click requests a stop.
         If cmdPrintLogDebugUpdate.Text = "Update" Then '--->To start configure print
-            g_iToolRunTimeStatus = 11
+            g_iToolRunTimeStatus = RunTimeMode.ConfigPrintLog
 
             Call StartLsSeriesConfigPrintLog()
         Else '--->To stop configure print
@@ -331,7 +331,7 @@ Partial Public Class frmMain
                 ' False means a selected row is unreachable. Nothing is saved or sent in that
                 ' case.
                 If CheckIPAddressExist() = True Then
-                    ButtonEnable(False, 8)
+                    ButtonEnable(False, eButtonEnableCmd.cmdPrintLogUpdate)
 
                     'get a total selected sip phone(s)
                     '--------------------------------------------
@@ -549,7 +549,6 @@ Partial Public Class frmMain
             ' With rows selected the label reads selected/total, so 3 of 20 rows gives "3/20
             ' unit(s)". With none selected it shows only the total.
             If dgvSipPhone.SelectedRows.Count > 0 Then
-                'Fix the bug# 23 on 2016/04/23
                 '-----------------------------
                 'during the scanning, leave enable button state unchanged
                 If cmdRefreshSipStatusGrid.Enabled = True And cmdRefreshSipStatusGrid.Text.ToLower <> "stop" Then

@@ -21,16 +21,16 @@ Partial Public Class frmMain
     ''' means "show main window". All other messages go to the base procedure.
     ''' </summary>
     Protected Overrides Sub DefWndProc(ByRef m As System.Windows.Forms.Message)
-        Dim cbData As System.Type = oCopyStruct.GetType()
-        Dim _Int32Data As Int32
+        Dim oCopyDataType As System.Type = oCopyStruct.GetType()
+        Dim iEventMsg As Int32
 
         Select Case m.Msg
-            Case &H4A ' WM_COPYDATA
-                ' If reading the struct fails, the error is swallowed and _Int32Data stays 0, so
+            Case WM_COPYDATA
+                ' If reading the struct fails, the error is swallowed and iEventMsg stays 0, so
                 ' no window action is taken.
                 Try
-                    oCopyStruct = m.GetLParam(cbData)
-                    _Int32Data = oCopyStruct.dwData
+                    oCopyStruct = m.GetLParam(oCopyDataType)
+                    iEventMsg = oCopyStruct.dwData
 
                     Dim arrByte(oCopyStruct.cbData - 1) As Byte
                     Dim ptr As IntPtr = oCopyStruct.lpData
@@ -42,8 +42,8 @@ Partial Public Class frmMain
 
                 End Try
 
-                Select Case _Int32Data
-                    Case 1
+                Select Case iEventMsg
+                    Case EVENT_MSG.ShowMainWindow
                         ' The window work runs on a separate thread after a 100 ms pause, so this
                         ' message handler returns first. The thread is a background thread so it
                         ' never keeps the process alive.
@@ -355,12 +355,12 @@ Partial Public Class frmMain
                 End If
             End If
 
-            g_iToolRunTimeStatus = 1
+            g_iToolRunTimeStatus = RunTimeMode.IpRefresh
 
             If dgvShowIpRange.Rows.Count > 0 Then
                 If dgvShowIpRange.SelectedRows.Count > 0 Then
                     ThreadPool.SetMaxThreads(g_iConcurrentThread, g_iConcurrentThread)
-                    PrepareIpElementScan(1)
+                    PrepareIpElementScan(RunTimeMode.IpRefresh)
                 Else
                     MsgBox("Please select row(s) in IP range table.", MsgBoxStyle.OkOnly, g_szMsgBoxTitle)
                 End If
@@ -377,12 +377,13 @@ Partial Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Modes 6 and 7 read the monitor grid, while every other mode reads the IP range grid. Mode 1
-    ''' runs discovery, mode 9 updates the root password, and the rest run scans.
+    ''' ManualScan and ScheduleScan read the monitor grid, while every other mode reads the IP range
+    ''' grid. IpRefresh runs discovery, UpdateRootPwd updates the root password, and the rest run
+    ''' scans.
     ''' </summary>
-    Private Sub PrepareIpElementScan(iOperationMode As Integer)
+    Private Sub PrepareIpElementScan(eOperationMode As RunTimeMode)
         Dim szIp As String
-        Dim szSubnetMask As String
+        Dim szEndIp As String
         Dim szIpElmnt() As String = Nothing, szScanIpElmnt() As String = Nothing
         Dim iTotalSize As Integer = 0
         Dim j As Integer
@@ -393,12 +394,12 @@ Partial Public Class frmMain
 
         Dim sDict_Keys As Object
 
-        ' Discovery (mode 1) does not reset the report start time.
-        If iOperationMode <> 1 Then
+        ' Discovery (IpRefresh) does not reset the report start time.
+        If eOperationMode <> RunTimeMode.IpRefresh Then
             g_szReportStartTime = Now().ToString("yyyy/MM/dd HH:mm:ss")
         End If
 
-        If iOperationMode = 6 Or iOperationMode = 7 Then
+        If eOperationMode = RunTimeMode.ManualScan Or eOperationMode = RunTimeMode.ScheduleScan Then
             rowScan = dgvMonitorIpRange
         Else
             rowScan = dgvShowIpRange
@@ -422,9 +423,9 @@ Partial Public Class frmMain
                 End If
             Else
                 szIp = rowScan(0, j).Value
-                szSubnetMask = rowScan(1, j).Value
+                szEndIp = rowScan(1, j).Value
 
-                ReturnIpElement(szIp, szSubnetMask, szIpElmnt)
+                ReturnIpElement(szIp, szEndIp, szIpElmnt)
                 For k = 0 To szIpElmnt.Length - 1
                     If sortedDict.ContainsKey(ConvertIpToLong(szIpElmnt(k))) = False Then
                         sortedDict.Add(ConvertIpToLong(szIpElmnt(k)), szIpElmnt(k))
@@ -442,12 +443,12 @@ Partial Public Class frmMain
         Next
 
         g_bNeedRefreshIpTable = False
-        If iOperationMode = 1 Then
+        If eOperationMode = RunTimeMode.IpRefresh Then
             InitRefreshGUI()
 
             g_oCfgThread.SipPhoneDiscovery(szScanIpElmnt)
-        Else      'iOperationMode = 9 then UpdateDeviceRootPwd
-            If iOperationMode = 9 Then
+        Else      'eOperationMode = UpdateRootPwd then UpdateDeviceRootPwd
+            If eOperationMode = RunTimeMode.UpdateRootPwd Then
                 objStripStatusLabel.Text = "Finding devices and updating password ... please wait"
                 g_oCfgThread.UpdateDeviceRootPwd(szScanIpElmnt)
             Else
