@@ -15,9 +15,9 @@ Partial Public Class clsCfgThread
     ''' </summary>
     Private Sub UpdatePwdThreadProc()
         Dim iRet As ErrorCode
-        Dim bIsRegistered As Boolean
-        Dim bIsOffhook As Boolean
-        Dim bIsNeedPasswordUpdate As Boolean
+        Dim bHaveRegisterFile As Boolean
+        Dim bRegisterStatus As Boolean
+        Dim bIsCordlessPhone As Boolean
         Dim szScanIp As String = ""
         Dim szMAC As String = ""
         Dim szFwVer As String = ""
@@ -25,13 +25,13 @@ Partial Public Class clsCfgThread
         Dim szFreqBand As String = ""
         Dim szModelNum As String = ""
         Dim szCfgVer As String = ""
-        Dim szAppVer As String = ""
+        Dim szFlashSize As String = ""
         Dim szHs1Ver As String = ""
         Dim szHs2Ver As String = ""
         Dim szHs3Ver As String = ""
         Dim szHs4Ver As String = ""
-        Dim szLoadFwVer As String = ""
-        Dim szLoadCfgVer As String = ""
+        Dim szAccount1 As String = ""
+        Dim szAccount2 As String = ""
         Dim oSocket As New clsSIPSocket
         Dim szRoomNumber As String = ""
         Dim szLine1Extension As String = ""
@@ -39,15 +39,15 @@ Partial Public Class clsCfgThread
         Dim szDeviceState As String = ""
         Dim oSipPhone As New clsSipPhone
         Dim oLoginInfo As LoginInfo = Nothing
-        Dim bIsHttpsRedirect As Boolean = False
-        Dim bWithHS As Boolean = False
-        Dim bWithNAT As Boolean = False
-        Dim bIsWiFi As Boolean = False
+        Dim bHaveLoadHtmlCgiUrl As Boolean = False
+        Dim bIsCgiHotelInfoPage As Boolean = False
+        Dim bMergeLine1Line2SipAccountPage As Boolean = False
+        Dim bHaveFirmwareConfirmPage As Boolean = False
         Dim bHasSyslogMenu As Boolean = False
         Dim bIsSyslogSupport As Boolean = False
         Dim bIsSyslogEnable As Boolean = False
         Dim szSyslogStatus As String = ""
-        Dim szPageContent As String = ""
+        Dim szErrorString As String = ""
 
         ' The increment and the lookup share one lock so no two threads get the same slot. The
         ' index starts at 0, so the first thread asks the pool for index 1.
@@ -86,7 +86,7 @@ Partial Public Class clsCfgThread
                 oDataLog.OperationLog(szScanIp, "Change password thru web portal.")
                 ' On success this fills oLoginInfo, whose username, password and HTTPS flag drive
                 ' every later web call.
-                iRet = ProcessWebLogin(szScanIp, oSocket, oCookieContainer, oLoginInfo, szPageContent)
+                iRet = ProcessWebLogin(szScanIp, oSocket, oCookieContainer, oLoginInfo, szErrorString)
                 If (iRet <> ErrorCode.Ok) Then
                     GoTo UPDATE_PWD_FINISH
                 End If
@@ -100,7 +100,7 @@ Partial Public Class clsCfgThread
                         oDataLog.HtmlLog(szScanIp, "Web get firmware version need retry ... #" & iActionRetryCount)
                     End If
 
-                    iRet = g_oFirmwareThread.ReadFirmwareVersionHttpFunc(szScanIp, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, bIsHttpsRedirect, szMAC, szModelNum, szFwVer, szSerialNumber, szFreqBand, szAppVer, szPageContent)
+                    iRet = g_oFirmwareThread.ReadFirmwareVersionHttpFunc(szScanIp, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, bHaveLoadHtmlCgiUrl, szMAC, szModelNum, szFwVer, szSerialNumber, szFreqBand, szFlashSize, szErrorString)
 
                     If iRet = ErrorCode.Ok Then
                         Exit For
@@ -120,7 +120,7 @@ Partial Public Class clsCfgThread
                         oDataLog.HtmlLog(szScanIp, "Get home menu info need retry ... #" & iActionRetryCount)
                     End If
 
-                    iRet = g_oFirmwareThread.ReadWebPortalHomeMenuHttpFunc(szScanIp, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, bIsHttpsRedirect, bWithHS, bWithNAT, bIsWiFi, bHasSyslogMenu, szPageContent)
+                    iRet = g_oFirmwareThread.ReadWebPortalHomeMenuHttpFunc(szScanIp, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, bHaveLoadHtmlCgiUrl, bIsCgiHotelInfoPage, bMergeLine1Line2SipAccountPage, bHaveFirmwareConfirmPage, bHasSyslogMenu, szErrorString)
 
                     If iRet = ErrorCode.Ok Then
                         Exit For
@@ -128,7 +128,7 @@ Partial Public Class clsCfgThread
                 Next
 
                 If iRet <> ErrorCode.Ok Then
-                    oDataLog.OperationLog(szScanIp, "Get home menu info fail." + vbCrLf + szPageContent)
+                    oDataLog.OperationLog(szScanIp, "Get home menu info fail." + vbCrLf + szErrorString)
                     GoTo UPDATE_PWD_FINISH
                 End If
 
@@ -140,7 +140,7 @@ Partial Public Class clsCfgThread
                         oDataLog.HtmlLog(szScanIp, "Get phone information need retry ... #" & iActionRetryCount)
                     End If
 
-                    iRet = g_oFirmwareThread.ReadPhoneInfoHttpFunc(szScanIp, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, bWithHS, bWithNAT, bHasSyslogMenu, szRoomNumber, szLine1Extension, szLine2Extension, bIsRegistered, bIsOffhook, bIsSyslogSupport, bIsSyslogEnable, szPageContent)
+                    iRet = g_oFirmwareThread.ReadPhoneInfoHttpFunc(szScanIp, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, bIsCgiHotelInfoPage, bMergeLine1Line2SipAccountPage, bHasSyslogMenu, szRoomNumber, szLine1Extension, szLine2Extension, bHaveRegisterFile, bRegisterStatus, bIsSyslogSupport, bIsSyslogEnable, szErrorString)
 
                     If iRet = ErrorCode.Ok Then
                         Exit For
@@ -161,7 +161,7 @@ Partial Public Class clsCfgThread
                 End If
 
                 'Step 2. Read firmware version
-                iRet = oSocket.GetDeviceInfoStatus(szScanIp, szRoomNumber, szLine1Extension, szLine2Extension, szMAC, szModelNum, szFwVer, szSerialNumber, szFreqBand, szLoadFwVer, szLoadCfgVer, bIsRegistered, bIsOffhook, bIsNeedPasswordUpdate, bIsSyslogSupport, bIsSyslogEnable)
+                iRet = oSocket.GetDeviceInfoStatus(szScanIp, szRoomNumber, szLine1Extension, szLine2Extension, szMAC, szModelNum, szFwVer, szSerialNumber, szFreqBand, szAccount1, szAccount2, bHaveRegisterFile, bRegisterStatus, bIsCordlessPhone, bIsSyslogSupport, bIsSyslogEnable)
             End If
             ' This checks the telnet GetDeviceInfoStatus result. Each web step has already
             ' returned on failure.
@@ -170,8 +170,8 @@ Partial Public Class clsCfgThread
             End If
 
             SyncLock g_oSyncLockSipPhoneStatusGrid 'Critical region!!!  
-                If bIsRegistered Then
-                    If bIsOffhook Then
+                If bHaveRegisterFile Then
+                    If bRegisterStatus Then
                         szDeviceState = "Registered"
                     Else
                         szDeviceState = "Unregistered"
@@ -211,7 +211,7 @@ Partial Public Class clsCfgThread
                         oDataLog.HtmlLog(szScanIp, "Change password need retry ... #" & iActionRetryCount)
                     End If
 
-                    iRet = g_oFirmwareThread.StartChangePassword(szScanIp, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, g_szNewPassword, szPageContent)
+                    iRet = g_oFirmwareThread.StartChangePassword(szScanIp, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.bIsHttps, g_szNewPassword, szErrorString)
 
                     If iRet = ErrorCode.Ok Then
                         Exit For
@@ -229,7 +229,7 @@ Partial Public Class clsCfgThread
                         End If
                         ' Verification always uses user "root" and CTM_CL_Series, whatever account
                         ' the first login used. It keeps the original HTTPS choice.
-                        iRet = g_oFirmwareThread.LoginWebPortalHttpFunc(szScanIp, "root", g_szNewPassword, ModelSeries.CTM_CL_Series, oLoginInfo.bIsHttps, bIsHttpsRedirect, oCookieContainer, szPageContent)
+                        iRet = g_oFirmwareThread.LoginWebPortalHttpFunc(szScanIp, "root", g_szNewPassword, ModelSeries.CTM_CL_Series, oLoginInfo.bIsHttps, bHaveLoadHtmlCgiUrl, oCookieContainer, szErrorString)
 
                         If iRet = ErrorCode.Ok Then
                             Exit For
@@ -335,7 +335,7 @@ UPDATE_PWD_FINISH:
                 ' user closes the message box.
                 DoShowMsgBox("Operation finished.")
                 DoEnableButtonGUI()
-                g_iToolRunTimeStatus = 0
+                g_iToolRunTimeStatus = RunTimeMode.Idle
             End If
         End SyncLock
     End Sub

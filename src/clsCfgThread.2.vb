@@ -13,34 +13,34 @@ Partial Public Class clsCfgThread
 		Dim szCurrentThreadPhoneKey As String
 		Dim oCurrentPhone As clsSipPhone
 		Dim oSIPSocket As clsSIPSocket
-		Dim szStatusInfo As String
-		Dim szAudioInfo As String
-		Dim szDeviceName As String
-		Dim szLsDeviceName As String
+		Dim szFrequencyBand As String
+		Dim szFlashSize As String
+		Dim szRoomNumber As String
+		Dim szCfgVer As String
 		Dim szMac As String
-		Dim szProductModel As String
+		Dim szModelNumber As String
 		Dim szFirmwareVersion As String
-		Dim szSiliconVersion As String
-		Dim szLanIp As String
-		Dim szWanIp As String
+		Dim szSerialNumber As String
+		Dim szLine1Extension As String
+		Dim szLine2Extension As String
 		Dim eErrorCode As ErrorCode
 		Dim iCounter As Integer
-		Dim szLine1ExtensionName As String
-		Dim szLine2ExtensionName As String
-		Dim bIsRegistered As Boolean
-		Dim bIsLine1Reg As Boolean
-		Dim bIsLine2Reg As Boolean
+		Dim szAccount1 As String
+		Dim szAccount2 As String
+		Dim bHaveRegisterFile As Boolean
+		Dim bRegisterStatus As Boolean
+		Dim bIsCordlessPhone As Boolean
 		Dim oLoginInfo As LoginInfo
 		Dim cookieJar As CookieContainer = Nothing
-		Dim bIsAdmin As Boolean
-		Dim bIsAdminMode As Boolean
-		Dim bIsLineReady As Boolean
-		Dim bIsDect As Boolean
+		Dim bHaveLoadHtmlCgiUrl As Boolean
+		Dim bIsSyslogSupport As Boolean
+		Dim bSyslogEnable As Boolean
+		Dim bHaveSyslogDebugFeature As Boolean
 
-		Dim bIsParental As Boolean
+		Dim bIsCgiHotelInfoPage As Boolean
 
-		Dim bIsIpPnoneCheck As Boolean
-		Dim bIsIpStun As Boolean
+		Dim bMergeLine1Line2SipAccountPage As Boolean
+		Dim bHaveFirmwareConfirmPage As Boolean
 
 		Dim szErrString As String
 
@@ -53,29 +53,29 @@ Partial Public Class clsCfgThread
 			' return would keep the previous station's value and could pass the MAC check.
 			szCurrentThreadPhoneKey = ""
 
-			szDeviceName = ""
-			szLanIp = ""
-			szWanIp = ""
+			szRoomNumber = ""
+			szLine1Extension = ""
+			szLine2Extension = ""
 			szMac = ""
 			szFirmwareVersion = ""
-			szSiliconVersion = ""
-			szStatusInfo = ""
-			szLsDeviceName = ""
-			szProductModel = ""
-			szAudioInfo = ""
-			szLine1ExtensionName = ""
-			szLine2ExtensionName = ""
-			bIsRegistered = False
-			bIsLine1Reg = False
-			bIsLine2Reg = False
+			szSerialNumber = ""
+			szFrequencyBand = ""
+			szCfgVer = ""
+			szModelNumber = ""
+			szFlashSize = ""
+			szAccount1 = ""
+			szAccount2 = ""
+			bHaveRegisterFile = False
+			bRegisterStatus = False
+			bIsCordlessPhone = False
 			oLoginInfo = Nothing
-			bIsAdmin = False
-			bIsParental = False
-			bIsIpPnoneCheck = False
-			bIsIpStun = False
-			bIsDect = False
-			bIsAdminMode = False
-			bIsLineReady = False
+			bHaveLoadHtmlCgiUrl = False
+			bIsCgiHotelInfoPage = False
+			bMergeLine1Line2SipAccountPage = False
+			bHaveFirmwareConfirmPage = False
+			bHaveSyslogDebugFeature = False
+			bIsSyslogSupport = False
+			bSyslogEnable = False
 
 			szErrString = ""
 			cookieJar = Nothing
@@ -144,7 +144,7 @@ Partial Public Class clsCfgThread
 					End If
 
 					eErrorCode = g_oFirmwareThread.LoginWebPortalHttpFunc(szCurrentThreadPhoneKey,
-																		  oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.eModelSeries, oCurrentPhone.m_bHttps, bIsAdmin, cookieJar, szErrString)
+																		  oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.eModelSeries, oCurrentPhone.m_bHttps, bHaveLoadHtmlCgiUrl, cookieJar, szErrString)
 
 					If (eErrorCode = ErrorCode.Ok) Then
 						oDataLog.OperationLog(szCurrentThreadPhoneKey, "Web login success ....")
@@ -195,7 +195,7 @@ Partial Public Class clsCfgThread
 
 							eErrorCode = g_oFirmwareThread.ReadFirmwareVersionHttpFunc(szCurrentThreadPhoneKey,
 																		oLoginInfo.szUsername, oLoginInfo.szPwd, oCurrentPhone.m_bHttps,
-																		bIsAdmin, szMac, szProductModel, szFirmwareVersion, szSiliconVersion, szStatusInfo, szAudioInfo, szErrString)
+																		bHaveLoadHtmlCgiUrl, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szFlashSize, szErrString)
 
 							If (eErrorCode = ErrorCode.Ok) Then
 								Exit For
@@ -211,17 +211,17 @@ Partial Public Class clsCfgThread
 								oDataLog.HtmlLog(szCurrentThreadPhoneKey, "Web get firmware version need retry ... #" & iCounter)
 							End If
 
-							eErrorCode = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szCurrentThreadPhoneKey, oLoginInfo.szUsername, oLoginInfo.szPwd, oCurrentPhone.m_bHttps, cookieJar, szMac, szProductModel, szFirmwareVersion, szSiliconVersion, szStatusInfo, szLsDeviceName, szErrString)
-							' LS series returns no audio info, so "-" fills that column.
-							szAudioInfo = "-"
+							eErrorCode = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szCurrentThreadPhoneKey, oLoginInfo.szUsername, oLoginInfo.szPwd, oCurrentPhone.m_bHttps, cookieJar, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szCfgVer, szErrString)
+							' LS series returns no flash size, so "-" fills that column.
+							szFlashSize = "-"
 							If (eErrorCode = ErrorCode.Ok) Then
 								Exit For
 							End If
 						Next
 					End If
 				Else
-					eErrorCode = oSIPSocket.GetDeviceInfoStatus(szCurrentThreadPhoneKey, szDeviceName, szLanIp, szWanIp, szMac, szProductModel, szFirmwareVersion, szSiliconVersion, szStatusInfo, szLine1ExtensionName, szLine2ExtensionName,
-															 bIsRegistered, bIsLine1Reg, bIsLine2Reg, bIsAdminMode, bIsLineReady)
+					eErrorCode = oSIPSocket.GetDeviceInfoStatus(szCurrentThreadPhoneKey, szRoomNumber, szLine1Extension, szLine2Extension, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szAccount1, szAccount2,
+															 bHaveRegisterFile, bRegisterStatus, bIsCordlessPhone, bIsSyslogSupport, bSyslogEnable)
 				End If
 
 				If (eErrorCode = ErrorCode.Ok) Then
@@ -346,7 +346,7 @@ JUMP_SEARCH_DEVICE:
 						oDataLog.HtmlLog(szCurrentThreadPhoneKey, "Web login need retry ... #" & iCounter)
 					End If
 
-					eErrorCode = g_oFirmwareThread.LoginWebPortalHttpFunc(szCurrentThreadPhoneKey, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.eModelSeries, oCurrentPhone.m_bHttps, bIsAdmin, cookieJar, szErrString)
+					eErrorCode = g_oFirmwareThread.LoginWebPortalHttpFunc(szCurrentThreadPhoneKey, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.eModelSeries, oCurrentPhone.m_bHttps, bHaveLoadHtmlCgiUrl, cookieJar, szErrString)
 
 					If (eErrorCode = ErrorCode.Ok) Then
 						Exit For
@@ -380,10 +380,10 @@ JUMP_SEARCH_DEVICE:
 						End If
 
 						If (oCurrentPhone.m_eModelSeries = ModelSeries.CTM_CL_Series) Then
-							eErrorCode = g_oFirmwareThread.ReadFirmwareVersionHttpFunc(szCurrentThreadPhoneKey, oLoginInfo.szUsername, oLoginInfo.szPwd, oCurrentPhone.m_bHttps, bIsAdmin, szMac, szProductModel, szFirmwareVersion, szSiliconVersion, szStatusInfo, szAudioInfo, szErrString)
+							eErrorCode = g_oFirmwareThread.ReadFirmwareVersionHttpFunc(szCurrentThreadPhoneKey, oLoginInfo.szUsername, oLoginInfo.szPwd, oCurrentPhone.m_bHttps, bHaveLoadHtmlCgiUrl, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szFlashSize, szErrString)
 						Else
-							eErrorCode = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szCurrentThreadPhoneKey, oLoginInfo.szUsername, oLoginInfo.szPwd, oCurrentPhone.m_bHttps, cookieJar, szMac, szProductModel, szFirmwareVersion, szSiliconVersion, szStatusInfo, szLsDeviceName, szErrString)
-							szAudioInfo = "-"
+							eErrorCode = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szCurrentThreadPhoneKey, oLoginInfo.szUsername, oLoginInfo.szPwd, oCurrentPhone.m_bHttps, cookieJar, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szCfgVer, szErrString)
+							szFlashSize = "-"
 						End If
 
 						If (eErrorCode = ErrorCode.Ok) Then
@@ -404,7 +404,7 @@ JUMP_SEARCH_DEVICE:
 									oDataLog.HtmlLog(szCurrentThreadPhoneKey, "Get home menu info need retry ... #" & iCounter)
 								End If
 
-								eErrorCode = g_oFirmwareThread.ReadWebPortalHomeMenuHttpFunc(szCurrentThreadPhoneKey, oLoginInfo.szUsername, oLoginInfo.szPwd, oCurrentPhone.m_bHttps, bIsAdmin, bIsParental, bIsIpPnoneCheck, bIsIpStun, bIsDect, szErrString)
+								eErrorCode = g_oFirmwareThread.ReadWebPortalHomeMenuHttpFunc(szCurrentThreadPhoneKey, oLoginInfo.szUsername, oLoginInfo.szPwd, oCurrentPhone.m_bHttps, bHaveLoadHtmlCgiUrl, bIsCgiHotelInfoPage, bMergeLine1Line2SipAccountPage, bHaveFirmwareConfirmPage, bHaveSyslogDebugFeature, szErrString)
 
 								If (eErrorCode = ErrorCode.Ok) Then
 									Exit For
@@ -425,7 +425,7 @@ JUMP_SEARCH_DEVICE:
 									oDataLog.HtmlLog(szCurrentThreadPhoneKey, "Get phone information need retry ... #" & iCounter)
 								End If
 
-								eErrorCode = g_oFirmwareThread.ReadPhoneInfoHttpFunc(szCurrentThreadPhoneKey, oLoginInfo.szUsername, oLoginInfo.szPwd, oCurrentPhone.m_bHttps, bIsParental, bIsIpPnoneCheck, bIsDect, szDeviceName, szLanIp, szWanIp, bIsRegistered, bIsLine1Reg, bIsAdminMode, bIsLineReady, szErrString)
+								eErrorCode = g_oFirmwareThread.ReadPhoneInfoHttpFunc(szCurrentThreadPhoneKey, oLoginInfo.szUsername, oLoginInfo.szPwd, oCurrentPhone.m_bHttps, bIsCgiHotelInfoPage, bMergeLine1Line2SipAccountPage, bHaveSyslogDebugFeature, szRoomNumber, szLine1Extension, szLine2Extension, bHaveRegisterFile, bRegisterStatus, bIsSyslogSupport, bSyslogEnable, szErrString)
 
 								If (eErrorCode = ErrorCode.Ok) Then
 									Exit For
@@ -437,9 +437,9 @@ JUMP_SEARCH_DEVICE:
 									oDataLog.HtmlLog(szCurrentThreadPhoneKey, "Get phone information need retry ... #" & iCounter)
 								End If
 
-								eErrorCode = g_oFirmwareThread.ReadLsSeriesPhoneInfoHttpFunc(szCurrentThreadPhoneKey, oLoginInfo.szUsername, oLoginInfo.szPwd, oCurrentPhone.m_bHttps, cookieJar, szDeviceName, szLanIp, szWanIp, bIsLine1Reg, bIsLineReady, szErrString)
-								bIsRegistered = True
-								bIsAdminMode = True
+								eErrorCode = g_oFirmwareThread.ReadLsSeriesPhoneInfoHttpFunc(szCurrentThreadPhoneKey, oLoginInfo.szUsername, oLoginInfo.szPwd, oCurrentPhone.m_bHttps, cookieJar, szRoomNumber, szLine1Extension, szLine2Extension, bRegisterStatus, bSyslogEnable, szErrString)
+								bHaveRegisterFile = True
+								bIsSyslogSupport = True
 								If (eErrorCode = ErrorCode.Ok) Then
 									Exit For
 								End If
@@ -449,13 +449,13 @@ JUMP_SEARCH_DEVICE:
 				Else
 					' Telnet reads every field again, MAC included, so the second check uses fresh
 					' data.
-					eErrorCode = oSIPSocket.GetDeviceInfoStatus(szCurrentThreadPhoneKey, szDeviceName, szLanIp, szWanIp, szMac, szProductModel, szFirmwareVersion, szSiliconVersion, szStatusInfo, szLine1ExtensionName, szLine2ExtensionName,
-															 bIsRegistered, bIsLine1Reg, bIsLine2Reg, bIsAdminMode, bIsLineReady)
+					eErrorCode = oSIPSocket.GetDeviceInfoStatus(szCurrentThreadPhoneKey, szRoomNumber, szLine1Extension, szLine2Extension, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szAccount1, szAccount2,
+															 bHaveRegisterFile, bRegisterStatus, bIsCordlessPhone, bIsSyslogSupport, bSyslogEnable)
 				End If
 
 				If (eErrorCode = ErrorCode.Ok) Then
-					If (bIsRegistered = True) Then
-						If (bIsLine1Reg = True) Then
+					If (bHaveRegisterFile = True) Then
+						If (bRegisterStatus = True) Then
 							oCurrentPhone.m_szStatus = "Registered"
 						Else
 							oCurrentPhone.m_szStatus = "Unregistered"

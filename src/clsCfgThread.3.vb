@@ -29,28 +29,28 @@ Partial Public Class clsCfgThread
             ' previous device.
             oSipSocket = New CynoRel.clsSIPSocket
             szIP = ""
-            Dim szStation As String = ""
-            Dim szDeviceTime As String = ""
-            Dim szCurrentFirmware As String = ""
+            Dim szRoomNumber As String = ""
+            Dim szFlashSize As String = ""
+            Dim szModelNumber As String = ""
             Dim szMac As String = ""
-            Dim szMyNumber1 As String = ""
-            Dim szMyNumber2 As String = ""
-            Dim szRegStatus1 As String = ""
-            Dim szRegStatus2 As String = ""
-            Dim szRegCode1 As String = ""
-            Dim szModelName As String = ""
-            Dim szHardwareID As String = ""
-            Dim szHardwareVersion As String = ""
-            Dim bIsReady As Boolean = False
-            Dim bIsRegistered As Boolean = False
-            Dim bIsLock As Boolean = False
-            Dim bIsSupportReset As Boolean = False
-            Dim bIsSupportWebfieldVerify As Boolean = False
-            Dim bIsHttps As Boolean = False
-            Dim bIsHttpsEnabled As Boolean = False
-            Dim bIsHttp As Boolean = False
-            Dim bIsSupportSSH As Boolean = False
-            Dim bIsSupportFunctionkey As Boolean = False
+            Dim szLine1Extension As String = ""
+            Dim szLine2Extension As String = ""
+            Dim szAccount1 As String = ""
+            Dim szAccount2 As String = ""
+            Dim szCfgVer As String = ""
+            Dim szSerialNumber As String = ""
+            Dim szFirmwareVersion As String = ""
+            Dim szFrequencyBand As String = ""
+            Dim bHaveRegisterFile As Boolean = False
+            Dim bRegisterStatus As Boolean = False
+            Dim bIsSyslogSupport As Boolean = False
+            Dim bSyslogEnable As Boolean = False
+            Dim bHaveLoadHtmlCgiUrl As Boolean = False
+            Dim bIsCordlessPhone As Boolean = False
+            Dim bIsCgiHotelInfoPage As Boolean = False
+            Dim bMergeLine1Line2SipAccountPage As Boolean = False
+            Dim bHaveFirmwareConfirmPage As Boolean = False
+            Dim bHaveSyslogDebugFeature As Boolean = False
             Dim szResult As String = ""
             ' LoginInfo and the cookie container are cleared per device so a web session from
             ' one device is never sent to the next.
@@ -112,7 +112,7 @@ Partial Public Class clsCfgThread
                         LoginInfo = oSipSocket.GetPasswordFunc(oSipPhone.m_eModelSeries)
                         If i > 0 Then oDataLog.OperationLog(szIP, "Web login need retry ... #" & i)
                         If i > 0 Then oDataLog.HtmlLog(szIP, "Web login need retry ... #" & i)
-                        Ret = g_oFirmwareThread.LoginWebPortalHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, LoginInfo.eModelSeries, oSipPhone.m_bHttps, bIsSupportWebfieldVerify, cookieJar, szResult)
+                        Ret = g_oFirmwareThread.LoginWebPortalHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, LoginInfo.eModelSeries, oSipPhone.m_bHttps, bHaveLoadHtmlCgiUrl, cookieJar, szResult)
                         If Ret = ErrorCode.Ok Then
                             oDataLog.OperationLog(szIP, "Web login success ....")
                             Exit For
@@ -154,26 +154,26 @@ Partial Public Class clsCfgThread
                         If oSipPhone.m_eModelSeries = ModelSeries.CTM_CL_Series Then
                             ' US series devices and other series use different readers. Only
                             ' the non-US reader takes the cookie container; the US reader
-                            ' takes bIsSupportWebfieldVerify instead.
+                            ' takes bHaveLoadHtmlCgiUrl instead.
                             For i = 0 To g_iWebRequestReTry
                                 If i > 0 Then oDataLog.OperationLog(szIP, "Web get firmware version need retry ... #" & i)
                                 If i > 0 Then oDataLog.HtmlLog(szIP, "Web get firmware version need retry ... #" & i)
-                                Ret = g_oFirmwareThread.ReadFirmwareVersionHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, oSipPhone.m_bHttps, bIsSupportWebfieldVerify, szMac, szCurrentFirmware, szHardwareID, szModelName, szHardwareVersion, szDeviceTime, szResult)
+                                Ret = g_oFirmwareThread.ReadFirmwareVersionHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, oSipPhone.m_bHttps, bHaveLoadHtmlCgiUrl, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szFlashSize, szResult)
                                 If Ret = ErrorCode.Ok Then Exit For
                             Next
                         Else
                             For i = 0 To g_iWebRequestReTry
                                 If i > 0 Then oDataLog.OperationLog(szIP, "Web get firmware version need retry ... #" & i)
                                 If i > 0 Then oDataLog.HtmlLog(szIP, "Web get firmware version need retry ... #" & i)
-                                Ret = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, oSipPhone.m_bHttps, cookieJar, szMac, szCurrentFirmware, szHardwareID, szModelName, szHardwareVersion, szRegCode1, szResult)
-                                ' The non-US reader returns no device time, so a placeholder
+                                Ret = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, oSipPhone.m_bHttps, cookieJar, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szCfgVer, szResult)
+                                ' The non-US reader returns no flash size, so a placeholder
                                 ' is stored instead.
-                                szDeviceTime = "-"
+                                szFlashSize = "-"
                                 If Ret = ErrorCode.Ok Then Exit For
                             Next
                         End If
                     Else
-                        Ret = oSipSocket.GetDeviceInfoStatus(szIP, szStation, szMyNumber1, szMyNumber2, szMac, szCurrentFirmware, szHardwareID, szModelName, szHardwareVersion, szRegStatus1, szRegStatus2, bIsReady, bIsRegistered, bIsHttps, bIsLock, bIsSupportReset)
+                        Ret = oSipSocket.GetDeviceInfoStatus(szIP, szRoomNumber, szLine1Extension, szLine2Extension, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szAccount1, szAccount2, bHaveRegisterFile, bRegisterStatus, bIsCordlessPhone, bIsSyslogSupport, bSyslogEnable)
                     End If
                     If Ret <> ErrorCode.Ok Then
                         Exit Do
@@ -270,7 +270,7 @@ Partial Public Class clsCfgThread
                             ' container is passed in again, and the retry count here comes
                             ' from g_iWebRequestReTry, not the fixed 4 used for the first
                             ' login.
-                            Ret = g_oFirmwareThread.LoginWebPortalHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, LoginInfo.eModelSeries, oSipPhone.m_bHttps, bIsSupportWebfieldVerify, cookieJar, szResult)
+                            Ret = g_oFirmwareThread.LoginWebPortalHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, LoginInfo.eModelSeries, oSipPhone.m_bHttps, bHaveLoadHtmlCgiUrl, cookieJar, szResult)
                             If Ret = ErrorCode.Ok Then Exit For
                         Next
                     Else
@@ -303,10 +303,10 @@ Partial Public Class clsCfgThread
                             If i > 0 Then oDataLog.OperationLog(szIP, "Web get firmware version need retry ... #" & i)
                             If i > 0 Then oDataLog.HtmlLog(szIP, "Web get firmware version need retry ... #" & i)
                             If oSipPhone.m_eModelSeries = ModelSeries.CTM_CL_Series Then
-                                Ret = g_oFirmwareThread.ReadFirmwareVersionHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, oSipPhone.m_bHttps, bIsSupportWebfieldVerify, szMac, szCurrentFirmware, szHardwareID, szModelName, szHardwareVersion, szDeviceTime, szResult)
+                                Ret = g_oFirmwareThread.ReadFirmwareVersionHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, oSipPhone.m_bHttps, bHaveLoadHtmlCgiUrl, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szFlashSize, szResult)
                             Else
-                                Ret = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, oSipPhone.m_bHttps, cookieJar, szMac, szCurrentFirmware, szHardwareID, szModelName, szHardwareVersion, szRegCode1, szResult)
-                                szDeviceTime = "-"
+                                Ret = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, oSipPhone.m_bHttps, cookieJar, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szCfgVer, szResult)
+                                szFlashSize = "-"
                             End If
                             If Ret = ErrorCode.Ok Then Exit For
                         Next
@@ -315,12 +315,12 @@ Partial Public Class clsCfgThread
                                 For i = 0 To g_iWebRequestReTry
                                     If i > 0 Then oDataLog.OperationLog(szIP, "Get home menu info need retry ... #" & i)
                                     If i > 0 Then oDataLog.HtmlLog(szIP, "Get home menu info need retry ... #" & i)
-                                    Ret = g_oFirmwareThread.ReadWebPortalHomeMenuHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, oSipPhone.m_bHttps, bIsSupportWebfieldVerify, bIsHttpsEnabled, bIsHttp, bIsSupportSSH, bIsSupportFunctionkey, szResult)
+                                    Ret = g_oFirmwareThread.ReadWebPortalHomeMenuHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, oSipPhone.m_bHttps, bHaveLoadHtmlCgiUrl, bIsCgiHotelInfoPage, bMergeLine1Line2SipAccountPage, bHaveFirmwareConfirmPage, bHaveSyslogDebugFeature, szResult)
                                     If Ret = ErrorCode.Ok Then Exit For
                                 Next
                                 ' For US series, both the home menu read and the phone info
                                 ' read must succeed. The home menu read supplies the
-                                ' HTTPS/HTTP/function-key flags that the phone info read takes
+                                ' page-layout flags that the phone info read takes
                                 ' as input.
                                 If Ret <> ErrorCode.Ok Then
                                     oDataLog.OperationLog(szIP, "Get home menu info fail." & vbNewLine & szResult)
@@ -330,29 +330,29 @@ Partial Public Class clsCfgThread
                                 For i = 0 To g_iWebRequestReTry
                                     If i > 0 Then oDataLog.OperationLog(szIP, "Get phone information need retry ... #" & i)
                                     If i > 0 Then oDataLog.HtmlLog(szIP, "Get phone information need retry ... #" & i)
-                                    Ret = g_oFirmwareThread.ReadPhoneInfoHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, oSipPhone.m_bHttps, bIsHttpsEnabled, bIsHttp, bIsSupportFunctionkey, szStation, szMyNumber1, szMyNumber2, bIsReady, bIsRegistered, bIsLock, bIsSupportReset, szResult)
+                                    Ret = g_oFirmwareThread.ReadPhoneInfoHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, oSipPhone.m_bHttps, bIsCgiHotelInfoPage, bMergeLine1Line2SipAccountPage, bHaveSyslogDebugFeature, szRoomNumber, szLine1Extension, szLine2Extension, bHaveRegisterFile, bRegisterStatus, bIsSyslogSupport, bSyslogEnable, szResult)
                                     If Ret = ErrorCode.Ok Then Exit For
                                 Next
                             Else
                                 For i = 0 To g_iWebRequestReTry
                                     If i > 0 Then oDataLog.HtmlLog(szIP, "Get phone information need retry ... #" & i)
-                                    Ret = g_oFirmwareThread.ReadLsSeriesPhoneInfoHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, oSipPhone.m_bHttps, cookieJar, szStation, szMyNumber1, szMyNumber2, bIsRegistered, bIsSupportReset, szResult)
+                                    Ret = g_oFirmwareThread.ReadLsSeriesPhoneInfoHttpFunc(szIP, LoginInfo.szUsername, LoginInfo.szPwd, oSipPhone.m_bHttps, cookieJar, szRoomNumber, szLine1Extension, szLine2Extension, bRegisterStatus, bSyslogEnable, szResult)
                                     ' The non-US reader does not report these flags, so both
                                     ' are forced to True. Status then depends only on
-                                    ' bIsRegistered.
-                                    bIsReady = True
-                                    bIsLock = True
+                                    ' bRegisterStatus.
+                                    bHaveRegisterFile = True
+                                    bIsSyslogSupport = True
                                     If Ret = ErrorCode.Ok Then Exit For
                                 Next
                             End If
                         End If
                     Else
-                        Ret = oSipSocket.GetDeviceInfoStatus(szIP, szStation, szMyNumber1, szMyNumber2, szMac, szCurrentFirmware, szHardwareID, szModelName, szHardwareVersion, szRegStatus1, szRegStatus2, bIsReady, bIsRegistered, bIsHttps, bIsLock, bIsSupportReset)
+                        Ret = oSipSocket.GetDeviceInfoStatus(szIP, szRoomNumber, szLine1Extension, szLine2Extension, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szAccount1, szAccount2, bHaveRegisterFile, bRegisterStatus, bIsCordlessPhone, bIsSyslogSupport, bSyslogEnable)
                     End If
 
                     If Ret = ErrorCode.Ok Then
-                        If bIsReady Then
-                            If bIsRegistered Then
+                        If bHaveRegisterFile Then
+                            If bRegisterStatus Then
                                 oSipPhone.m_szStatus = "Registered"
                             Else
                                 oSipPhone.m_szStatus = "Unregistered"

@@ -13,26 +13,26 @@ Partial Public Class clsCfgThread
         Dim oSIPSocket As clsSIPSocket = Nothing
         Dim oSipPhone As clsSipPhone = Nothing
         Do
-            Dim szUnitSn As String = ""
-            Dim szSipAccountId As String = ""
-            Dim szSipPwd As String = ""
-            Dim szUnitName As String = ""
-            Dim szUnitLabel As String = ""
-            Dim szRegistrarServerPrimary As String = ""
-            Dim szRegistrarServerBackup As String = ""
-            Dim szOutboundProxyServer As String = ""
+            Dim szRoomNumber As String = ""
+            Dim szLine1Extension As String = ""
+            Dim szLine2Extension As String = ""
+            Dim szMac As String = ""
+            Dim szModelNumber As String = ""
+            Dim szFirmwareVersion As String = ""
+            Dim szSerialNumber As String = ""
+            Dim szFrequencyBand As String = ""
             Dim szStatus As String = ""
-            Dim szExtension As String = ""
-            Dim bLine1Registered As Boolean
-            Dim bLine2Registered As Boolean
-            Dim bBlfSupported As Boolean
-            Dim bBlfEnabled As Boolean
-            Dim bHasCapability As Boolean
+            Dim szConfigVer As String = ""
+            Dim bHaveRegisterFile As Boolean
+            Dim bRegisterStatus As Boolean
+            Dim bIsSyslogSupport As Boolean
+            Dim bSyslogEnable As Boolean
+            Dim bIsCordlessPhone As Boolean
 
             Dim oRet As ErrorCode
             Dim iWriteCfgTry As Integer
-            Dim szFirmwareVerOnDevice As String = ""
-            Dim szProductModelFromDevice As String = ""
+            Dim szAccount1 As String = ""
+            Dim szAccount2 As String = ""
             Dim szSyslogStatus As String = ""
             Dim szMessage As String = ""
             Dim szDeviceFlashSize As String = ""
@@ -113,12 +113,12 @@ Partial Public Class clsCfgThread
                             GoTo WriteCfgEnd
                         End If
                         myForm.WaitTimeOutFunc(10)
-                        oRet = oSIPSocket.GetDeviceInfoStatus(szIPAddress, szUnitSn, szSipAccountId, szSipPwd, szUnitName, szUnitLabel, szRegistrarServerPrimary, szRegistrarServerBackup, szOutboundProxyServer, szFirmwareVerOnDevice, szProductModelFromDevice, bLine1Registered, bLine2Registered, bHasCapability, bBlfSupported, bBlfEnabled)
+                        oRet = oSIPSocket.GetDeviceInfoStatus(szIPAddress, szRoomNumber, szLine1Extension, szLine2Extension, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szAccount1, szAccount2, bHaveRegisterFile, bRegisterStatus, bIsCordlessPhone, bIsSyslogSupport, bSyslogEnable)
                         ' If this read fails, oRet keeps that error, so the device is reported as
                         ' "Write config fail" even though the cfg was written.
                         If oRet = ErrorCode.Ok Then
-                            If bLine1Registered = True Then
-                                If bLine2Registered = True Then
+                            If bHaveRegisterFile = True Then
+                                If bRegisterStatus = True Then
                                     szStatus = "Registered"
                                 Else
                                     szStatus = "Unregistered"
@@ -126,11 +126,11 @@ Partial Public Class clsCfgThread
                             Else
                                 szStatus = "Ready"
                             End If
-                            ' The syslog column is set from the BLF flags: supported and enabled
+                            ' The syslog column is set from the syslog flags: supported and enabled
                             ' gives "Enabled", supported only gives "Disabled", otherwise "Not
                             ' Supported".
-                            If bBlfSupported = True Then
-                                If bBlfEnabled = True Then
+                            If bIsSyslogSupport = True Then
+                                If bSyslogEnable = True Then
                                     szSyslogStatus = "Enabled"
                                 Else
                                     szSyslogStatus = "Disabled"
@@ -146,9 +146,9 @@ Partial Public Class clsCfgThread
 ' updated once per device.
 WriteCfgEnd:
             oSIPSocket.TcpClose()
-            ' Called on failure too. Fields not read are passed as empty strings, and szExtension
+            ' Called on failure too. Fields not read are passed as empty strings, and szConfigVer
             ' is always empty here.
-            myForm.UpdateSipInfo(szIPAddress, szUnitSn, szSipAccountId, szSipPwd, szStatus, szRegistrarServerPrimary, szRegistrarServerBackup, szOutboundProxyServer, szUnitLabel, szExtension, szSyslogStatus)
+            myForm.UpdateSipInfo(szIPAddress, szRoomNumber, szLine1Extension, szLine2Extension, szStatus, szFirmwareVersion, szSerialNumber, szFrequencyBand, szModelNumber, szConfigVer, szSyslogStatus)
             If oRet = ErrorCode.Ok Then
                 oSipPhone.m_szOperationHistory = "Write config Success"
                 EditGridItemFunc(oSipPhone)
@@ -230,7 +230,7 @@ WriteCfgEnd:
         DoShowMsgBox("Operation finished.", MessageBoxButtons.OK)
         DoEnableButtonGUI()
         g_iToolRunTimeStatus = RunTimeMode.Idle
-        ' Set last, so anything waiting on it already sees g_iToolRunTimeStatus as None.
+        ' Set last, so anything waiting on it already sees g_iToolRunTimeStatus as Idle.
         g_bDeviceConfigThreadEnd = True
     End Sub
 
@@ -275,7 +275,7 @@ WriteCfgEnd:
                         ' If the old value starts and ends with a double quote, the new value is
                         ' quoted too. For example, level="3" with a new value of 5 becomes
                         ' level="5".
-                        If InStr(szTempString, """") = 1 And InStrRev(szTempString, """") = CInt(szTempString.Length) Then
+                        If InStr(szTempString, """") = 1 And InStrRev(szTempString, """") = szTempString.Length Then
                             dictDeviceCfgParams.Add(szKey, """" & dictUserFieldToParams.Item(szKey) & """")
                             oDataLog.OperationLog(szIpAddress, "ATE change field:  " & szKey & "=""" & dictUserFieldToParams.Item(szKey) & """")
                         Else
@@ -350,7 +350,7 @@ WriteCfgEnd:
                     If InStr(szSplitString(i), szCfgFieldName & "=") > 0 Then
                         szCfgField = szSplitString(i).Split("="c)
                         ' Quoting follows the old value's text between the first and second "=".
-                        If InStr(szCfgField(1), """") = 1 And InStrRev(szCfgField(1), """") = CInt(szCfgField(1).Length) Then
+                        If InStr(szCfgField(1), """") = 1 And InStrRev(szCfgField(1), """") = szCfgField(1).Length Then
                             szConfigureContent &= szCfgFieldName & "=""" & szParam & """" & vbLf
                             oDataLog.OperationLog(szIpAddress, "ATE change field:  " & szCfgFieldName & "=""" & szParam & """")
                         Else
@@ -455,43 +455,43 @@ WriteCfgEnd:
         Dim oRet As ErrorCode
         Dim szMessage As String
 
-        Dim szUnitName As String
-        Dim szExtension As String
-        Dim szProductModel As String
-        Dim szCcbVersion As String
+        Dim szSerialNumber As String
+        Dim szFrequencyBand As String
+        Dim szFirmwareVersion As String
+        Dim szCfgVer As String
         Dim szMac As String = ""
-        Dim szUnitLabel As String
+        Dim szModelNumber As String
         Dim szLine1ExtensionRead As String
         Dim szLine2ExtensionRead As String
-        Dim bLine1Registered As Boolean
-        Dim bBlfSupported As Boolean
-        Dim bBlfEnabled As Boolean
-        Dim bRegisterInfoSupported As Boolean
+        Dim bRegisterStatus As Boolean
+        Dim bIsSyslogSupport As Boolean
+        Dim bSyslogEnable As Boolean
+        Dim bHaveRegisterFile As Boolean
         Dim szSyslogStatus As String = ""
-        Dim szPhoneNumber As String = ""
-        Dim bIsDefaultConfig As Boolean = False
+        Dim szRoomNumber As String = ""
+        Dim bHaveLoadHtmlCgiUrl As Boolean = False
         Dim szKeyFileThatHasBeenWriteIn As String = ""
         Dim bNoNeedConfig As Boolean = False
         Dim oCookieCollection As CookieContainer = Nothing
         Dim tLoginInfo As LoginInfo = Nothing
 
         Do
-            szProductModel = ""
-            szUnitName = ""
-            szExtension = ""
+            szFirmwareVersion = ""
+            szSerialNumber = ""
+            szFrequencyBand = ""
             szMessage = ""
-            szPhoneNumber = ""
-            szCcbVersion = ""
-            szUnitLabel = ""
+            szRoomNumber = ""
+            szCfgVer = ""
+            szModelNumber = ""
             szLine1ExtensionRead = ""
             szLine2ExtensionRead = ""
-            bRegisterInfoSupported = False
-            bLine1Registered = False
-            bBlfSupported = False
-            bBlfEnabled = False
+            bHaveRegisterFile = False
+            bRegisterStatus = False
+            bIsSyslogSupport = False
+            bSyslogEnable = False
             szSyslogStatus = ""
             szMac = ""
-            bIsDefaultConfig = False
+            bHaveLoadHtmlCgiUrl = False
             szKeyFileThatHasBeenWriteIn = ""
             bNoNeedConfig = False
             oCookieCollection = Nothing
@@ -536,7 +536,7 @@ WriteCfgEnd:
                     End If
                     ' The session cookies land in oCookieCollection and are reused by the HTTP
                     ' reads and the push below.
-                    oRet = g_oFirmwareThread.LoginWebPortalHttpFunc(szIPAddress, tLoginInfo.szUsername, tLoginInfo.szPwd, tLoginInfo.eModelSeries, oSipPhone.m_bHttps, bIsDefaultConfig, oCookieCollection, szMessage)
+                    oRet = g_oFirmwareThread.LoginWebPortalHttpFunc(szIPAddress, tLoginInfo.szUsername, tLoginInfo.szPwd, tLoginInfo.eModelSeries, oSipPhone.m_bHttps, bHaveLoadHtmlCgiUrl, oCookieCollection, szMessage)
                     If oRet = ErrorCode.Ok Then
                         Exit For
                     End If
@@ -558,7 +558,7 @@ WriteCfgEnd:
                 End If
                 ' The loop bound is inclusive, so this makes g_iWebRequestReTry + 1 attempts.
                 For iWebRequestTry As Integer = 0 To g_iWebRequestReTry
-                    oRet = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szIPAddress, tLoginInfo.szUsername, tLoginInfo.szPwd, oSipPhone.m_bHttps, oCookieCollection, szMac, szUnitLabel, szProductModel, szUnitName, szExtension, szCcbVersion, szMessage)
+                    oRet = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szIPAddress, tLoginInfo.szUsername, tLoginInfo.szPwd, oSipPhone.m_bHttps, oCookieCollection, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szCfgVer, szMessage)
                     If oRet = ErrorCode.Ok Then
                         Exit For
                     End If
@@ -628,7 +628,7 @@ WriteCfgEnd:
                         If iLoginTry > 0 Then
                             oDataLog.HtmlLog(szIPAddress, "Web login need retry ... #" & CStr(iLoginTry))
                         End If
-                        oRet = g_oFirmwareThread.LoginWebPortalHttpFunc(szIPAddress, tLoginInfo.szUsername, tLoginInfo.szPwd, tLoginInfo.eModelSeries, oSipPhone.m_bHttps, bIsDefaultConfig, oCookieCollection, szMessage)
+                        oRet = g_oFirmwareThread.LoginWebPortalHttpFunc(szIPAddress, tLoginInfo.szUsername, tLoginInfo.szPwd, tLoginInfo.eModelSeries, oSipPhone.m_bHttps, bHaveLoadHtmlCgiUrl, oCookieCollection, szMessage)
                         If oRet = ErrorCode.Ok Then
                             Exit For
                         End If
@@ -647,13 +647,13 @@ WriteCfgEnd:
                         If iWebRequestTry > 0 Then
                             oDataLog.HtmlLog(szIPAddress, "Web get firmware version need retry ... #" & CStr(iWebRequestTry))
                         End If
-                        oRet = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szIPAddress, tLoginInfo.szUsername, tLoginInfo.szPwd, oSipPhone.m_bHttps, oCookieCollection, szMac, szUnitLabel, szProductModel, szUnitName, szExtension, szCcbVersion, szMessage)
+                        oRet = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szIPAddress, tLoginInfo.szUsername, tLoginInfo.szPwd, oSipPhone.m_bHttps, oCookieCollection, szMac, szModelNumber, szFirmwareVersion, szSerialNumber, szFrequencyBand, szCfgVer, szMessage)
                         If oRet = ErrorCode.Ok Then
                             Exit For
                         End If
                     Next iWebRequestTry
-                    ' An empty model is treated as a failed read whatever oRet says.
-                    If szProductModel = "" Then
+                    ' An empty firmware version is treated as a failed read whatever oRet says.
+                    If szFirmwareVersion = "" Then
                         oRet = ErrorCode.WebFirmwareVersionNotFound
                         GoTo ConfigHistoryDone
                     End If
@@ -678,11 +678,11 @@ WriteCfgEnd:
                         If iWebRequestTry > 0 Then
                             oDataLog.HtmlLog(szIPAddress, "Get phone information need retry ... #" & CStr(iWebRequestTry))
                         End If
-                        oRet = g_oFirmwareThread.ReadLsSeriesPhoneInfoHttpFunc(szIPAddress, tLoginInfo.szUsername, tLoginInfo.szPwd, oSipPhone.m_bHttps, oCookieCollection, szPhoneNumber, szLine1ExtensionRead, szLine2ExtensionRead, bLine1Registered, bBlfEnabled, szMessage)
+                        oRet = g_oFirmwareThread.ReadLsSeriesPhoneInfoHttpFunc(szIPAddress, tLoginInfo.szUsername, tLoginInfo.szPwd, oSipPhone.m_bHttps, oCookieCollection, szRoomNumber, szLine1ExtensionRead, szLine2ExtensionRead, bRegisterStatus, bSyslogEnable, szMessage)
                         ' Both flags are set whether or not the read succeeded. The status columns
                         ' then come from whatever the read left in the flags.
-                        bRegisterInfoSupported = True
-                        bBlfSupported = True
+                        bHaveRegisterFile = True
+                        bIsSyslogSupport = True
                         If oRet = ErrorCode.Ok Then
                             Exit For
                         End If
@@ -693,12 +693,12 @@ ConfigHistoryDone:
             oSIPSocket.TcpClose()
             ' Only on success are the read-back values copied into the phone record.
             If oRet = ErrorCode.Ok Then
-                oSipPhone.m_szCfgVer = szCcbVersion
-                oSipPhone.m_szRoomNumber = szPhoneNumber
+                oSipPhone.m_szCfgVer = szCfgVer
+                oSipPhone.m_szRoomNumber = szRoomNumber
                 oSipPhone.m_szLine1Extension = szLine1ExtensionRead
                 oSipPhone.m_szLine2Extension = szLine2ExtensionRead
-                If bRegisterInfoSupported Then
-                    If bLine1Registered Then
+                If bHaveRegisterFile Then
+                    If bRegisterStatus Then
                         oSipPhone.m_szStatus = "Registered"
                     Else
                         oSipPhone.m_szStatus = "Unregistered"
@@ -707,8 +707,8 @@ ConfigHistoryDone:
                     oSipPhone.m_szStatus = "Ready"
                 End If
 
-                If bBlfSupported = True Then
-                    If bBlfEnabled Then
+                If bIsSyslogSupport = True Then
+                    If bSyslogEnable Then
                         szSyslogStatus = "Enabled"
                     Else
                         szSyslogStatus = "Disabled"

@@ -19,12 +19,12 @@ Partial Public Class clsCfgThread
         Dim eErr As ErrorCode
         Dim bCtmClContainMacAddr, bLsContainMacAddr As Boolean
         Dim aszLsSeriesExcelHeader As String() = Nothing
-        Dim szColumnCharForMac As String = ""
+        Dim szErrorMsg As String = ""
         Dim dictMasterCtmClPhoneCfgContent As New Dictionary(Of String, Dictionary(Of Integer, String))
 
         If myForm.chkEnableCtmClPushConfig.Checked Then
             eErr = g_SL.GetCfgAndFieldNameFromExcelHeader(g_szMasterFilePath, ModelSeries.CTM_CL_Series.ToString, g_aszExcelCfgName, _
-                                                      g_aszExcelFieldName, bCtmClContainMacAddr, szColumnCharForMac)
+                                                      g_aszExcelFieldName, bCtmClContainMacAddr, szErrorMsg)
             If eErr <> ErrorCode.OK Then
                 DoShowMsgBox("Error: [" & eErr.ToString & "]" & " Read the excel header of CTM & CL series table fail.", MessageBoxButtons.OK)
                 GoTo FinallyEnableButton
@@ -40,10 +40,10 @@ Partial Public Class clsCfgThread
 
         '2. Check whether the LS series sheet has 'MacAddress' column;
         If myForm.chkEnableLsPushConfig.Checked Then
-            ' This overwrites szColumnCharForMac from the CTM & CL check when both series are
+            ' This overwrites szErrorMsg from the CTM & CL check when both series are
             ' enabled.
             eErr = g_SL.CheckExcelHeaderNameExisted(g_szMasterFilePath, ModelSeries.LS_Series.ToString, "MacAddress", aszLsSeriesExcelHeader, _
-                                                    bLsContainMacAddr, szColumnCharForMac)
+                                                    bLsContainMacAddr, szErrorMsg)
             If eErr <> ErrorCode.OK Then
                 DoShowMsgBox("Error: [" & eErr.ToString & "]" & " Read the excel header of LS series table fail.", MessageBoxButtons.OK)
                 GoTo FinallyEnableButton
@@ -67,7 +67,7 @@ Partial Public Class clsCfgThread
             If myForm.chkNeedPhoneCfgFile.Checked Then
                 If myForm.chkEnableCtmClPushConfig.Checked Then
                     '1. Read the folder of golden config, each file has a cfgname;
-                    '2013/12/27: use the config set folder or not
+                    'Use the config set folder or not
                     If myForm.optPushConfigFileSetSelect.Checked Then
                         eErr = CopyGoldenCfgSetContents(g_szGoldenCtmClSeriesCfgFolderPath, dictMasterCtmClPhoneCfgContent)
                     Else
@@ -128,7 +128,7 @@ Partial Public Class clsCfgThread
                 g_aszExcelDefaultParams = Nothing
 
                 eErr = g_SL.ReadExcelDefaultPage(g_szMasterFilePath, "DefaultValues", g_aszExcelDefaultCfgToFieldName, _
-                                                 g_aszExcelDefaultParams, szColumnCharForMac)
+                                                 g_aszExcelDefaultParams, szErrorMsg)
 
                 If g_aszExcelDefaultCfgToFieldName Is Nothing Then
                     DoShowMsgBox("This master config file is not a full settings for configuration." & vbNewLine & _

@@ -20,26 +20,26 @@ Partial Public Class clsCfgThread
         Dim aszCurrentCfgNameList() As String = Nothing
         Dim oSIPSocket As clsSIPSocket
         Dim oSipPhone As clsSipPhone
-        Dim szEditCfg1 As String
+        Dim szFirmwareVersion As String
         Dim iFoundParamsNumberCTM As Integer
         Dim iFoundParamsNumberLS As Integer
         Dim iFoundExtNumberCTM As Integer
         Dim iFoundExtNumberLS As Integer
         Dim szErrorMessage As String
         Dim i1 As Integer
-        Dim szPhoneCfgPath As String
-        Dim szCurrentUsername As String
-        Dim szCurrentPwd As String
+        Dim szAccount2 As String
+        Dim szRoomNumber As String
+        Dim szAccount1 As String
         Dim szCurrentMacAddress As String
         Dim szCurrentExtension1 As String
         Dim szCurrentExtension2 As String
         Dim szCurrentCfgVer As String = ""
         Dim szCurrentSerialNumber As String = ""
         Dim szCurrentFreqBand As String = ""
-        Dim bBusy As Boolean = False
-        Dim bIsReserve As Boolean = False
-        Dim szHsReserveCode As String = ""
-        Dim bIsMute As Boolean = False
+        Dim bRegisterStatus As Boolean = False
+        Dim bIsCordlessPhone As Boolean = False
+        Dim szModelNumber As String = ""
+        Dim bSyslogEnable As Boolean = False
         Dim szCurrentExtension1InCfg As String = ""
 
         ' Maps a cfg file name to its lines, keyed by line index 0..n-1, with each line in
@@ -60,13 +60,13 @@ Partial Public Class clsCfgThread
         Dim dictParams As Dictionary(Of Integer, String) = Nothing
         Dim iParamIndex As Integer
         Dim aszSplitResult() As String = Nothing
-        Dim bResult As Boolean
-        Dim bResult2 As Boolean
-        Dim bResult3 As Boolean
+        Dim bPrePushHaveRegisterFile As Boolean
+        Dim bPrePushRegisterStatus As Boolean
+        Dim bPrePushIsCordlessPhone As Boolean
         Dim bIsHeaderExisted As Boolean = False
         Dim szLsNewParam As String
         Dim szLsConfigPath As String
-        Dim bCheckHttps As Boolean = False
+        Dim bHaveLoadHtmlCgiUrl As Boolean = False
         Dim szCheckMsgInfo As String
         Dim aszLsDeviceMasterExcelRow() As String = Nothing
 
@@ -82,29 +82,29 @@ Partial Public Class clsCfgThread
         Do
             oSIPSocket = New clsSIPSocket()
 
-            szPhoneCfgPath = ""
-            szCurrentUsername = ""
-            szCurrentPwd = ""
+            szAccount2 = ""
+            szRoomNumber = ""
+            szAccount1 = ""
             szCurrentMacAddress = ""
             szCurrentExtension1 = ""
             szCurrentExtension2 = ""
             szCurrentCfgVer = ""
-            szHsReserveCode = ""
+            szModelNumber = ""
             szErrorMessage = ""
             iFoundExtNumberCTM = 0
             iFoundExtNumberLS = 0
             iFoundParamsNumberCTM = 0
             iFoundParamsNumberLS = 0
-            szEditCfg1 = ""
+            szFirmwareVersion = ""
             i1 = 0
-            bBusy = False
-            bIsReserve = False
-            bIsMute = False
+            bRegisterStatus = False
+            bIsCordlessPhone = False
+            bSyslogEnable = False
 
             ' A VB Dim inside a loop keeps its value from the previous pass unless it has an
             ' initializer. The "= False" here resets these flags for each device.
-            Dim bIsCableConnected As Boolean = False
-            Dim bIsHsBusy As Boolean = False
+            Dim bHaveRegisterFile As Boolean = False
+            Dim bIsSyslogSupport As Boolean = False
             Dim bIsPingFail As Boolean = False
             szCurrentExtension1InCfg = ""
             dictCtmClSeriesGoldenMasterCfgContent = New Dictionary(Of String, Dictionary(Of Integer, String))
@@ -121,11 +121,11 @@ Partial Public Class clsCfgThread
             szCurrentCfgNameKey = ""
             dictParams = New Dictionary(Of Integer, String)
             iParamIndex = 0
-            bResult = False
-            bResult2 = False
-            bResult3 = False
+            bPrePushHaveRegisterFile = False
+            bPrePushRegisterStatus = False
+            bPrePushIsCordlessPhone = False
             szLsConfigPath = ""
-            bCheckHttps = False
+            bHaveLoadHtmlCgiUrl = False
             szCheckMsgInfo = ""
             szOldExtension1 = ""
             bIsPushCfgNotRun = False
@@ -193,7 +193,7 @@ Partial Public Class clsCfgThread
                                     oDataLog.HtmlLog(szIpAddress, "Web login need retry ... #" & iRetry)
                                 End If
 
-                                oSipPhone.m_eErrorCode = g_oFirmwareThread.LoginWebPortalHttpFunc(szIpAddress, oUserPwd.szUsername, oUserPwd.szPwd, oUserPwd.eModelSeries, oSipPhone.m_bHttps, bCheckHttps, dictWebCookies, szErrorMessage)
+                                oSipPhone.m_eErrorCode = g_oFirmwareThread.LoginWebPortalHttpFunc(szIpAddress, oUserPwd.szUsername, oUserPwd.szPwd, oUserPwd.eModelSeries, oSipPhone.m_bHttps, bHaveLoadHtmlCgiUrl, dictWebCookies, szErrorMessage)
 
                                 If (oSipPhone.m_eErrorCode = ErrorCode.Ok) Then
                                     Exit For
@@ -364,21 +364,21 @@ Partial Public Class clsCfgThread
 
                                         ' Clear the outputs so that only values from this
                                         ' GetDeviceInfoStatus call are used.
-                                        szCurrentUsername = ""
+                                        szRoomNumber = ""
                                         szCurrentExtension1 = ""
                                         szCurrentExtension2 = ""
                                         szCurrentMacAddress = ""
-                                        szHsReserveCode = ""
+                                        szModelNumber = ""
                                         szCurrentSerialNumber = ""
                                         szCurrentFreqBand = ""
-                                        szEditCfg1 = ""
-                                        szCurrentPwd = ""
-                                        szPhoneCfgPath = ""
-                                        bResult = False
-                                        bResult2 = False
-                                        bIsHsBusy = False
-                                        bIsMute = False
-                                        oSipPhone.m_eErrorCode = oSIPSocket.GetDeviceInfoStatus(szIpAddress, szCurrentUsername, szCurrentExtension1, szCurrentExtension2, szCurrentMacAddress, szHsReserveCode, szEditCfg1, szCurrentSerialNumber, szCurrentFreqBand, szCurrentPwd, szPhoneCfgPath, bResult, bResult2, bResult3, bIsHsBusy, bIsMute)
+                                        szFirmwareVersion = ""
+                                        szAccount1 = ""
+                                        szAccount2 = ""
+                                        bPrePushHaveRegisterFile = False
+                                        bPrePushRegisterStatus = False
+                                        bIsSyslogSupport = False
+                                        bSyslogEnable = False
+                                        oSipPhone.m_eErrorCode = oSIPSocket.GetDeviceInfoStatus(szIpAddress, szRoomNumber, szCurrentExtension1, szCurrentExtension2, szCurrentMacAddress, szModelNumber, szFirmwareVersion, szCurrentSerialNumber, szCurrentFreqBand, szAccount1, szAccount2, bPrePushHaveRegisterFile, bPrePushRegisterStatus, bPrePushIsCordlessPhone, bIsSyslogSupport, bSyslogEnable)
                                         If (oSipPhone.m_eErrorCode = ErrorCode.Ok) Then
                                             oDataLog.OperationLog(szIpAddress, "Go to deivce config file path success ....")
                                             ' VB reads "a = b = False" as "(a = b) = False", so
@@ -492,7 +492,6 @@ Partial Public Class clsCfgThread
                                             ' with values from the master row.
                                             If (myForm.chkNeedPhoneCfgFile.Checked = True) Then
                                                 oDataLog.OperationLog(szIpAddress, "Push config by using master config file and golden cfg folder.")
-                                                ' 2021-08-16
                                                 ' in here we devide two parts, one is phone cfg, one is master cfg file.
                                                 ' main thing is to read cfg from device, return the value and param to the global varibles from Excel or form or what...
                                                 ' parse the local individual file by cfg, then use for help.
@@ -558,7 +557,7 @@ Partial Public Class clsCfgThread
                                                         If (dictNewMasterCfgParams.ContainsKey(szGoldenFieldName) = True) Then
                                                             szNewMasterRowValue = dictNewMasterCfgParams.Item(szGoldenFieldName)
                                                             dictNewMasterCfgParams.Remove(szGoldenFieldName)
-                                                            '2021-10-28 ignore alert_blink_breathing_color field empty with double quotation.
+                                                            'Ignore alert_blink_breathing_color field empty with double quotation.
                                                             '-----------------------------------------------------------
                                                             If (szNewMasterRowValue.StartsWith("""", StringComparison.Ordinal) And szNewMasterRowValue.EndsWith("""", StringComparison.Ordinal)) Then
                                                                 dictNewMasterCfgParams.Add(szGoldenFieldName, """" & szGoldenMasterRowValue & """")
@@ -766,27 +765,27 @@ Partial Public Class clsCfgThread
                                                     If (oSipPhone.m_eErrorCode = ErrorCode.Ok) Then
                                                         'check SIP account register and get the register info
 
-                                                        szCurrentUsername = ""
+                                                        szRoomNumber = ""
                                                         szCurrentExtension1 = ""
                                                         szCurrentExtension2 = ""
                                                         szCurrentMacAddress = ""
-                                                        szHsReserveCode = ""
-                                                        szEditCfg1 = ""
-                                                        szCurrentPwd = ""
-                                                        szPhoneCfgPath = ""
-                                                        bIsCableConnected = False
-                                                        bBusy = False
-                                                        bIsReserve = False
-                                                        bIsHsBusy = False
-                                                        bIsMute = False
-                                                        oSipPhone.m_eErrorCode = oSIPSocket.GetDeviceInfoStatus(szIpAddress, szCurrentUsername, szCurrentExtension1, szCurrentExtension2, szCurrentMacAddress, szHsReserveCode, szEditCfg1, szCurrentSerialNumber, szCurrentFreqBand, szCurrentPwd, szPhoneCfgPath, bIsCableConnected, bBusy, bIsReserve, bIsHsBusy, bIsMute)
+                                                        szModelNumber = ""
+                                                        szFirmwareVersion = ""
+                                                        szAccount1 = ""
+                                                        szAccount2 = ""
+                                                        bHaveRegisterFile = False
+                                                        bRegisterStatus = False
+                                                        bIsCordlessPhone = False
+                                                        bIsSyslogSupport = False
+                                                        bSyslogEnable = False
+                                                        oSipPhone.m_eErrorCode = oSIPSocket.GetDeviceInfoStatus(szIpAddress, szRoomNumber, szCurrentExtension1, szCurrentExtension2, szCurrentMacAddress, szModelNumber, szFirmwareVersion, szCurrentSerialNumber, szCurrentFreqBand, szAccount1, szAccount2, bHaveRegisterFile, bRegisterStatus, bIsCordlessPhone, bIsSyslogSupport, bSyslogEnable)
 
-                                                        ' Status mapping: not connected gives "Ready".
-                                                        ' Connected with bBusy gives "Registered", and
-                                                        ' connected without it gives "Unregistered".
+                                                        ' Status mapping: no register file gives "Ready".
+                                                        ' With one, bRegisterStatus gives "Registered", and
+                                                        ' without it "Unregistered".
                                                         If (oSipPhone.m_eErrorCode = ErrorCode.Ok) Then
-                                                            If (bIsCableConnected = True) Then
-                                                                If (bBusy = True) Then
+                                                            If (bHaveRegisterFile = True) Then
+                                                                If (bRegisterStatus = True) Then
                                                                     oSipPhone.m_szStatus = "Registered"
                                                                 Else
                                                                     oSipPhone.m_szStatus = "Unregistered"
@@ -826,13 +825,13 @@ Partial Public Class clsCfgThread
                                         'get the ext info by the http request
 
                                         szCurrentMacAddress = ""
-                                        szHsReserveCode = ""
-                                        szEditCfg1 = ""
+                                        szModelNumber = ""
+                                        szFirmwareVersion = ""
                                         szCurrentCfgVer = ""
                                         szErrorMessage = ""
                                         szCurrentSerialNumber = ""
                                         szCurrentFreqBand = ""
-                                        oSipPhone.m_eErrorCode = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szIpAddress, oUserPwd.szUsername, oUserPwd.szPwd, oSipPhone.m_bHttps, dictWebCookies, szCurrentMacAddress, szHsReserveCode, szEditCfg1, szCurrentSerialNumber, szCurrentFreqBand, szCurrentCfgVer, szErrorMessage)
+                                        oSipPhone.m_eErrorCode = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szIpAddress, oUserPwd.szUsername, oUserPwd.szPwd, oSipPhone.m_bHttps, dictWebCookies, szCurrentMacAddress, szModelNumber, szFirmwareVersion, szCurrentSerialNumber, szCurrentFreqBand, szCurrentCfgVer, szErrorMessage)
 
                                         If (oSipPhone.m_eErrorCode = ErrorCode.Ok) Then
                                             Exit For
@@ -926,7 +925,7 @@ Partial Public Class clsCfgThread
                                                 ' are applied. Other keys in the custom menu file
                                                 ' are ignored.
                                                 If (myForm.chkEnableLsPushConfig.Checked = True) And (myForm.chkEnableHsMenuConfig.Checked = True) Then
-                                                    '2021-06-25 read the custom menu config item and include the push config file.
+                                                    'Read the custom menu config item and include the push config file.
                                                     dictMenuCfg = frmConfigHsMenu.ReadCustomHsMenu(g_szHsCustomMenuForPushConfigFilePath)
 
                                                     For Each szLsNewParam In dictMenuCfg.Keys
@@ -976,7 +975,7 @@ Partial Public Class clsCfgThread
                                                     If (oSipPhone.m_eErrorCode <> ErrorCode.Ok) Then
                                                         oSipPhone.m_eErrorCode = ErrorCode.DeviceNotFound
                                                     Else
-                                                        '2021-09-29 merge the LS & CTM Firmare backend 
+                                                        'Merge the LS & CTM Firmare backend 
                                                         '=======================================================
                                                         For i1 = 0 To g_iWebRequestReTry
                                                             If (i1 > 0) Then
@@ -985,9 +984,9 @@ Partial Public Class clsCfgThread
                                                             If (i1 > 0) Then
                                                                 oDataLog.HtmlLog(szIpAddress, "Web login need retry ... #" & i1)
                                                             End If
-                                                            bCheckHttps = False
+                                                            bHaveLoadHtmlCgiUrl = False
                                                             szErrorMessage = ""
-                                                            oSipPhone.m_eErrorCode = g_oFirmwareThread.LoginWebPortalHttpFunc(szIpAddress, oUserPwd.szUsername, oUserPwd.szPwd, oUserPwd.eModelSeries, oSipPhone.m_bHttps, bCheckHttps, dictWebCookies, szErrorMessage)
+                                                            oSipPhone.m_eErrorCode = g_oFirmwareThread.LoginWebPortalHttpFunc(szIpAddress, oUserPwd.szUsername, oUserPwd.szPwd, oUserPwd.eModelSeries, oSipPhone.m_bHttps, bHaveLoadHtmlCgiUrl, dictWebCookies, szErrorMessage)
 
                                                             If (oSipPhone.m_eErrorCode = ErrorCode.Ok) Then
                                                                 Exit For
@@ -1007,21 +1006,21 @@ Partial Public Class clsCfgThread
                                                                     oDataLog.HtmlLog(szIpAddress, "Web get firmware version need retry ... #" & i1)
                                                                 End If
                                                                 szCurrentMacAddress = ""
-                                                                szHsReserveCode = ""
-                                                                szEditCfg1 = ""
+                                                                szModelNumber = ""
+                                                                szFirmwareVersion = ""
                                                                 szCurrentCfgVer = ""
                                                                 szErrorMessage = ""
                                                                 szCurrentSerialNumber = ""
                                                                 szCurrentFreqBand = ""
-                                                                oSipPhone.m_eErrorCode = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szIpAddress, oUserPwd.szUsername, oUserPwd.szPwd, oSipPhone.m_bHttps, dictWebCookies, szCurrentMacAddress, szHsReserveCode, szEditCfg1, szCurrentSerialNumber, szCurrentFreqBand, szCurrentCfgVer, szErrorMessage)
+                                                                oSipPhone.m_eErrorCode = g_oFirmwareThread.ReadLsSeriesFirmwareVersionHttpFunc(szIpAddress, oUserPwd.szUsername, oUserPwd.szPwd, oSipPhone.m_bHttps, dictWebCookies, szCurrentMacAddress, szModelNumber, szFirmwareVersion, szCurrentSerialNumber, szCurrentFreqBand, szCurrentCfgVer, szErrorMessage)
 
                                                                 If (oSipPhone.m_eErrorCode = ErrorCode.Ok) Then
                                                                     Exit For
                                                                 End If
                                                             Next
-                                                            ' An empty szEditCfg1 after the read is reported as
+                                                            ' An empty szFirmwareVersion after the read is reported as
                                                             ' WebFirmwareVersionNotFound.
-                                                            If (szEditCfg1 = "") Then
+                                                            If (szFirmwareVersion = "") Then
                                                                 oSipPhone.m_eErrorCode = ErrorCode.WebFirmwareVersionNotFound
                                                             Else
                                                                 'check the mac address
@@ -1034,17 +1033,17 @@ Partial Public Class clsCfgThread
                                                                             If (i1 > 0) Then
                                                                                 oDataLog.HtmlLog(szIpAddress, "Get phone information need retry ... #" & i1)
                                                                             End If
-                                                                            szCurrentUsername = ""
+                                                                            szRoomNumber = ""
                                                                             szCurrentExtension1 = ""
                                                                             szCurrentExtension2 = ""
-                                                                            bBusy = False
-                                                                            bIsMute = False
+                                                                            bRegisterStatus = False
+                                                                            bSyslogEnable = False
                                                                             szErrorMessage = ""
                                                                             ' The result of the last attempt is what the result
                                                                             ' block sees. No further check follows this loop.
-                                                                            oSipPhone.m_eErrorCode = g_oFirmwareThread.ReadLsSeriesPhoneInfoHttpFunc(szIpAddress, oUserPwd.szUsername, oUserPwd.szPwd, oSipPhone.m_bHttps, dictWebCookies, szCurrentUsername, szCurrentExtension1, szCurrentExtension2, bBusy, bIsMute, szErrorMessage)
-                                                                            bIsCableConnected = True
-                                                                            bIsHsBusy = True
+                                                                            oSipPhone.m_eErrorCode = g_oFirmwareThread.ReadLsSeriesPhoneInfoHttpFunc(szIpAddress, oUserPwd.szUsername, oUserPwd.szPwd, oSipPhone.m_bHttps, dictWebCookies, szRoomNumber, szCurrentExtension1, szCurrentExtension2, bRegisterStatus, bSyslogEnable, szErrorMessage)
+                                                                            bHaveRegisterFile = True
+                                                                            bIsSyslogSupport = True
 
                                                                             If (oSipPhone.m_eErrorCode = ErrorCode.Ok) Then
                                                                                 Exit For
@@ -1094,7 +1093,7 @@ Partial Public Class clsCfgThread
                 ' Copy the values read in the last status step into the phone record. On a skipped
                 ' push, these locals are still the empty values set at the top of the loop.
                 If (oSipPhone.m_eErrorCode = ErrorCode.Ok) Then
-                    oSipPhone.m_szRoomNumber = szCurrentUsername
+                    oSipPhone.m_szRoomNumber = szRoomNumber
                     oSipPhone.m_szLine1Extension = szCurrentExtension1
                     oSipPhone.m_szLine2Extension = szCurrentExtension2
                     oSipPhone.m_szCfgVer = szCurrentCfgVer

@@ -210,7 +210,6 @@ Partial Public Class clsFirmwareThread
         End If
 
         If bMergeLine1Line2SipAccountPage Then
-            '// HSPE-1057
             '// Get Line1 account
             szUrl = szHttpsHeader & szIpAddress & "/cgi-bin/loadHTML.cgi?action=confSipAccountPage"
             Call oDataLog.HtmlLog(szIpAddress, "<< ReadPhoneInfo - loadHTML.cgi?action=confSipAccountPage >>")
@@ -229,7 +228,6 @@ Partial Public Class clsFirmwareThread
                 If (InStr(szResponseResult, "document.getElementById") > 0 And
                     InStr(szResponseResult, "Account2UserIdValue") > 0 And
                     InStr(szResponseResult, ".value") > 0) Then
-                    'Case #5, #10
                     szResponseResultArray = szResponseResult.Split(Chr(59))
                     For index = 0 To szResponseResultArray.Length - 1
                         If (InStr(szResponseResultArray(index), "document.getElementById") > 0 And
@@ -275,7 +273,6 @@ Partial Public Class clsFirmwareThread
                             bRegisterStatus = True
                         End If
 
-                        '// HSPE-1979
                         If szAccount2State = "Registered" Then
                             '// Get Line2 account
                             For index = 0 To szTempArray2.Length - 1
@@ -295,7 +292,6 @@ Partial Public Class clsFirmwareThread
                 ElseIf (InStr(szResponseResult, "document.getElementById") > 0 And
                         InStr(szResponseResult, "Account1UserIdValue") > 0 And
                         InStr(szResponseResult, ".value") > 0) Then
-                    'Case #1, #6
                     szResponseResultArray = szResponseResult.Split(Chr(59))
                     For index = 0 To szResponseResultArray.Length - 1
                         If (InStr(szResponseResultArray(index), "document.getElementById") > 0 And
@@ -388,7 +384,6 @@ Partial Public Class clsFirmwareThread
                 ' initSIPAccount1()" alone marks a one-account page. Neither marker returns
                 ' WebStringNotFound with the outputs still at their defaults.
                 If (InStr(szResponseResult, "function initSIPAccount2()") > 0) Then
-                    'Case #12
                     szRegisterInfo = szResponseResult.Substring(0, InStr(szResponseResult, "function initSIPAccount2()") - 1)
                     szResponseResultArray = szRegisterInfo.Split(Chr(59))
                     For index = 0 To szResponseResultArray.Length - 1
@@ -462,7 +457,6 @@ Partial Public Class clsFirmwareThread
                         bHaveRegisterFile = False
                     End If
                 ElseIf (InStr(szResponseResult, "function initSIPAccount1()") > 0) Then
-                    'Case #13
                     szResponseResultArray = szResponseResult.Split(Chr(59))
                     For index = 0 To szResponseResultArray.Length - 1
                         If (InStr(szResponseResultArray(index), "document.getElementById") > 0 And

@@ -82,28 +82,28 @@ Partial Public Class clsFirmwareThread
         Dim oSipSocket As New clsSIPSocket
         Dim oPhoneInfo As clsSipPhone = Nothing
         Dim eReturn As ErrorCode
-        Dim szPhoneBook As String = ""
+        Dim szErrorString As String = ""
+        Dim szRoomNumber As String = ""
         Dim szLine1Extension As String = ""
         Dim szLine2Extension As String = ""
-        Dim szRegisterGroup As String = ""
         Dim szDeviceState As String = ""
         Dim szCurrentFirmwareVersion As String = ""
-        Dim szDate As String = ""
-        Dim szLanguage As String = ""
-        Dim szModelNo As String = ""
-        Dim szPhoneModel As String = ""
+        Dim szSerialNumber As String = ""
+        Dim szFrequencyBand As String = ""
+        Dim szCfgVer As String = ""
+        Dim szModelNumber As String = ""
         Dim szMac As String = ""
-        Dim bBlueToothSupport As Boolean = False
-        Dim bBlueToothOn As Boolean = False
+        Dim bIsSyslogSupport As Boolean = False
+        Dim bSyslogEnable As Boolean = False
         Dim szFlashSuffix As String = ""
         Dim iCount As Integer
         Dim oLoginInfo As LoginInfo = Nothing
         Dim iLoginCount As Integer
-        Dim bDeviceState, bLine1State, bLine2State, bFirstWebRequestSuccess, bBlueToothMenu, bPhoneInfoOK As Boolean
-        Dim bWebRequestSuccess As Boolean = False
-        Dim bHandsetNum As Boolean = False
-        Dim bCordlessHandsetNum As Boolean = False
-        Dim szBluetoothStatus As String = ""
+        Dim bHaveRegisterFile, bRegisterStatus, bIsCordlessPhone, bHaveFirmwareConfirmPage, bHaveSyslogDebugFeature, bPhoneInfoOK As Boolean
+        Dim bHaveLoadHtmlCgiUrl As Boolean = False
+        Dim bIsCgiHotelInfoPage As Boolean = False
+        Dim bMergeLine1Line2SipAccountPage As Boolean = False
+        Dim szSyslogStatus As String = ""
         Dim iDoWhileCount As Integer
         Dim szImageBaseFirmwarePath As String = ""
         Dim szDevLoadBaseFirmwarePath As String = ""
@@ -117,33 +117,33 @@ Partial Public Class clsFirmwareThread
         ' this device's logs, checks or UpdateSipInfo call.
         Do
             oSipSocket = New clsSIPSocket
-            szPhoneBook = ""
+            szErrorString = ""
+            szRoomNumber = ""
             szLine1Extension = ""
             szLine2Extension = ""
-            szRegisterGroup = ""
             szDeviceState = ""
             szCurrentFirmwareVersion = ""
-            szDate = ""
-            szLanguage = ""
-            szModelNo = ""
-            szPhoneModel = ""
+            szSerialNumber = ""
+            szFrequencyBand = ""
+            szCfgVer = ""
+            szModelNumber = ""
             szMac = ""
-            bBlueToothSupport = False
-            bBlueToothOn = False
+            bIsSyslogSupport = False
+            bSyslogEnable = False
             szFlashSuffix = ""
             iCount = 0
             oLoginInfo = Nothing
             iLoginCount = 0
-            bDeviceState = False
-            bLine1State = False
-            bLine2State = False
-            bFirstWebRequestSuccess = False
-            bBlueToothMenu = False
+            bHaveRegisterFile = False
+            bRegisterStatus = False
+            bIsCordlessPhone = False
+            bHaveFirmwareConfirmPage = False
+            bHaveSyslogDebugFeature = False
             bPhoneInfoOK = False
-            bWebRequestSuccess = False
-            bHandsetNum = False
-            bCordlessHandsetNum = False
-            szBluetoothStatus = ""
+            bHaveLoadHtmlCgiUrl = False
+            bIsCgiHotelInfoPage = False
+            bMergeLine1Line2SipAccountPage = False
+            szSyslogStatus = ""
             iDoWhileCount = 0
             szImageBaseFirmwarePath = ""
             szDevLoadBaseFirmwarePath = ""
@@ -212,7 +212,7 @@ Partial Public Class clsFirmwareThread
                 myCfgThreadForm.EditGridItemFunc(oPhoneInfo)
 
                 ' Two login attempts. Credentials are looked up by model series on each attempt,
-                ' and on failure szPhoneBook holds the text logged with the error.
+                ' and on failure szErrorString holds the text logged with the error.
                 For iLoginCount = 0 To 1
                     If g_bStopRequest Then
                         eReturn = ErrorCode.StopRequest
@@ -227,7 +227,7 @@ Partial Public Class clsFirmwareThread
                         oDataLog.HtmlLog(szSendName, "Web login need retry ... #" & iLoginCount)
                     End If
 
-                    eReturn = LoginWebPortalHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.eModelSeries, oPhoneInfo.m_bHttps, bWebRequestSuccess, oCookies, szPhoneBook)
+                    eReturn = LoginWebPortalHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.eModelSeries, oPhoneInfo.m_bHttps, bHaveLoadHtmlCgiUrl, oCookies, szErrorString)
                     If eReturn = ErrorCode.Ok Then
                         Exit For
                     End If
@@ -236,7 +236,7 @@ Partial Public Class clsFirmwareThread
                 If eReturn = ErrorCode.Ok Then
                     oDataLog.OperationLog(szSendName, "Login web portal success")
                 Else
-                    oDataLog.OperationLog(szSendName, "Web login error." & vbCrLf & szPhoneBook)
+                    oDataLog.OperationLog(szSendName, "Web login error." & vbCrLf & szErrorString)
                     GoTo Exit_ThreadProc
                 End If
 
@@ -255,7 +255,7 @@ Partial Public Class clsFirmwareThread
                                 oDataLog.OperationLog(szSendName, "Prepare to upload retry..." & iCount)
                                 oDataLog.HtmlLog(szSendName, "Prepare to upload retry..." & iCount)
                             End If
-                            eReturn = g_oFirmwareThread.StartHttpRebootDeviceFunc(szSendName, oPhoneInfo.m_eModelSeries, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, oCookies, szPhoneBook)
+                            eReturn = g_oFirmwareThread.StartHttpRebootDeviceFunc(szSendName, oPhoneInfo.m_eModelSeries, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, oCookies, szErrorString)
                             If eReturn = ErrorCode.Ok Then
                                 ' Both reboot paths confirm the reset with CheckWatchDogReset; the
                                 ' web path passes 80 and the telnet path passes 10.
@@ -334,7 +334,7 @@ Partial Public Class clsFirmwareThread
                                     oDataLog.HtmlLog(szSendName, "Web login need retry ... #" & iCount)
                                 End If
 
-                                eReturn = g_oFirmwareThread.LoginWebPortalHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.eModelSeries, oPhoneInfo.m_bHttps, bWebRequestSuccess, oCookies, szPhoneBook)
+                                eReturn = g_oFirmwareThread.LoginWebPortalHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oLoginInfo.eModelSeries, oPhoneInfo.m_bHttps, bHaveLoadHtmlCgiUrl, oCookies, szErrorString)
                                 If eReturn = ErrorCode.Ok Then
                                     Exit For
                                 End If
@@ -369,8 +369,8 @@ Partial Public Class clsFirmwareThread
                     bBaseFirmwareUpdateEnabled = True
                 End If
 
-                ' CTM reads the home menu first. Its output flags, such as bFirstWebRequestSuccess
-                ' and the handset and Bluetooth flags, are passed to the later firmware page,
+                ' CTM reads the home menu first. Its output flags, such as bHaveFirmwareConfirmPage
+                ' and the page-layout and syslog flags, are passed to the later firmware page,
                 ' upload and phone info calls.
                 If oPhoneInfo.m_eModelSeries = ModelSeries.CTM_CL_Series Then
                     szImageBaseFirmwarePath = g_szCtmClSeriesFirmwareFilePath
@@ -389,7 +389,7 @@ Partial Public Class clsFirmwareThread
                             oDataLog.HtmlLog(szSendName, "Get home menu info need retry ... #" & iCount)
                         End If
 
-                        eReturn = ReadWebPortalHomeMenuHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, bWebRequestSuccess, bHandsetNum, bCordlessHandsetNum, bFirstWebRequestSuccess, bBlueToothMenu, szPhoneBook)
+                        eReturn = ReadWebPortalHomeMenuHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, bHaveLoadHtmlCgiUrl, bIsCgiHotelInfoPage, bMergeLine1Line2SipAccountPage, bHaveFirmwareConfirmPage, bHaveSyslogDebugFeature, szErrorString)
                         If eReturn = ErrorCode.Ok Then
                             Exit For
                         End If
@@ -398,7 +398,7 @@ Partial Public Class clsFirmwareThread
                     If eReturn = ErrorCode.Ok Then
                         oDataLog.OperationLog(szSendName, "Get home menu info success.")
                     Else
-                        oDataLog.OperationLog(szSendName, "Get home menu info fail." & vbCrLf & szPhoneBook)
+                        oDataLog.OperationLog(szSendName, "Get home menu info fail." & vbCrLf & szErrorString)
                         GoTo Exit_ThreadProc
                     End If
 
@@ -448,7 +448,7 @@ Partial Public Class clsFirmwareThread
                         End If
 
                         'To close telnet session, go to root path
-                        eReturn = oSipSocket.SendExitCmd(szSendName, szPhoneBook)
+                        eReturn = oSipSocket.SendExitCmd(szSendName, szErrorString)
                         oSipSocket.TcpClose()
                         ' An 8 s pause after closing the telnet session, before the web version
                         ' read.
@@ -470,7 +470,7 @@ Partial Public Class clsFirmwareThread
 
                         ' szFlashSuffix is passed to the version read. In web mode nothing earlier
                         ' in this pass sets it, and the CTM file name check below uses it.
-                        eReturn = ReadFirmwareVersionHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, bWebRequestSuccess, szMac, szPhoneModel, szCurrentFirmwareVersion, szDate, szLanguage, szFlashSuffix, szPhoneBook)
+                        eReturn = ReadFirmwareVersionHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, bHaveLoadHtmlCgiUrl, szMac, szModelNumber, szCurrentFirmwareVersion, szSerialNumber, szFrequencyBand, szFlashSuffix, szErrorString)
                         If eReturn = ErrorCode.Ok Then
                             Exit For
                         End If
@@ -488,7 +488,7 @@ Partial Public Class clsFirmwareThread
                             GoTo Exit_ThreadProc
                         End If
 
-                        eReturn = ReadLsSeriesFirmwareVersionHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, oCookies, szMac, szPhoneModel, szCurrentFirmwareVersion, szDate, szLanguage, szModelNo, szPhoneBook)
+                        eReturn = ReadLsSeriesFirmwareVersionHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, oCookies, szMac, szModelNumber, szCurrentFirmwareVersion, szSerialNumber, szFrequencyBand, szCfgVer, szErrorString)
                         If eReturn = ErrorCode.Ok Then
                             Exit For
                         End If
@@ -547,7 +547,7 @@ Partial Public Class clsFirmwareThread
                         End If
                     End If
                 Else
-                    oDataLog.OperationLog(szSendName, "Web get base firmware version error." & vbCrLf & szPhoneBook)
+                    oDataLog.OperationLog(szSendName, "Web get base firmware version error." & vbCrLf & szErrorString)
                     GoTo Exit_ThreadProc
                 End If
 
@@ -565,9 +565,9 @@ Partial Public Class clsFirmwareThread
                             eReturn = ErrorCode.StopRequest
                             GoTo Exit_ThreadProc
                         End If
-                        eReturn = ToFirmwarePageHttpFunc(szSendName, szImageBaseFirmwarePath, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, bWebRequestSuccess, bFirstWebRequestSuccess, szPhoneBook)
+                        eReturn = ToFirmwarePageHttpFunc(szSendName, szImageBaseFirmwarePath, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, bHaveLoadHtmlCgiUrl, bHaveFirmwareConfirmPage, szErrorString)
                         If eReturn <> ErrorCode.Ok Then
-                            oDataLog.OperationLog(szSendName, "Get failure result in firmware upgrade ." & vbCrLf & szPhoneBook)
+                            oDataLog.OperationLog(szSendName, "Get failure result in firmware upgrade ." & vbCrLf & szErrorString)
                             GoTo Exit_ThreadProc
                         End If
                     End If
@@ -576,7 +576,7 @@ Partial Public Class clsFirmwareThread
                         eReturn = ErrorCode.StopRequest
                         GoTo Exit_ThreadProc
                     End If
-                    eReturn = UploadBaseFirmwareHttpFunc(szSendName, szImageBaseFirmwarePath, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_eModelSeries, oPhoneInfo.m_bHttps, oCookies, bWebRequestSuccess, bFirstWebRequestSuccess, szPhoneBook)
+                    eReturn = UploadBaseFirmwareHttpFunc(szSendName, szImageBaseFirmwarePath, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_eModelSeries, oPhoneInfo.m_bHttps, oCookies, bHaveLoadHtmlCgiUrl, bHaveFirmwareConfirmPage, szErrorString)
                     ' A stop request raised during the upload replaces whatever the upload
                     ' returned.
                     If g_bStopRequest Then
@@ -627,7 +627,7 @@ Partial Public Class clsFirmwareThread
                             oDataLog.HtmlLog(szSendName, "Reboot phone retry ... #" & iCount)
                         End If
 
-                        eReturn = StartHttpRebootDeviceFunc(szSendName, oPhoneInfo.m_eModelSeries, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, oCookies, szPhoneBook)
+                        eReturn = StartHttpRebootDeviceFunc(szSendName, oPhoneInfo.m_eModelSeries, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, oCookies, szErrorString)
                         If eReturn = ErrorCode.Ok Then
                             eReturn = oSipSocket.CheckWatchDogReset(szSendName, 80)
                             If eReturn = ErrorCode.Ok Then
@@ -638,7 +638,7 @@ Partial Public Class clsFirmwareThread
                     If eReturn = ErrorCode.Ok Then
                         oDataLog.OperationLog(szSendName, "Device rebooting...")
                     Else
-                        oDataLog.OperationLog(szSendName, "Device fail to reboot ..." & vbCrLf & szPhoneBook)
+                        oDataLog.OperationLog(szSendName, "Device fail to reboot ..." & vbCrLf & szErrorString)
                         GoTo Exit_ThreadProc
                     End If
 
@@ -760,7 +760,7 @@ Phone_Firmware_Version_Already_Update:
                     GoTo Exit_ThreadProc
                 End If
 
-                eReturn = LoginWebPortalHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_eModelSeries, oPhoneInfo.m_bHttps, bWebRequestSuccess, oCookies, szPhoneBook)
+                eReturn = LoginWebPortalHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_eModelSeries, oPhoneInfo.m_bHttps, bHaveLoadHtmlCgiUrl, oCookies, szErrorString)
 
                 If eReturn = ErrorCode.Ok Then
                     Exit For
@@ -772,7 +772,7 @@ Phone_Firmware_Version_Already_Update:
             ' A failed login is only logged here. eReturn stays a failure and the run falls
             ' through to the result block.
             If eReturn <> ErrorCode.Ok Then
-                oDataLog.OperationLog(szSendName, "Web login error." & vbCrLf & szPhoneBook)
+                oDataLog.OperationLog(szSendName, "Web login error." & vbCrLf & szErrorString)
             Else
                 oDataLog.OperationLog(szSendName, "Login web portal again success ....")
 
@@ -790,20 +790,20 @@ Phone_Firmware_Version_Already_Update:
 
                     'Reset common data
                     szMac = ""
-                    szPhoneModel = ""
+                    szModelNumber = ""
                     szCurrentFirmwareVersion = ""
-                    szDate = ""
-                    szLanguage = ""
-                    szModelNo = ""
-                    szPhoneBook = ""
+                    szSerialNumber = ""
+                    szFrequencyBand = ""
+                    szCfgVer = ""
+                    szErrorString = ""
                     If oPhoneInfo.m_eModelSeries = ModelSeries.CTM_CL_Series Then
-                        eReturn = ReadFirmwareVersionHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, bWebRequestSuccess, szMac, szPhoneModel, szCurrentFirmwareVersion, szDate, szLanguage, szFlashSuffix, szPhoneBook)
+                        eReturn = ReadFirmwareVersionHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, bHaveLoadHtmlCgiUrl, szMac, szModelNumber, szCurrentFirmwareVersion, szSerialNumber, szFrequencyBand, szFlashSuffix, szErrorString)
 
                         If eReturn = ErrorCode.Ok Then
                             Exit For
                         End If
                     Else
-                        eReturn = ReadLsSeriesFirmwareVersionHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, oCookies, szMac, szPhoneModel, szCurrentFirmwareVersion, szDate, szLanguage, szModelNo, szPhoneBook)
+                        eReturn = ReadLsSeriesFirmwareVersionHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, oCookies, szMac, szModelNumber, szCurrentFirmwareVersion, szSerialNumber, szFrequencyBand, szCfgVer, szErrorString)
                         szFlashSuffix = ""
 
                         If eReturn = ErrorCode.Ok Then
@@ -846,7 +846,7 @@ Phone_Firmware_Version_Already_Update:
                         oDataLog.OperationLog(szSendName, "Local handset firmware file path: " & g_szLsSeriesHsFirmwareFilePath)
                         oPhoneInfo.m_szOperationHistory = "Uploading handset firmware..."
                         myCfgThreadForm.EditGridItemFunc(oPhoneInfo)
-                        eReturn = UploadHsFirmware(szSendName, g_szLsSeriesHsFirmwareFilePath, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, oCookies, szPhoneBook)
+                        eReturn = UploadHsFirmware(szSendName, g_szLsSeriesHsFirmwareFilePath, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, oCookies, szErrorString)
                         If eReturn <> ErrorCode.Ok Then
                             GoTo Exit_ThreadProc
                         End If
@@ -859,7 +859,7 @@ Phone_Firmware_Version_Already_Update:
                         oDataLog.OperationLog(szSendName, "Local deskset firmware file path: " & g_szLsSeriesDskFirmwareFilePath)
                         oPhoneInfo.m_szOperationHistory = "Uploading deskset/color handset firmware..."
                         myCfgThreadForm.EditGridItemFunc(oPhoneInfo)
-                        eReturn = UploadDskFirmware(szSendName, g_szLsSeriesDskFirmwareFilePath, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, oCookies, szPhoneBook)
+                        eReturn = UploadDskFirmware(szSendName, g_szLsSeriesDskFirmwareFilePath, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, oCookies, szErrorString)
                         If eReturn <> ErrorCode.Ok Then
                             GoTo Exit_ThreadProc
                         End If
@@ -872,7 +872,7 @@ Phone_Firmware_Version_Already_Update:
                         oDataLog.OperationLog(szSendName, "Local remote MOH file path: " & g_szLsSeriesRemoteMohFilePath)
                         oPhoneInfo.m_szOperationHistory = "Uploading MOH file ..."
                         myCfgThreadForm.EditGridItemFunc(oPhoneInfo)
-                        eReturn = UploadMohFileStartHttpFunc(szSendName, g_szLsSeriesRemoteMohFilePath, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_eModelSeries, oPhoneInfo.m_bHttps, oCookies, bWebRequestSuccess, bFirstWebRequestSuccess, szPhoneBook)
+                        eReturn = UploadMohFileStartHttpFunc(szSendName, g_szLsSeriesRemoteMohFilePath, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_eModelSeries, oPhoneInfo.m_bHttps, oCookies, bHaveLoadHtmlCgiUrl, bHaveFirmwareConfirmPage, szErrorString)
                         If eReturn <> ErrorCode.Ok Then
                             GoTo Exit_ThreadProc
                         End If
@@ -883,8 +883,8 @@ Phone_Firmware_Version_Already_Update:
                         ' This collects line and registration details for the grid. In web mode,
                         ' CTM reads the home menu and then phone info, while LS reads phone info
                         ' with the session cookies. In telnet mode, GetDeviceInfoStatus supplies
-                        ' the same fields; its model number, version, MAC, date, language and IP
-                        ' outputs are not used after this block.
+                        ' the same fields; its MAC, version, serial number, frequency band and
+                        ' account outputs are not used after this block.
                         If g_bIsWebLogin Then
                             If oPhoneInfo.m_eModelSeries = ModelSeries.CTM_CL_Series Then
                                 For iCount = 0 To g_iWebRequestReTry
@@ -898,14 +898,14 @@ Phone_Firmware_Version_Already_Update:
                                         oDataLog.HtmlLog(szSendName, "Get home menu info need retry ... #" & iCount)
                                     End If
 
-                                    eReturn = g_oFirmwareThread.ReadWebPortalHomeMenuHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, bWebRequestSuccess, bHandsetNum, bCordlessHandsetNum, bFirstWebRequestSuccess, bBlueToothMenu, szPhoneBook)
+                                    eReturn = g_oFirmwareThread.ReadWebPortalHomeMenuHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, bHaveLoadHtmlCgiUrl, bIsCgiHotelInfoPage, bMergeLine1Line2SipAccountPage, bHaveFirmwareConfirmPage, bHaveSyslogDebugFeature, szErrorString)
                                     If eReturn = ErrorCode.Ok Then
                                         Exit For
                                     End If
                                 Next
 
                                 If eReturn <> ErrorCode.Ok Then
-                                    oDataLog.OperationLog(szSendName, "Get home menu info fail." & vbCrLf & szPhoneBook)
+                                    oDataLog.OperationLog(szSendName, "Get home menu info fail." & vbCrLf & szErrorString)
                                     GoTo Exit_ThreadProc
                                 End If
 
@@ -920,7 +920,7 @@ Phone_Firmware_Version_Already_Update:
                                     If eReturn = ErrorCode.StopRequest Then
                                         GoTo Exit_ThreadProc
                                     End If
-                                    eReturn = g_oFirmwareThread.ReadPhoneInfoHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, bHandsetNum, bCordlessHandsetNum, bBlueToothMenu, szLine1Extension, szLine2Extension, szRegisterGroup, bDeviceState, bLine1State, bBlueToothSupport, bBlueToothOn, szPhoneBook)
+                                    eReturn = g_oFirmwareThread.ReadPhoneInfoHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, bIsCgiHotelInfoPage, bMergeLine1Line2SipAccountPage, bHaveSyslogDebugFeature, szRoomNumber, szLine1Extension, szLine2Extension, bHaveRegisterFile, bRegisterStatus, bIsSyslogSupport, bSyslogEnable, szErrorString)
                                     If eReturn = ErrorCode.Ok Then
                                         Exit For
                                     End If
@@ -937,9 +937,9 @@ Phone_Firmware_Version_Already_Update:
                                         oDataLog.HtmlLog(szSendName, "Get phone information need retry ... #" & iCount)
                                     End If
 
-                                    eReturn = g_oFirmwareThread.ReadLsSeriesPhoneInfoHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, oCookies, szLine1Extension, szLine2Extension, szRegisterGroup, bLine1State, bBlueToothOn, szPhoneBook)
-                                    bDeviceState = True 'Base model is always registered
-                                    bBlueToothSupport = True
+                                    eReturn = g_oFirmwareThread.ReadLsSeriesPhoneInfoHttpFunc(szSendName, oLoginInfo.szUsername, oLoginInfo.szPwd, oPhoneInfo.m_bHttps, oCookies, szRoomNumber, szLine1Extension, szLine2Extension, bRegisterStatus, bSyslogEnable, szErrorString)
+                                    bHaveRegisterFile = True 'Base model is always registered
+                                    bIsSyslogSupport = True
                                     If eReturn = ErrorCode.Ok Then
                                         Exit For
                                     End If
@@ -963,12 +963,12 @@ Phone_Firmware_Version_Already_Update:
                             Next
 
                             If eReturn = ErrorCode.Ok Then
-                                Dim szTelnetModelNo As String = ""
-                                Dim szTelnetFirmwareVersion As String = ""
                                 Dim szTelnetMac As String = ""
-                                Dim szTelnetDate As String = ""
-                                Dim szTelnetLanguage As String = ""
-                                Dim szTelnetIpAddress As String = ""
+                                Dim szTelnetFirmwareVersion As String = ""
+                                Dim szTelnetSerialNumber As String = ""
+                                Dim szTelnetFrequencyBand As String = ""
+                                Dim szTelnetAccount1 As String = ""
+                                Dim szTelnetAccount2 As String = ""
 
                                 For iCount = 0 To g_iWebRequestReTry
                                     If eReturn = ErrorCode.StopRequest Then
@@ -978,7 +978,7 @@ Phone_Firmware_Version_Already_Update:
                                         oDataLog.OperationLog(szSendName, "Get phone information need retry ... #" & iCount)
                                     End If
 
-                                    eReturn = oSipSocket.GetDeviceInfoStatus(szSendName, szLine1Extension, szLine2Extension, szRegisterGroup, szTelnetModelNo, szPhoneModel, szTelnetFirmwareVersion, szTelnetMac, szTelnetDate, szTelnetLanguage, szTelnetIpAddress, bDeviceState, bLine1State, bLine2State, bBlueToothSupport, bBlueToothOn)
+                                    eReturn = oSipSocket.GetDeviceInfoStatus(szSendName, szRoomNumber, szLine1Extension, szLine2Extension, szTelnetMac, szModelNumber, szTelnetFirmwareVersion, szTelnetSerialNumber, szTelnetFrequencyBand, szTelnetAccount1, szTelnetAccount2, bHaveRegisterFile, bRegisterStatus, bIsCordlessPhone, bIsSyslogSupport, bSyslogEnable)
                                     If eReturn = ErrorCode.Ok Then
                                         Exit For
                                     End If
@@ -988,8 +988,8 @@ Phone_Firmware_Version_Already_Update:
 
                         If eReturn = ErrorCode.Ok Then
                             bPhoneInfoOK = True
-                            If bDeviceState Then 'Registered
-                                If bLine1State Then
+                            If bHaveRegisterFile Then 'Registered
+                                If bRegisterStatus Then
                                     szDeviceState = "Registered"
                                 Else
                                     szDeviceState = "Unregistered"
@@ -998,14 +998,14 @@ Phone_Firmware_Version_Already_Update:
                                 szDeviceState = "Ready"
                             End If
                             oDataLog.OperationLog(szSendName, "Device state: " & szDeviceState)
-                            If bBlueToothSupport Then
-                                If bBlueToothOn Then
-                                    szBluetoothStatus = "Enabled"
+                            If bIsSyslogSupport Then
+                                If bSyslogEnable Then
+                                    szSyslogStatus = "Enabled"
                                 Else
-                                    szBluetoothStatus = "Disabled"
+                                    szSyslogStatus = "Disabled"
                                 End If
                             Else
-                                szBluetoothStatus = "Not Supported"
+                                szSyslogStatus = "Not Supported"
                             End If
                         End If
 
@@ -1038,7 +1038,7 @@ Phone_Firmware_Version_Already_Update:
                                 GoTo Exit_ThreadProc
                             End If
                         Else
-                            oDataLog.OperationLog(szSendName, "Web get firmware version error." & vbCrLf & szPhoneBook)
+                            oDataLog.OperationLog(szSendName, "Web get firmware version error." & vbCrLf & szErrorString)
                             GoTo Exit_ThreadProc
                         End If
 
@@ -1047,7 +1047,7 @@ Phone_Firmware_Version_Already_Update_200:
                         ' its result becomes eReturn.
                         If bPhoneInfoOK And Not g_bIsWebLogin Then
                             'To close telnet session, go to root path
-                            eReturn = oSipSocket.SendExitCmd(szSendName, szPhoneBook)
+                            eReturn = oSipSocket.SendExitCmd(szSendName, szErrorString)
                         End If
                     End If
                 End If
@@ -1062,7 +1062,7 @@ Exit_ThreadProc:
             If eReturn = ErrorCode.Ok Then
                 ' UpdateSipInfo returns the phone entry that receives the final status, and every
                 ' success branch writes the same "Upload success" text.
-                oPhoneInfo = myForm.UpdateSipInfo(szSendName, szLine1Extension, szLine2Extension, szRegisterGroup, szDeviceState, szCurrentFirmwareVersion, szDate, szLanguage, szPhoneModel, szModelNo, szBluetoothStatus)
+                oPhoneInfo = myForm.UpdateSipInfo(szSendName, szRoomNumber, szLine1Extension, szLine2Extension, szDeviceState, szCurrentFirmwareVersion, szSerialNumber, szFrequencyBand, szModelNumber, szCfgVer, szSyslogStatus)
                 If bBaseFirmwareUpdateEnabled = False Then
                     If oPhoneInfo.m_eModelSeries = ModelSeries.CTM_CL_Series Then
                         oPhoneInfo.m_szOperationHistory = "Upload success"
