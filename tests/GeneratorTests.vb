@@ -92,6 +92,7 @@ Public Class GeneratorTests
                                 End Sub)
                 Assert.Contains("Operation Finished.", AppFixture.WaitForMessage("Operation", 60))
                 ' The output folder opens in a file manager window, and the program stays up.
+                Assert.True(AppFixture.WaitFor(Function() AppFixture.OnUi(Function() oDialog.cmdViewUserSettingOutputFolder.Enabled), 10))
                 AppFixture.OnUi(Sub() oDialog.cmdViewUserSettingOutputFolder.PerformClick())
                 Assert.True(AppFixture.WaitFor(Function() Process.GetProcessesByName("pcmanfm").Any(), 30), "no folder window")
                 For Each oProcess In Process.GetProcessesByName("pcmanfm")
@@ -137,6 +138,8 @@ Public Class GeneratorTests
                 ' The designer hides this button's group box (GroupBox4), so its handler is called.
                 AppFixture.OnUi(AppFixture.Handler(oDialog, "cmdMasterConfigFileGenerate_Click"))
                 Assert.Contains("Operation Finished.", AppFixture.WaitForMessage("Operation", 60))
+                ' The worker gives the buttons back just after the message.
+                Assert.True(AppFixture.WaitFor(Function() AppFixture.OnUi(Function() oDialog.cmdGenerateCfgFile.Enabled), 10))
                 AppFixture.OnUi(Sub() oDialog.cmdGenerateCfgFile.PerformClick())
                 Assert.Contains("Operation Finished.", AppFixture.WaitForMessage("Operation", 60))
             End Sub)
