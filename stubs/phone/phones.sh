@@ -65,7 +65,14 @@ start() {
       --room $room --pwd "$pwd" --cert "$RUN/phone.p12" --certpwd phone --iface $v "$@" >"$RUN/ph$n.log" 2>&1 &
     echo $! >"$RUN/ph$n.pid"
   done
-  sleep 2; status
+  # A phone answers once its log says "up" (listeners bound, certificate loaded); wait for each, 30 s at most.
+  for p in "${PHONES[@]}"; do
+    n=${p%% *}
+    for i in $(seq 60); do grep -q " up:" "$RUN/ph$n.log" 2>/dev/null && break; sleep 0.5; done
+    # The first TLS handshake of an HTTPS phone is slow (Mono loads its TLS stack): make it here, not in a test.
+    case " $p " in *" --https 1 "*) echo | timeout 30 openssl s_client -connect 198.18.$n.2:443 >/dev/null 2>&1;; esac
+  done
+  status
 }
 
 stop() {
