@@ -275,7 +275,6 @@ Partial Public Class frmHsConfigFileGenerate
         Dim eRet As ErrorCode = ErrorCode.Ok
         Dim szErrorMsg As String = ""
         Dim szZipFilePath As String = m_szFolderPath & "\config.zip"
-        Dim iWaitCount As Integer
         Dim bPacked As Boolean = False
 
         ButtonControl(GeneratorState.GenerateFile)
@@ -314,20 +313,13 @@ Partial Public Class frmHsConfigFileGenerate
             If IO.File.Exists(szZipFilePath) Then
                 IO.File.Delete(szZipFilePath)
             End If
+            ' PackFileIntoZip waits for lzma.exe and checks that the zip is there.
             bPacked = PackFileIntoZip()
-            If bPacked Then
-                For iWaitCount = 0 To 10
-                    If IO.File.Exists(szZipFilePath) Then
-                        Exit For
-                    End If
-                    Threading.Thread.Sleep(500)
-                Next
-            End If
         Catch ex As Exception
             szErrorMsg = vbNewLine & ex.Message
         End Try
 
-        If bPacked AndAlso IO.File.Exists(szZipFilePath) Then
+        If bPacked Then
             MsgBox("Operation Finished." & vbNewLine & "File: [" & szZipFilePath & "] is created.", MsgBoxStyle.OkOnly, g_szMsgBoxTitle)
         Else
             MsgBox("Error: [" & ErrorCode.FileNotExisted.ToString & "] Pack config file fail." & szErrorMsg, MsgBoxStyle.OkOnly, g_szMsgBoxTitle)
