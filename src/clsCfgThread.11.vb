@@ -302,12 +302,13 @@ UPDATE_PWD_FINISH:
         ' This runs on every path, including the web path and early exits.
         oSocket.TcpClose()
 
-        SyncLock g_oSyncLockSipPhoneStatusGrid
+        oSipPhone.m_eErrorCode = iRet
+        ' Not the grid lock: the grid calls below wait for the UI thread, which takes that lock.
+        SyncLock g_oUpdatePwdLock
             ' After a stop request, no grid row is added. Only the operation history of an
             ' existing row is updated.
             If g_bStopRequest = False Then
-                If oSipPhone.m_eErrorCode <> ErrorCode.DeviceNotFound And
-                    oSipPhone.m_eErrorCode <> ErrorCode.WebLoginFail Then
+                If oSipPhone.m_eErrorCode = ErrorCode.Ok Then
                     SipPhoneGridAdd(oSipPhone, ESipPhoneStatus.IPAddress)
                     oDataLog.OperationLog(szScanIp, "Success: Device password updated process success")
                 Else
