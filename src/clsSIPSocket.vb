@@ -21,15 +21,21 @@ Public Class clsSIPSocket
     '//For message show and process when receive different messages
     Dim m_szMessage As String
     Private m_szMessageProperty As String = ""
+    '//The read callback appends on a pool thread while the waiting code takes and clears.
+    Private m_oMessageLock As New Object
     Private Property TcpMessageShow() As String
         Get
             '//CurMsg is just used for property
-            Dim CurMsg As String = m_szMessageProperty
-            m_szMessageProperty = ""
-            Return CurMsg
+            SyncLock m_oMessageLock
+                Dim CurMsg As String = m_szMessageProperty
+                m_szMessageProperty = ""
+                Return CurMsg
+            End SyncLock
         End Get
         Set(ByVal value As String)
-            m_szMessageProperty = m_szMessageProperty & value
+            SyncLock m_oMessageLock
+                m_szMessageProperty = m_szMessageProperty & value
+            End SyncLock
         End Set
     End Property
     '*********************************************************************
@@ -83,6 +89,8 @@ Public Class clsSIPSocket
                 objNetStream = objClient.GetStream
                 'Write asic II string at read buffter.
                 Dim iTelnetResultRetryCount As Integer
+                '//No welcome text within the rounds below is no login.
+                TcpConnect = ErrorCode.TcpLoginMsgNotFound
                 For iTelnetResultRetryCount = 0 To 40
                     If objClient.Available > 0 Then
                         readByte = New Byte((objClient.Available) - 1) {}
@@ -1531,12 +1539,14 @@ End2:
             Dim szRetMsgProp As String
             '//Get tcp buffer length for showed (SB = CR(0x0D) +NEWLINE(0x0A))
             iCountReadBytes = objClient.GetStream.EndRead(ar)
+            '//Zero bytes: the phone closed the session, so nothing more is read.
+            If iCountReadBytes = 0 Then Return
             '//Convert byte buffer to string and save into property veriable.
             szRetMsgProp = System.Text.Encoding.ASCII.GetString(readBuffer, 0, iCountReadBytes)
             TcpMessageShow = szRetMsgProp
             '//Async listen tcp buffer.
             '//Listen return string.
-            objClient.GetStream.BeginRead(readBuffer, 0, m_iBufferSize, AddressOf CallBackReadFunc, Nothing) '//haven't check end type.
+            objClient.GetStream.BeginRead(readBuffer, 0, m_iBufferSize, AddressOf CallBackReadFunc, Nothing)
         Catch ex As Exception
 
         End Try
