@@ -46,7 +46,7 @@ Partial Public Class clsFirmwareThread
 		End If
 		oDataLog.HtmlLog(szIpAddress, "<< StartChangePassword - Admin_Password >>")
 		oDataLog.HtmlLog(szIpAddress, "Send URL: " & szHttp & szIpAddress & "/ConfAdminPassword.html")
-		iRet2 = HttpPostAction(szIpAddress, szLoginId, szLoginPwd, bIsHttps, szHttp & szIpAddress & "/cgi-bin/config.cgi", "", "/ConfAdminPassword.html", "application/x-www-form-urlencoded", Nothing, "Admin_Password=AdminPasswordPage&admin_password=" & szNewPassword & "&admin_password2=" & szNewPassword, szReturn, szErrorString)
+		iRet2 = HttpPostAction(szIpAddress, szLoginId, szLoginPwd, bIsHttps, szHttp & szIpAddress & "/cgi-bin/config.cgi", "", "/ConfAdminPassword.html", "application/x-www-form-urlencoded", Nothing, "Admin_Password=AdminPasswordPage&admin_password=" & Uri.EscapeDataString(szNewPassword) & "&admin_password2=" & Uri.EscapeDataString(szNewPassword), szReturn, szErrorString)
 		oDataLog.HtmlLog(szIpAddress, szReturn)
 		g_szLoginCtmClSeriesAdminPwd = ""
 		If iRet2 = ErrorCode.Ok Then
@@ -131,7 +131,7 @@ Partial Public Class clsFirmwareThread
 		oDataLog.HtmlLog(szIpAddress, "<< LoginWebPortal >>")
 		oDataLog.HtmlLog(szIpAddress, "Send URL: " & szURL)
 		If eModelSeries <> ModelSeries.CTM_CL_Series And bIsHttps Then
-			iRet = LoginLsSeriesHttpsWebRequest(szIpAddress, szURL, szLoginId, szLoginPwd, "username=" & szLoginId & "&password=" & szLoginPwd, oCookies, szReturn, szErrorString)
+			iRet = LoginLsSeriesHttpsWebRequest(szIpAddress, szURL, szLoginId, szLoginPwd, "username=" & Uri.EscapeDataString(szLoginId) & "&password=" & Uri.EscapeDataString(szLoginPwd), oCookies, szReturn, szErrorString)
 		Else
 			iRet = LoginCtmSeriesHttpWebRequest(szURL, szLoginId, szLoginPwd, Nothing, szReturn, szErrorString)
 			If iRet = ErrorCode.Ok And eModelSeries = ModelSeries.CTM_CL_Series Then

@@ -63,8 +63,7 @@ Public Module Pages
         Dim msg = ""
         If r.Method = "POST" Then
             Dim f = r.Form()
-            ' CynoRel sends the fields raw, a browser percent-encoded: either matches.
-            If f.ContainsKey("username") AndAlso f.ContainsKey("password") AndAlso f("username").Contains(User) AndAlso f("password").Contains(Pwd) Then
+            If f.ContainsKey("username") AndAlso f.ContainsKey("password") AndAlso f("username")(1) = User AndAlso f("password")(1) = Pwd Then
                 Dim sid = Guid.NewGuid().ToString("N")
                 SyncLock Sessions : Sessions.Add(sid) : End SyncLock
                 code = 302
@@ -128,8 +127,8 @@ Public Module Pages
             Case "cgi-bin/config.cgi"   ' POST
                 Dim f = r.Form()
                 If f.ContainsKey("admin_password") Then
-                    If Not f.ContainsKey("admin_password2") OrElse f("admin_password")(0) <> f("admin_password2")(0) Then Return Err("passwords do not match")
-                    Pwd = f("admin_password")(0)
+                    If Not f.ContainsKey("admin_password2") OrElse f("admin_password")(1) <> f("admin_password2")(1) Then Return Err("passwords do not match")
+                    Pwd = f("admin_password")(1)
                     Log("web: new admin password set")
                 ElseIf f.ContainsKey("handset_action") Then
                     HandsetAction(f("handset_action")(0))
