@@ -261,9 +261,9 @@ WriteCfgEnd:
                 ' The first and last split elements are skipped. For output "L0\na=1\nb=2\n" only
                 ' "a=1" and "b=2" are parsed, and the skipped lines are not written back.
                 For i = 1 To szSplitString.Length - 2
-                    ' Only parts 0 and 1 are used, so a value containing "=" keeps only the text
-                    ' before its second "=". A line with no "=" makes index 1 throw.
-                    szKeyCandidate = szSplitString(i).Split("="c)
+                    ' The line splits at its first "=" only, so a value may hold "=". A line
+                    ' with no "=" makes index 1 throw.
+                    szKeyCandidate = szSplitString(i).Split({"="c}, 2)
                     ' Spaces are removed from the key only; the value is kept as read. A repeated
                     ' key makes Add throw ArgumentException.
                     dictDeviceCfgParams.Add(szKeyCandidate(0).Replace(" ", ""), szKeyCandidate(1))
@@ -289,10 +289,9 @@ WriteCfgEnd:
                     End If
                 Next
             Else
-                ' For an empty file every value gets an extra LF, which together with the LF added
-                ' below gives "key=value\n\n".
+                ' For an empty file the file is written from the new values alone.
                 For Each szKey As String In dictUserFieldToParams.Keys
-                    dictDeviceCfgParams.Add(szKey, dictUserFieldToParams.Item(szKey) & vbLf)
+                    dictDeviceCfgParams.Add(szKey, dictUserFieldToParams.Item(szKey))
                 Next
             End If
             ' The file is rebuilt from the dictionary alone, one "key=value" line per entry.
@@ -548,8 +547,7 @@ WriteCfgEnd:
                     GoTo ConfigHistoryDone
                 End If
                 ' A CTM/CL device takes no LS config file: it jumps out with oRet still Ok. It is
-                ' reported as "Done", and the record's version, room, extensions and status are
-                ' overwritten with the empty and default values.
+                ' reported as "Done", and its record keeps the values that it had.
                 If oSipPhone.m_eModelSeries = ModelSeries.CTM_CL_Series Then
                     bNoNeedConfig = True
                     oSipPhone.m_szOperationHistory = "No need to configure..."
@@ -691,33 +689,36 @@ WriteCfgEnd:
             End If
 ConfigHistoryDone:
             oSIPSocket.TcpClose()
-            ' Only on success are the read-back values copied into the phone record.
+            ' Only on success, and only when a file was pushed, are the read-back values copied
+            ' into the phone record.
             If oRet = ErrorCode.Ok Then
-                oSipPhone.m_szCfgVer = szCfgVer
-                oSipPhone.m_szRoomNumber = szRoomNumber
-                oSipPhone.m_szLine1Extension = szLine1ExtensionRead
-                oSipPhone.m_szLine2Extension = szLine2ExtensionRead
-                If bHaveRegisterFile Then
-                    If bRegisterStatus Then
-                        oSipPhone.m_szStatus = "Registered"
+                If Not bNoNeedConfig Then
+                    oSipPhone.m_szCfgVer = szCfgVer
+                    oSipPhone.m_szRoomNumber = szRoomNumber
+                    oSipPhone.m_szLine1Extension = szLine1ExtensionRead
+                    oSipPhone.m_szLine2Extension = szLine2ExtensionRead
+                    If bHaveRegisterFile Then
+                        If bRegisterStatus Then
+                            oSipPhone.m_szStatus = "Registered"
+                        Else
+                            oSipPhone.m_szStatus = "Unregistered"
+                        End If
                     Else
-                        oSipPhone.m_szStatus = "Unregistered"
+                        oSipPhone.m_szStatus = "Ready"
                     End If
-                Else
-                    oSipPhone.m_szStatus = "Ready"
-                End If
 
-                If bIsSyslogSupport = True Then
-                    If bSyslogEnable Then
-                        szSyslogStatus = "Enabled"
+                    If bIsSyslogSupport = True Then
+                        If bSyslogEnable Then
+                            szSyslogStatus = "Enabled"
+                        Else
+                            szSyslogStatus = "Disabled"
+                        End If
                     Else
-                        szSyslogStatus = "Disabled"
+                        szSyslogStatus = "Not Supported"
                     End If
-                Else
-                    szSyslogStatus = "Not Supported"
-                End If
 
-                oSipPhone.m_szSyslogStatus = szSyslogStatus
+                    oSipPhone.m_szSyslogStatus = szSyslogStatus
+                End If
                 If bNoNeedConfig Then
                     oSipPhone.m_szOperationHistory = "Done"
                     ' The format is day, month abbreviation from oCIintl, four-digit year, then
