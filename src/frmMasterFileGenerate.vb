@@ -83,8 +83,8 @@ Public Class frmMasterFileGenerate
         Dim strMsg As String = ""
 
         'The master files should be saved when the users press Generate button.
-        szSource = txtSourceExcelFilePath.Text
-        szTarget = txtGenMasterFileTo.Text
+        szSource = Me.Invoke(New Func(Of String)(Function() txtSourceExcelFilePath.Text))
+        szTarget = Me.Invoke(New Func(Of String)(Function() txtGenMasterFileTo.Text))
 
         ' Only the source must exist. The target folder is only tested by the copy below.
         If szSource = "" Then
