@@ -111,11 +111,14 @@ Public Class DeviceTests
         Dim oSocket As New clsSIPSocket()
         Assert.Equal(ErrorCode.Ok, oSocket.TcpConnect(Ctm, "root", "1234"))
         oSocket.TcpWriteString(Ctm, "exit")
+        Dim tCpu As TimeSpan = Process.GetCurrentProcess().TotalProcessorTime
         For i = 1 To 3
             Thread.Sleep(1000)
             Dim oWrite = Tasks.Task.Run(Function() oSocket.TcpCatWriteString(Ctm, "x=1"))
             Assert.True(oWrite.Wait(10000), "a write after the session ended did not come back")
         Next
+        ' Nor is the ended session read on and on.
+        Assert.True((Process.GetCurrentProcess().TotalProcessorTime - tCpu).TotalSeconds < 1.5, "the ended session was read in a loop")
         oSocket.TcpClose()
     End Sub
 
@@ -124,8 +127,11 @@ Public Class DeviceTests
         Discover(False, Ctm, Ls)
         Dim szFile As String = WriteFile("import_" & Now.Ticks & ".cfg", "sip_account.1.display_name=Lobby" & vbLf)
         AppFixture.OnUi(Sub() F.txtImportLsSeriesSingleCfgFilePath.Text = szFile)
+        Dim szCtmExtension As String = Cell(Ctm, ESipPhoneStatus.Line1Extension)
         RunJob(F.cmdImportLsSeriesSingleCfg, 200, Ctm, Ls)
         Assert.Equal({"Done", "Push config file success"}, {History(Ctm), History(Ls)})
+        ' The CTM row that took no file keeps what discovery read.
+        Assert.Equal(szCtmExtension, Cell(Ctm, ESipPhoneStatus.Line1Extension))
         Assert.Contains("configuration imported, " & Path.GetFileName(szFile), PhoneLog(2))
     End Sub
 
@@ -224,20 +230,58 @@ Public Class DeviceTests
             Assert.Contains("Account 1:", Page(Ls, "system_status.kl1", "admin", "admin"))
 
             Passwords("1234", "admin")
-            SetPasswordFields(True, "5678", True, "admin", "admin2")
+            ' Passwords with "&" reach the phones whole, and the LS phone's login takes the new one.
+            SetPasswordFields(True, "56&78", True, "admin", "ad&min2")
             RunJob(F.cmdStartChangeAllPwd, 120, Ctm, Ls)
             Assert.Equal({"Update password success", "Update password success"}, {History(Ctm), History(Ls)})
-            Assert.Contains("FirmwareVersionValue", Page(Ctm, "cgi-bin/config.cgi?action=1", "root", "5678"))
-            Assert.Contains("Account 1:", Page(Ls, "system_status.kl1", "admin", "admin2"))
+            Assert.Contains("FirmwareVersionValue", Page(Ctm, "cgi-bin/config.cgi?action=1", "root", "56&78"))
+            Assert.Contains("Account 1:", Page(Ls, "system_status.kl1", "admin", "ad&min2"))
         Finally
             RestartPhone(1)
             RestartPhone(2)
         End Try
     End Sub
 
+    ''' <summary>The range Apply of the password page: the phone in the range gets the password, an empty address no row.</summary>
+    <Fact>
+    Public Sub PasswordChangeByIpRangeAddsOnlyThePhonesItReached()
+        Try
+            AppFixture.OnUi(Sub()
+                                AddIps({Ctm, NoPhone})
+                                SelectRows(F.dgvShowIpRange, 0, {Ctm, NoPhone})
+                                F.txtFirstPwd.Text = "5678"
+                                F.txtSecondPwd.Text = "5678"
+                                Click(F.cmdStartChangeAllPwd_temp)
+                            End Sub)
+            Assert.Contains("Operation finished.", AppFixture.WaitForMessage("Operation finished.", 120))
+            Assert.Null(Row(NoPhone))
+            Assert.NotNull(Row(Ctm))
+            Assert.Contains("FirmwareVersionValue", Page(Ctm, "cgi-bin/config.cgi?action=1", "root", "5678"))
+        Finally
+            RestartPhone(1)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TelnetServerThatSendsNoWelcomeIsNoLogin()
+        Dim oListener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 23)
+        oListener.Start()
+        Try
+            Assert.Equal(ErrorCode.TcpLoginMsgNotFound, New clsSIPSocket().TcpConnect("127.0.0.1", "root", "1234"))
+        Finally
+            oListener.Stop()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub PrintLogSettingsCtmOverTelnetLsOverWeb()
-        ' CTM/CL: print_log_settings.cfg over Telnet, as root (the CL phone).
+        ' CTM/CL: print_log_settings.cfg over Telnet, as root (the CL phone); a value holding "=" stays whole.
+        Dim szCfg As String = "/mnt/flash/ApplicationData/storage/sc14450_fs/configfile/print_log_settings.cfg"
+        Dim szContent As String = ""
+        Dim oSocket As New clsSIPSocket()
+        Assert.Equal(ErrorCode.Ok, oSocket.TcpConnect(Cl, "root", "1234"))
+        oSocket.CatWriteInLinux(Cl, szCfg, "print_enable=""0""" & vbLf & "print_level=""2""" & vbLf & "print_mask=""0x0000""" & vbLf & "print_tag=""id=1""" & vbLf, "")
+        oSocket.TcpClose()
         Discover(True, Cl)
         Dim szDebugPage As String = "cgi-bin/loadHTML.cgi?action=confLoggingDebug"
         Dim bCtmOn As Boolean = Not Page(Cl, szDebugPage, "root", "1234").Contains(".checked=true")
@@ -249,6 +293,11 @@ Public Class DeviceTests
                         End Sub)
         RunJob(F.cmdPrintLogUpdate, 120, Cl)
         Assert.Equal("Write config Success", History(Cl))
+        oSocket = New clsSIPSocket()
+        Assert.Equal(ErrorCode.Ok, oSocket.TcpConnect(Cl, "root", "1234"))
+        oSocket.CatFileContentFunc(Cl, szCfg, szContent)
+        oSocket.TcpClose()
+        Assert.Contains("print_tag=""id=1""", szContent)
         Assert.Contains(".checked=" & bCtmOn.ToString.ToLower & ";", Page(Cl, szDebugPage, "root", "1234"))
 
         ' LS: the syslog form over the web; the CTM row is left alone.
