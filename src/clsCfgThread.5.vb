@@ -347,8 +347,8 @@ WriteCfgEnd:
                     ' The match is a substring test on "name=", so field "level" also matches a
                     ' "loglevel=2" line. Every matching line is rewritten with the new value.
                     If InStr(szSplitString(i), szCfgFieldName & "=") > 0 Then
-                        szCfgField = szSplitString(i).Split("="c)
-                        ' Quoting follows the old value's text between the first and second "=".
+                        szCfgField = szSplitString(i).Split({"="c}, 2)
+                        ' Quoting follows the old value, all that follows the first "=".
                         If InStr(szCfgField(1), """") = 1 And InStrRev(szCfgField(1), """") = szCfgField(1).Length Then
                             szConfigureContent &= szCfgFieldName & "=""" & szParam & """" & vbLf
                             oDataLog.OperationLog(szIpAddress, "ATE change field:  " & szCfgFieldName & "=""" & szParam & """")
