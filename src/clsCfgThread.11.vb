@@ -153,7 +153,8 @@ Partial Public Class clsCfgThread
             Else
                 oDataLog.OperationLog(szScanIp, "Change password thru telnet.")
                 'Get firmware version
-                'Step 1. TCP connect
+                'Step 1. TCP connect, with the CTM/CL login: only those phones take Telnet
+                oLoginInfo = oSocket.GetPasswordFunc(ModelSeries.CTM_CL_Series)
                 iRet = oSocket.TcpConnect(szScanIp, oLoginInfo.szUsername, oLoginInfo.szPwd)
                 If iRet <> ErrorCode.Ok Then
                     oDataLog.OperationLog(szScanIp, "Device login fail")

@@ -245,6 +245,7 @@ Public Class DeviceTests
     ''' <summary>The range Apply of the password page: the phone in the range gets the password, an empty address no row.</summary>
     <Fact>
     Public Sub PasswordChangeByIpRangeAddsOnlyThePhonesItReached()
+        Dim bWeb As Boolean = g_bIsWebLogin
         Try
             AppFixture.OnUi(Sub()
                                 AddIps({Ctm, NoPhone})
@@ -257,7 +258,18 @@ Public Class DeviceTests
             Assert.Null(Row(NoPhone))
             Assert.NotNull(Row(Ctm))
             Assert.Contains("FirmwareVersionValue", Page(Ctm, "cgi-bin/config.cgi?action=1", "root", "5678"))
+            ' The same over Telnet, logging in with the CTM/CL password (the web change cleared it).
+            RestartPhone(1)
+            Passwords("1234", "admin")
+            g_bIsWebLogin = False
+            AppFixture.OnUi(Sub()
+                                SelectRows(F.dgvShowIpRange, 0, {Ctm})
+                                Click(F.cmdStartChangeAllPwd_temp)
+                            End Sub)
+            Assert.Contains("Operation finished.", AppFixture.WaitForMessage("Operation finished.", 120))
+            Assert.Contains("FirmwareVersionValue", Page(Ctm, "cgi-bin/config.cgi?action=1", "root", "5678"))
         Finally
+            g_bIsWebLogin = bWeb
             RestartPhone(1)
         End Try
     End Sub
