@@ -38,7 +38,7 @@ Partial Public Class clsCfgThread
         Dim szLine2Extension As String = ""
         Dim szDeviceState As String = ""
         Dim oSipPhone As New clsSipPhone
-        Dim oLoginInfo As LoginInfo = Nothing
+        Dim oLoginInfo As New LoginInfo
         Dim bHaveLoadHtmlCgiUrl As Boolean = False
         Dim bIsCgiHotelInfoPage As Boolean = False
         Dim bMergeLine1Line2SipAccountPage As Boolean = False
@@ -337,6 +337,9 @@ UPDATE_PWD_FINISH:
                 ' user closes the message box.
                 DoShowMsgBox("Operation finished.")
                 DoEnableButtonGUI()
+                ' The CTM/CL admin password is given up only now: the workers that have not
+                ' logged in yet still need it.
+                g_szLoginCtmClSeriesAdminPwd = ""
                 g_iToolRunTimeStatus = RunTimeMode.Idle
             End If
         End SyncLock

@@ -48,7 +48,6 @@ Partial Public Class clsFirmwareThread
 		oDataLog.HtmlLog(szIpAddress, "Send URL: " & szHttp & szIpAddress & "/ConfAdminPassword.html")
 		iRet2 = HttpPostAction(szIpAddress, szLoginId, szLoginPwd, bIsHttps, szHttp & szIpAddress & "/cgi-bin/config.cgi", "", "/ConfAdminPassword.html", "application/x-www-form-urlencoded", Nothing, "Admin_Password=AdminPasswordPage&admin_password=" & Uri.EscapeDataString(szNewPassword) & "&admin_password2=" & Uri.EscapeDataString(szNewPassword), szReturn, szErrorString)
 		oDataLog.HtmlLog(szIpAddress, szReturn)
-		g_szLoginCtmClSeriesAdminPwd = ""
 		If iRet2 = ErrorCode.Ok Then
 			If InStr(szReturn, "Applying") > 0 Then
 				iRet2 = ErrorCode.Ok

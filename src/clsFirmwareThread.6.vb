@@ -869,6 +869,8 @@ Partial Public Class clsFirmwareThread
                 If eReturn = ErrorCode.Ok Then
                     If bIsLsSeries Then
                         g_szLoginLSSeriesAdminPwd = ""
+                    Else
+                        g_szLoginCtmClSeriesAdminPwd = ""
                     End If
                     eReturn = LoginWebPortalHttpFunc(szIp, oLoginInfo.szUsername, szNewPwd, oLoginInfo.eModelSeries, oPhoneInfo.m_bHttps, bWebRequestSuccess, oCookies, szPhoneBook)
                     If eReturn = ErrorCode.Ok Then
