@@ -621,6 +621,8 @@ Partial Public Class clsFirmwareThread
         If myForm.cmdPrintLogUpdate.InvokeRequired Then
             myForm.Invoke(New m_delEnableButtonGUI(AddressOf DoEnableButtonGUI))
         Else
+            ' The LS syslog run shows "Stop" on this button too (ButtonEnable mode 8).
+            myForm.cmdPrintLogUpdate.Text = "Update"
             myForm.cmdPrintLogUpdate.Enabled = True
         End If
 
