@@ -146,9 +146,9 @@ Partial Public Class clsCfgThread
 ' updated once per device.
 WriteCfgEnd:
             oSIPSocket.TcpClose()
-            ' Called on failure too. Fields not read are passed as empty strings, and szConfigVer
-            ' is always empty here.
-            myForm.UpdateSipInfo(szIPAddress, szRoomNumber, szLine1Extension, szLine2Extension, szStatus, szFirmwareVersion, szSerialNumber, szFrequencyBand, szModelNumber, szConfigVer, szSyslogStatus)
+            ' Only a device that was read back gets its record refreshed; the config version,
+            ' which is not read here, stays as it was.
+            If oRet = ErrorCode.Ok Then myForm.UpdateSipInfo(szIPAddress, szRoomNumber, szLine1Extension, szLine2Extension, szStatus, szFirmwareVersion, szSerialNumber, szFrequencyBand, szModelNumber, oSipPhone.m_szCfgVer, szSyslogStatus)
             If oRet = ErrorCode.Ok Then
                 oSipPhone.m_szOperationHistory = "Write config Success"
                 EditGridItemFunc(oSipPhone)

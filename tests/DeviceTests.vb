@@ -258,7 +258,8 @@ Public Class DeviceTests
             Assert.Null(Row(NoPhone))
             Assert.NotNull(Row(Ctm))
             Assert.Contains("FirmwareVersionValue", Page(Ctm, "cgi-bin/config.cgi?action=1", "root", "5678"))
-            ' The same over Telnet, logging in with the CTM/CL password (the web change cleared it).
+            ' The same over Telnet, logging in with the CTM/CL password (the end of the run cleared it).
+            Assert.True(AppFixture.WaitFor(Function() g_iToolRunTimeStatus = RunTimeMode.Idle, 30))
             RestartPhone(1)
             Passwords("1234", "admin")
             g_bIsWebLogin = False
@@ -325,5 +326,11 @@ Public Class DeviceTests
         Assert.Equal({"No need to configure...", "Write config Success", If(bLsOn, "Enabled", "Disabled")},
                      {History(Ctm), History(Ls), Cell(Ls, ESipPhoneStatus.SyslogStatus)})
         Assert.Equal(bLsOn, Page(Ls, "servicing_logs.kl1", "admin", "admin").Contains("checked=""checked"""))
+
+        ' The Telnet job on the LS phone, which takes no Telnet, fails and leaves its row as it was.
+        Dim aszLsRow As String() = Row(Ls)
+        RunJob(F.cmdPrintLogUpdate, 120, Ls)
+        Assert.Equal("Write config fail", History(Ls))
+        Assert.Equal(aszLsRow(ESipPhoneStatus.ModelNumber), Cell(Ls, ESipPhoneStatus.ModelNumber))
     End Sub
 End Class
