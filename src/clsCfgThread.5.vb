@@ -618,6 +618,7 @@ WriteCfgEnd:
                     ' after the push.
                     For iLoginTry As Integer = 0 To 2
                         If g_bStopRequest Then
+                            oRet = ErrorCode.StopRequest
                             GoTo ConfigHistoryDone
                         End If
                         If iLoginTry > 0 Then
@@ -637,6 +638,7 @@ WriteCfgEnd:
                     End If
                     For iWebRequestTry As Integer = 0 To g_iWebRequestReTry
                         If g_bStopRequest Then
+                            oRet = ErrorCode.StopRequest
                             GoTo ConfigHistoryDone
                         End If
                         If iWebRequestTry > 0 Then
@@ -671,6 +673,7 @@ WriteCfgEnd:
                     End If
                     For iWebRequestTry As Integer = 0 To g_iWebRequestReTry
                         If g_bStopRequest Then
+                            oRet = ErrorCode.StopRequest
                             Exit For
                         End If
                         If iWebRequestTry > 0 Then
