@@ -1428,6 +1428,7 @@ End2:
                 End If
             Next
         End If
+        Return ErrorStatus
     End Function
 
     Function GetPasswordFunc(ByVal eModelSeries As ModelSeries) As LoginInfo
