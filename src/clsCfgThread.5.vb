@@ -148,8 +148,8 @@ WriteCfgEnd:
             oSIPSocket.TcpClose()
             ' Only a device that was read back gets its record refreshed; the config version,
             ' which is not read here, stays as it was.
-            If oRet = ErrorCode.Ok Then myForm.UpdateSipInfo(szIPAddress, szRoomNumber, szLine1Extension, szLine2Extension, szStatus, szFirmwareVersion, szSerialNumber, szFrequencyBand, szModelNumber, oSipPhone.m_szCfgVer, szSyslogStatus)
             If oRet = ErrorCode.Ok Then
+                myForm.UpdateSipInfo(szIPAddress, szRoomNumber, szLine1Extension, szLine2Extension, szStatus, szFirmwareVersion, szSerialNumber, szFrequencyBand, szModelNumber, oSipPhone.m_szCfgVer, szSyslogStatus)
                 oSipPhone.m_szOperationHistory = "Write config Success"
                 EditGridItemFunc(oSipPhone)
                 oDataLog.OperationLog(szIPAddress, "Write config Success")
@@ -695,7 +695,13 @@ ConfigHistoryDone:
             ' Only on success, and only when a file was pushed, are the read-back values copied
             ' into the phone record.
             If oRet = ErrorCode.Ok Then
-                If Not bNoNeedConfig Then
+                If bNoNeedConfig Then
+                    oSipPhone.m_szOperationHistory = "Done"
+                    ' The format is day, month abbreviation from oCIintl, four-digit year, then
+                    ' 24-hour time.
+                    oSipPhone.m_szTimeStamp = Now.ToString("dd/MMM/yyyy HH:mm:ss", oCIintl)
+                    Call EditGridItemFunc(oSipPhone)
+                Else
                     oSipPhone.m_szCfgVer = szCfgVer
                     oSipPhone.m_szRoomNumber = szRoomNumber
                     oSipPhone.m_szLine1Extension = szLine1ExtensionRead
@@ -721,14 +727,6 @@ ConfigHistoryDone:
                     End If
 
                     oSipPhone.m_szSyslogStatus = szSyslogStatus
-                End If
-                If bNoNeedConfig Then
-                    oSipPhone.m_szOperationHistory = "Done"
-                    ' The format is day, month abbreviation from oCIintl, four-digit year, then
-                    ' 24-hour time.
-                    oSipPhone.m_szTimeStamp = Now.ToString("dd/MMM/yyyy HH:mm:ss", oCIintl)
-                    Call EditGridItemFunc(oSipPhone)
-                Else
                     oSipPhone.m_szOperationHistory = "Push config file success"
                     oSipPhone.m_szTimeStamp = Now.ToString("dd/MMM/yyyy HH:mm:ss", oCIintl)
                     Call EditGridItemFunc(oSipPhone)

@@ -89,7 +89,7 @@ Public Class clsSIPSocket
                 objNetStream = objClient.GetStream
                 'Write asic II string at read buffter.
                 Dim iTelnetResultRetryCount As Integer
-                '//No welcome text within the rounds below is no login.
+                '//Without the login prompt within the rounds below, this is no login.
                 TcpConnect = ErrorCode.TcpLoginMsgNotFound
                 For iTelnetResultRetryCount = 0 To 40
                     If objClient.Available > 0 Then
@@ -108,8 +108,6 @@ Public Class clsSIPSocket
                             '//Async listen port
                             objClient.GetStream().BeginRead(readBuffer, 0, m_iBufferSize, AddressOf CallBackReadFunc, Nothing)
                             Return LoginUUT(szIp, szLoginName, szLoginPwd)
-                        Else
-                            TcpConnect = ErrorCode.TcpLoginMsgNotFound
                         End If
                     End If
                     Thread.Sleep(200)

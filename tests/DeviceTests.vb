@@ -328,9 +328,9 @@ Public Class DeviceTests
         Assert.Equal(bLsOn, Page(Ls, "servicing_logs.kl1", "admin", "admin").Contains("checked=""checked"""))
 
         ' The Telnet job on the LS phone, which takes no Telnet, fails and leaves its row as it was.
-        Dim aszLsRow As String() = Row(Ls)
+        Dim szLsModel As String = Cell(Ls, ESipPhoneStatus.ModelNumber)
         RunJob(F.cmdPrintLogUpdate, 120, Ls)
         Assert.Equal("Write config fail", History(Ls))
-        Assert.Equal(aszLsRow(ESipPhoneStatus.ModelNumber), Cell(Ls, ESipPhoneStatus.ModelNumber))
+        Assert.Equal(szLsModel, Cell(Ls, ESipPhoneStatus.ModelNumber))
     End Sub
 End Class
